@@ -6,9 +6,13 @@ cd "$(dirname "$0")/.."
 export MONO_IOMAP=all
 dotnet build stubs/SqlServerStandIn -c Release -nologo -v q
 dotnet build tests/CapturaCalificaciones.Tests -c Release -nologo -v q
-mono stubs/SqlServerStandIn/bin/Release/net48/SqlServerStandIn.exe 1433 /tmp/calificaciones-pruebas.db > /tmp/standin.log 2>&1 &
+# CALIF_PUERTO runs the stand-in (and points the tests) at another port, e.g. for two runs at once.
+puerto=${CALIF_PUERTO:-1433}
+export CALIF_PUERTO=$puerto
+log=/tmp/standin-$puerto.log
+mono stubs/SqlServerStandIn/bin/Release/net48/SqlServerStandIn.exe "$puerto" "/tmp/calificaciones-pruebas-$puerto.db" > "$log" 2>&1 &
 standin=$!
 trap 'kill $standin 2>/dev/null || true' EXIT
-for i in $(seq 1 100); do grep -q listening /tmp/standin.log && break; sleep 0.2; done
-grep -q listening /tmp/standin.log || { cat /tmp/standin.log; exit 1; }
+for i in $(seq 1 100); do grep -q listening "$log" && break; sleep 0.2; done
+grep -q listening "$log" || { cat "$log"; exit 1; }
 xvfb-run -a -s "-screen 0 1280x1024x24" timeout 1200 mono tests/CapturaCalificaciones.Tests/bin/Release/net48/CapturaCalificaciones.Tests.exe "$@"

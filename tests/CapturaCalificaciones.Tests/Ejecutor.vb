@@ -8,6 +8,7 @@ Module Ejecutor
 
     Function Main(ByVal args As String()) As Integer
         Application.EnableVisualStyles()
+        Global.CapturaCalificaciones.My.MySettings.Default.ChangeConnectionString = Cadena
         Dim pasaron As Integer = 0
         Dim fallaron As Integer = 0
         Dim modulos = Assembly.GetExecutingAssembly().GetTypes() _
