@@ -1,0 +1,29 @@
+-- Consulta_Capturas: everything a capture screen loads for one group (Comunes.Consulta_Capturas_BD).
+-- Parameters: @ciclo, @periodo, @grupo, @clave_materia, @captura, @ordinario (0 partial capture, 1 ordinary capture).
+-- The screens read the result sets BY POSITION; keep this order and these column names.
+--  0 participants (one row per enrolled student, by alumno):
+--      clave_unica (column 0), alumno, cve_carrera, cve_plan_estudios, generacion, clave_materia, id_tipo_modalidad
+--  1 published partial-stage grades of the group (alumnos_parciales, publicada = 1; both modes):
+--      clave_unica, numero_parcial, clave_tipo_examen (8 partial, 9/10/11), calificacion, faltas, no_clases,
+--      id_modalidad_sd, ordinario, fecha_aplicacion_examen, fecha_entrega_calificaciones, fecha_modificacion
+--      (numero_parcial is the stage: 1..6 for type 8, 9/10/11 for those types)
+--  2 captured but unpublished stages of this capture kind (ordinario = @ordinario), one row each:
+--      numero_parcial, ordinario
+--  3 kardex rows of the group's students in this cycle for the subject or their enrolment's subject:
+--      clave_unica, clave_materia, clave_tipo_examen (1 ord, 2 extra, 3 titulo), calificacion, estado_materia,
+--      numero_acta, fecha_acta, fecha_aplicacion_examen, fecha_entrega_calificaciones, mes,
+--      cve_plan_estudios, cve_carrera, generacion
+--  4 the subject's area (one row): area (column 0), clave_departamento
+--  5 classes taught per partial: numero_parcial, numero_clases
+--  6 enrolments: clave_unica, clave_materia_insertar, cve_carrera, cve_plan_estudios, id_tipo_modalidad, generacion
+--  7 absences per partial: clave_unica, numero_parcial, faltas
+--  8 social-service level, one row only when the subject is social service (else empty): nivel_servicio_social
+--  9 partials of the subject (one row): parcialesxmateria
+-- 10 the group: clave_grupo, rpe_profesor, profesor
+-- 11 dates of the unpublished stages of this capture kind: numero_parcial, clave_tipo_examen, ordinario,
+--      fecha_aplicacion_examen, fecha_entrega_calificaciones
+-- 12 revalidations of the group's students: clave_unica, clave_materia
+-- 13 the group's weightings: numero_parcial, ponderacion, es_fraccion
+-- 14 single-exam subjects: clave_materia
+-- 15 payment switches of the cycle (one row): pagos_captura_parciales, pagos_captura_finales (Boolean)
+-- 16 payment state per student of the group: clave_unica, pagos_al_corriente, prorroga_pago (Boolean)
