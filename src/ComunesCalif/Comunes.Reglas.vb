@@ -185,7 +185,7 @@ Namespace Global.ComunesCalif
                 If CStr(row.Item("clave_unica")).Trim = CStr(clave_unica).Trim AndAlso CInt(row.Item("clave_tipo_examen")) = 8 Then
                     Dim parcial As String = CStr(row.Item("numero_parcial"))
                     If renglon.Table.Columns.Contains("parcial" & parcial) Then renglon("parcial" & parcial) = row.Item("calificacion")
-                    If renglon.Table.Columns.Contains("faltas" & parcial) Then renglon("faltas" & parcial) = row.Item("faltas")
+                    If renglon.Table.Columns.Contains("faltas" & parcial) AndAlso DT.Columns.Contains("faltas") Then renglon("faltas" & parcial) = row.Item("faltas")
                     If Not row.Item("calificacion") Is DBNull.Value AndAlso CStr(row.Item("calificacion")).Trim <> "" _
                             AndAlso (ordinario OrElse CInt(parcial) = obj_tipo_examen) Then
                         existen_calificaciones = True
