@@ -40,7 +40,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
         Me.tb_errores.Text = ""
         Me.tb_errores.Refresh()
 
-        DefineTamañoVentana()
+        DefineTamañoVentana(Me)
 
         If Cargar_Datos(ds_datos, clave_ciclo_escolar, periodo, clave_grupo, clave_materia, area_materia, no_clases_p1, mostrar_dialogo, no_clases_impartidas, departamento, nivel_servicio_social, ordinario, obj_tipo_examen, existen_parciales, publicada_promedio_parcial, publicada_parcial_ordinario, publicada, DT_Ingles, OBJ_COMUNES_CALIF) Then
 
@@ -188,7 +188,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
                     ' compares against the baseline, with absences one column to the right.
                     ' Example: 4 partials give 4 * 2 + 3 = 11 for grades and 12 for absences.
                     Dim TOTAL_COLUMNAS_PARCIALES As Integer = (Me.parcialesxmateria * 2) + 3
-                    If Hubo_Cambios_Calificaciones2(lista_calificaciones_inicial, ordinario, TOTAL_COLUMNAS_PARCIALES, Me.facultad, Me.plan, carrera) Then
+                    If Hubo_Cambios_Calificaciones2(Me.dgv_datos, lista_calificaciones_inicial, ordinario, TOTAL_COLUMNAS_PARCIALES, Me.facultad, Me.plan, carrera) Then
                         ' Shown in green as a reminder rather than an error: the grid differs from
                         ' the baseline and needs saving.
                         Me.tb_errores.Text = "ALGUNAS CALIFICACIONES CAMBIARON, FAVOR DE GUARDAR PARA REGISTRAR LOS CAMBIOS."
@@ -220,70 +220,6 @@ Partial Public Class FCapturaCalificaciones_Brasatro
         Return (parcialesxmateria * 2) + 3
     End Function
 
-    ''' <summary>
-    ''' Matches each baseline student to grid rows by clave_unica. It paints changed rows light
-    ''' green and returns True if any grade or absence differs. A Nothing or empty list returns
-    ''' False. It never clears colours set by an earlier call. The Short counters assume fewer than
-    ''' 32768 rows.
-    ''' </summary>
-    Private Function Hubo_Cambios_Calificaciones2(ByVal lista As ArrayList, ByVal es_ordinario As Boolean, ByVal col As Short, ByVal facultad As String, ByVal clavePlanEstudios As Short, ByVal claveCarrera As String) As Boolean
-        Dim resultado As Boolean = False
-
-        If lista IsNot Nothing AndAlso lista.Count > 0 Then
-
-            For i As Short = 0 To lista.Count - 1
-
-                For j As Short = 0 To Me.dgv_datos.Rows.Count - 1
-                    Dim row As DataGridViewRow = Me.dgv_datos.Rows(j)
-                    'Comparamos lista.clave_unica==DGV.ClaveUnica
-                    If CType(lista(i), CALXALUMNO).clave_unica = row.Cells("clave_unica").Value Then
-                        If Not es_ordinario Then 'Para Parciales
-                            'Comparamos las faltas
-                            Try
-                                ' Any difference in absences (column col + 1) or grade (column
-                                ' col) marks the row as changed. If reading or converting a cell
-                                ' throws, the catch also reports a change but leaves the row
-                                ' uncoloured.
-                                If Regresa_Calificacion_Solo(row, col + 1).Trim <> CStr(CType(lista(i), CALXALUMNO).falta).Trim OrElse Regresa_Calificacion_Solo(row, col).Trim <> CType(lista(i), CALXALUMNO).calificacion.Trim Then
-                                    resultado = True
-                                    Me.dgv_datos.Rows(j).DefaultCellStyle.BackColor = Color.LightGreen
-                                Else
-                                    'Guardado
-                                End If
-                            Catch ex As Exception
-                                'Guardado
-                                resultado = True
-                            End Try
-                        Else 'Para Ordinarios
-                            If facultad = "020" Then
-                                'continuar y es todo en el parcial
-                            ElseIf facultad = "009" Then '*Parcialacion
-                                ' Continue For moves to the next grid row, so faculty 009
-                                ' ordinario grades are never compared. Faculty 020 ends up the
-                                ' same way because its branch is empty.
-                                Continue For
-                            Else
-                                ' For ordinario, only the grade in column 9 is compared. Absences
-                                ' are not checked.
-                                If Regresa_Calificacion_Solo(row, 9).Trim <> CType(lista(i), CALXALUMNO).calificacion.Trim Then 'Comparamos columna Calif Ordinario
-                                    resultado = True
-                                    Me.dgv_datos.Rows(j).DefaultCellStyle.BackColor = Color.LightGreen
-                                Else
-                                    'Guardado
-                                End If
-                            End If
-
-                        End If
-                    End If
-                Next
-
-            Next
-        Else
-            'Guardado
-        End If
-
-        Return resultado
-    End Function
 
     ''' <summary>
     ''' Fills every setting with fixed literals. ordinario stays False and

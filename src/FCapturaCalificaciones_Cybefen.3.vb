@@ -508,30 +508,5 @@ Partial Public Class FCapturaCalificaciones_Cybefen
     End Function
 #End Region
 
-#Region "Codigo B_salir"
-    Private Sub Codigo_b_salir(ByVal sender As Object, ByRef salirr As Comunes.SALIDA, ByRef modifico As Boolean)
-        ''®''Salimos
-        If Not modifico Then
-            If (MessageBox.Show("¿ Está seguro que Desea SALIR ?", "AVISO", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.Yes) Then
-                salirr = Comunes.SALIDA.SALIR
-                Me.Close()
-            Else
-                salirr = Comunes.SALIDA.NO_DEFINIDO
-            End If
-        Else
-            ' With changes, exit is offered only in FASE_MODIFICACION. In any other state the
-            ' button does nothing and salirr is left unchanged.
-            If obj_estado_programa = Comunes.ESTADO_PROGRAMA.FASE_MODIFICACION Then
-                If (MessageBox.Show("¿ Está seguro que desea SALIR ?" & vbCrLf & vbCrLf & "Recuerde que es necesario GUARDAR los cambios realizados," & vbCrLf & vbCrLf & "Antes de SALIR.", "AVISO", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = Windows.Forms.DialogResult.Yes) Then
-                    salirr = Comunes.SALIDA.SALIR
-                    Me.Close()
-                Else
-                    salirr = Comunes.SALIDA.NO_DEFINIDO
-                End If
-            End If
-        End If
-    End Sub
-
-#End Region
 
 End Class

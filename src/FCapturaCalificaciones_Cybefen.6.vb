@@ -296,20 +296,6 @@ Partial Public Class FCapturaCalificaciones_Cybefen
         consulta.Dispose()
         Return Nothing
     End Function
-    Private Sub DefineTamañoVentana()
-        ' Despite the names, this variable holds the screen width and the next one the screen
-        ' height, both for the screen that contains point (0,0).
-        Dim FUENTE_DE_HEIGHT_ANTERIOR As Integer = Screen.GetBounds(New Point(0, 0)).Width
-        Dim FUENTE_DE_WIDTH_ANTERIOR As Integer = Screen.GetBounds(New Point(0, 0)).Height
-        If (FUENTE_DE_WIDTH_ANTERIOR < 1024) Then
-            ' Only screens shorter than 1024 pixels resize the form. Example: a screen height of
-            ' 768 gives a form height of 715 and a width of 715 × 1.65 = 1179.75, stored as 1180.
-            Me.Height = FUENTE_DE_WIDTH_ANTERIOR - 53
-            Me.Width = Me.Height * (1.65D)
-            Me.FormBorderStyle = Windows.Forms.FormBorderStyle.Sizable
-        End If
-
-    End Sub
     Private Function Inserta_ListaRevalidadasFinal(ByVal lista_revalidadas_total As ArrayList, ByVal lista_revalidadas As ArrayList) As ArrayList
         Dim inserto As Boolean = False
         If Not lista_revalidadas_total Is Nothing AndAlso lista_revalidadas_total.Count > 0 Then
