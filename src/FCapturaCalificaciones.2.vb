@@ -55,7 +55,7 @@ Partial Public Class FCapturaCalificaciones
         Else
             sumar_indice_examenes = 0
         End If
-        columna_activa_habilitada = Me.Regresa_ColumnaxTipoExamen(parcialesxmateria, obj_tipo_examen, ordinario, False)
+        columna_activa_habilitada = Regresa_ColumnaxTipoExamen(parcialesxmateria, obj_tipo_examen, ordinario, False)
 
         no_clases_p1 = 0
         col_modificando = 0
@@ -187,7 +187,7 @@ Partial Public Class FCapturaCalificaciones
             sumar_reg_administrativo = 0
         End If
 
-        columna_activa_habilitada = Me.Regresa_ColumnaxTipoExamen(parcialesxmateria, obj_tipo_examen, ordinario, ocultar_columnas)
+        columna_activa_habilitada = Regresa_ColumnaxTipoExamen(parcialesxmateria, obj_tipo_examen, ordinario, ocultar_columnas)
 
         no_clases_p1 = 0
         no_clases_impartidas = 0

@@ -142,7 +142,7 @@ Partial Public Class FCapturaCalificaciones
         '---------------------------------------------------------------------
         'FIN
 
-        DefineTamañoVentana()
+        DefineTamañoVentana(Me)
 
         'Obtener los datos ya guardados de la selección * Sección "A" especial .
         '--------------------------------------------------------------------
@@ -289,7 +289,7 @@ Partial Public Class FCapturaCalificaciones
                         Else
                             ' The change notice is checked only when the calculation returned no
                             ' message.
-                            If Hubo_Cambios_Calificaciones2(LISTA_AUXILIAR, ordinario, columna_activa_habilitada, facultad, plan, carrera) = True Then
+                            If Hubo_Cambios_Calificaciones2(dgv_datos, LISTA_AUXILIAR, ordinario, columna_activa_habilitada, facultad, plan, carrera) = True Then
                                 tb_errores.Text = "ALGUNAS CALIFICACIONES CAMBIARON, FAVOR DE GUARDAR PARA REGISTRAR LOS CAMBIOS. "
                                 tb_errores.ForeColor = Color.Green
                                 tb_errores.Refresh()

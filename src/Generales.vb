@@ -203,6 +203,45 @@ Module Generales
     End Function
 #End Region
 
+    ''' <summary>
+    ''' Starts capture on the first row of the captured column, which becomes editable, and turns
+    ''' validation on.
+    ''' </summary>
+    Public Sub Codigo_Iniciar_Captura2(ByVal columna_activa_habilitada As Short, ByRef iniciar_validacion As Boolean, ByRef dgv_datos As DataGridView, ByRef col_modificando As Short, ByRef ren_modificando As Short, ByVal no_clases_impartidas As Short, ByVal acta_exam As String, ByVal acta_exam_juicio As String, ByVal plan As Short, ByVal carrera As String)
+        col_modificando = columna_activa_habilitada
+        ren_modificando = 0
+        If dgv_datos.Rows.Count > 0 AndAlso col_modificando < dgv_datos.Columns.Count Then
+            dgv_datos.Columns(col_modificando).ReadOnly = False
+            dgv_datos.CurrentCell = dgv_datos.Rows(ren_modificando).Cells(col_modificando)
+            dgv_datos.Focus()
+            iniciar_validacion = True
+        End If
+    End Sub
+
+    ''' <summary>
+    ''' Discards the changes not yet saved: each student's cell in the captured column goes back to
+    ''' the grade saved in the database, or empty.
+    ''' </summary>
+    Public Sub Codigo_b_cancelar(ByVal dgv_datos As DataGridView, ByVal obj_tipo_examen As Short, ByVal clave_ciclo_escolar As String, ByVal periodo As String, ByVal clave_materia As String, ByVal clave_grupo As String, ByVal rpe_profesor As String, ByVal captura_calificacion As String, ByVal col_modificando As Short, ByVal ren_modificando As Short, ByVal lab_guardando As Label, ByRef modifico As Boolean, ByVal no_clases_impartidas As Short)
+        Dim ordinario As Boolean = dgv_datos.Columns.Contains("calificacion") AndAlso dgv_datos.Columns("calificacion").Visible
+        If MessageBox.Show("¿ Desea CANCELAR los cambios que no han sido guardados ?", "PREGUNTA", MessageBoxButtons.YesNo, MessageBoxIcon.Question) = DialogResult.No Then
+            Return
+        End If
+        dgv_datos.CancelEdit()
+        For Each row As DataGridViewRow In dgv_datos.Rows
+            Dim DS As DataSet = BuscaCalificacionAlumnoBloqueado_BD(clave_ciclo_escolar, periodo, clave_materia, clave_grupo, row.Cells("clave_unica").Value, obj_tipo_examen, ordinario)
+            If DS.Tables.Count = 2 Then
+                row.Cells(col_modificando).Value = DS.Tables(1).Rows(0).Item("calificacion")
+            Else
+                row.Cells(col_modificando).Value = ""
+            End If
+        Next
+        modifico = False
+        If dgv_datos.Rows.Count > ren_modificando Then
+            dgv_datos.CurrentCell = dgv_datos.Rows(ren_modificando).Cells(col_modificando)
+        End If
+    End Sub
+
 #Region "Guardar"
     ''' <summary>
     ''' Saves the captured column: the partial's grade and absences (parcialN, faltasN), or the
