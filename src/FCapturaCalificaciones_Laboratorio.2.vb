@@ -19,7 +19,7 @@ Partial Public Class FCapturaCalificaciones_Laboratorio
         OBJ_COMUNES_CALIF.setCiclo(clave_ciclo_escolar)
         OBJ_VALIDA_CALIFICACIONES = New Valida_Datos_Calificaciones.Validar
 
-        DefineTamañoVentana()
+        DefineTamañoVentana(Me)
         If Cargar_Datos(ds_datos, clave_ciclo_escolar, periodo, clave_grupo, clave_materia, area_materia, _
                        no_clases_p1, mostrar_dialogo, no_clases_impartidas, departamento, _
                        nivel_servicio_social, ordinario, DT_Ingles, DT_Inscripciones, bandera_es_servicio_social) = True Then
@@ -150,7 +150,7 @@ FinCalculo:
                         Else
                             ' This runs only when the calculation returned no message. The green
                             ' notice asks the user to save, and nothing here saves automatically.
-                            Dim hubo_cambios As Boolean = Hubo_Cambios_Calificaciones2(lista_examenes_ordinarios, ordinario, columna_activa_habilitada, facultad, plan, carrera)
+                            Dim hubo_cambios As Boolean = Hubo_Cambios_Calificaciones2(dgv_datos, lista_examenes_ordinarios, ordinario, columna_activa_habilitada, facultad, plan, carrera)
 
                             If hubo_cambios Then
                                 tb_errores.Text = _

@@ -239,7 +239,7 @@ Partial Public Class FCapturaCalificaciones_Laboratorio
     End Sub
 
     Private Sub b_salir_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles b_salir.Click
-        Codigo_b_salir(sender, salirr, modifico)
+        Codigo_b_salir(Me, sender, salirr, modifico, obj_estado_programa)
     End Sub
 #End Region
 
@@ -410,7 +410,7 @@ Partial Public Class FCapturaCalificaciones_Laboratorio
 
 #Region "Eventos para los datos del acta "
 
-    Private Sub tb_no_acta_regular_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub tb_no_acta_regular_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tb_no_acta.TextChanged
         If iniciar_validacion = True Then
             If CType(sender, TextBox).Text <> "" Then
                 ' An act number is accepted only if longer than 3 characters: "1234" enables
@@ -431,7 +431,7 @@ Partial Public Class FCapturaCalificaciones_Laboratorio
     End Sub
 
 
-    Private Sub dt_fecha_acta_regular_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub dt_fecha_acta_regular_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dtp_fecha_aplicacion.ValueChanged, dtp_fecha_entrega.ValueChanged, dtp_fecha_aplicacion.MouseCaptureChanged, dtp_fecha_entrega.MouseCaptureChanged
         If iniciar_validacion = True Then
             ' Saving depends on the act date picker being checked.
             If CType(sender, DateTimePicker).Checked Then

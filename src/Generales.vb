@@ -153,6 +153,8 @@ Module Generales
         For parcial As Short = 1 To parcialesxmateria
             If dgv_datos.Columns.Contains("parcial" & parcial) Then
                 dgv_datos.Columns("parcial" & parcial).Visible = Not ocultar AndAlso (ordinario OrElse parcial <= obj_tipo_examen)
+            End If
+            If dgv_datos.Columns.Contains("faltas" & parcial) Then
                 dgv_datos.Columns("faltas" & parcial).Visible = Not ocultar AndAlso Not ordinario AndAlso parcial <= obj_tipo_examen
             End If
         Next
