@@ -2155,4 +2155,46 @@ Module Compartida
 
 #End Region
 
+    Public Enum TIPOS_INSERCION_CAL
+        NO_INSERTADA = 0
+        INSERTADA = 1
+    End Enum
+
+    ''' <summary>
+    ''' Writes (or rewrites) the student's kardex grade of the exam (1 ordinario, 2 extraordinario,
+    ''' 3 titulo) for the subject, taken from the grid row's column of that exam; passed when 6 or more.
+    ''' </summary>
+    Public Function Inserta_Kardex_BD(ByVal ciclo As String, ByVal periodo As String, ByVal clave_materia As String, ByVal clave_grupo As String, ByVal examen As ComunesCalif.Comunes.TIPOSEXAMEN_MEDICINA, ByVal rpe_profesor As String, ByVal no_acta As String, ByVal captura_calificacion As String, ByVal calificaciones As Short, ByVal renglon As DataGridViewRow, ByVal sTablaMateria As String, ByVal contador_promedios As Short, ByVal id_tipo_modalidad As Short, ByVal ordinario As Boolean, ByVal clave_grado As Char, ByVal facultad As String, ByVal cve_plan_estudios As Short, ByVal cve_carrera As String, ByVal generacion As Short, ByVal fecha_acta As String, ByVal fecha_entrega_calificaciones As String, ByVal fecha_aplicacion_examen As String, ByVal OBJ_COMUNES_CALIF As ComunesCalif.Comunes, ByVal es_servicio_social As Boolean, ByVal cadena As String, ByVal sumar_indice_examenes As Short, ByVal plan As Short, ByVal carrera As String, ByVal area_materia As Integer, ByVal nivel_servicio_social As Short, ByVal nivel_materia As Short, ByVal mes As Short, ByVal redondear As Boolean) As TIPOS_INSERCION_CAL
+        Dim calificacion As String = Convert.ToString(renglon.Cells(If(examen = ComunesCalif.Comunes.TIPOSEXAMEN_MEDICINA.MEDICINA_TITULO, "titulo", If(examen = ComunesCalif.Comunes.TIPOSEXAMEN_MEDICINA.MEDICINA_EXTRAORDINARIO, "extraordinario", "ordinario"))).Value).Trim()
+        Dim sqlconexion As New SqlClient.SqlConnection(cadena)
+        Dim Ad As New SqlClient.SqlDataAdapter("Inserta_Kardex", sqlconexion)
+        Ad.SelectCommand.CommandType = CommandType.StoredProcedure
+        Ad.SelectCommand.Parameters.Add("@clave_unica", SqlDbType.Int, 7).Value = renglon.Cells("clave_unica").Value
+        Ad.SelectCommand.Parameters.Add("@clave_materia", SqlDbType.Int, 5).Value = clave_materia
+        Ad.SelectCommand.Parameters.Add("@clave_grupo", SqlDbType.Char, 3).Value = clave_grupo
+        Ad.SelectCommand.Parameters.Add("@ciclo", SqlDbType.Char, 9).Value = ciclo
+        Ad.SelectCommand.Parameters.Add("@periodo", SqlDbType.Char, 2).Value = periodo
+        Ad.SelectCommand.Parameters.Add("@rpe", SqlDbType.Int, 5).Value = rpe_profesor
+        Ad.SelectCommand.Parameters.Add("@clave_tipo_examen", SqlDbType.Int, 2).Value = CShort(examen)
+        Ad.SelectCommand.Parameters.Add("@calificacion", SqlDbType.Char, 4).Value = calificacion
+        Ad.SelectCommand.Parameters.Add("@estado_materia", SqlDbType.Char, 1).Value = If(IsNumeric(calificacion) AndAlso Val(calificacion) >= 6, "A", "R")
+        Ad.SelectCommand.Parameters.Add("@cve_plan_estudios", SqlDbType.Int, 4).Value = cve_plan_estudios
+        Ad.SelectCommand.Parameters.Add("@cve_carrera", SqlDbType.Char, 3).Value = cve_carrera
+        Ad.SelectCommand.Parameters.Add("@generacion", SqlDbType.Int, 4).Value = generacion
+        Ad.SelectCommand.Parameters.Add("@numero_acta", SqlDbType.VarChar, 6).Value = no_acta
+        Ad.SelectCommand.Parameters.Add("@fecha_acta", SqlDbType.DateTime).Value = If(IsDate(fecha_acta), CType(fecha_acta, Date), DBNull.Value)
+        Ad.SelectCommand.Parameters.Add("@fecha_aplicacion_examen", SqlDbType.DateTime).Value = If(IsDate(fecha_aplicacion_examen), CType(fecha_aplicacion_examen, Date), DBNull.Value)
+        Ad.SelectCommand.Parameters.Add("@fecha_entrega_calificaciones", SqlDbType.DateTime).Value = If(IsDate(fecha_entrega_calificaciones), CType(fecha_entrega_calificaciones, Date), DBNull.Value)
+        Ad.SelectCommand.Parameters.Add("@modifico", SqlDbType.VarChar, 50).Value = captura_calificacion
+        Try
+            Dim DT As New DataTable
+            Ad.Fill(DT)
+            If DT.Rows.Count > 0 AndAlso DT.Rows(0).Item(0) = 1 Then Return TIPOS_INSERCION_CAL.INSERTADA
+        Catch ex As Exception
+        Finally
+            Ad.Dispose()
+        End Try
+        Return TIPOS_INSERCION_CAL.NO_INSERTADA
+    End Function
+
 End Module

@@ -348,7 +348,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
         Dim es_condicion As Boolean
         ' Always returns False, so the grid and form still get normal key handling after
         ' Codigo_ProcessCmdKey. The CONDICION result only adds the disabling of controls.
-        es_condicion = (Me.Codigo_ProcessCmdKey(Me.dgv_datos, Me.col_modificando, Me.ren_modificando, Me.obj_areas, Me.area_materia, Me.iniciar_validacion, msg, keyData, Me.obj_tipo_examen, Me.clave_ciclo_escolar, Me.periodo, Me.clave_materia, Me.clave_grupo, Me.rpe_profesor, Me.captura_calificacion, Me.tb_no_acta, Me.dtp_fecha_aplicacion, Me.lab_guardando, Me.modifico, Me.obj_tipo_validacion, Me.departamento, Me.nivel_servicio_social, Me.nivel_materia, Me.DT_Ingles) = FCapturaCalificaciones_Brasatro.RET_VAL.CONDICION)
+        es_condicion = (Me.Codigo_ProcessCmdKey(Me.dgv_datos, Me.col_modificando, Me.ren_modificando, Me.obj_areas, Me.area_materia, Me.iniciar_validacion, msg, keyData, Me.obj_tipo_examen, Me.clave_ciclo_escolar, Me.periodo, Me.clave_materia, Me.clave_grupo, Me.rpe_profesor, Me.captura_calificacion, Me.tb_no_acta, Me.dtp_fecha_aplicacion, Me.lab_guardando, Me.modifico, Me.obj_tipo_validacion, Me.departamento, Me.nivel_servicio_social, Me.nivel_materia, Me.DT_Ingles) = RET_VAL.CONDICION)
         If es_condicion Then
             Deshabilita_Controles(0)
         End If
@@ -410,19 +410,6 @@ Partial Public Class FCapturaCalificaciones_Brasatro
     End Sub
 
 
-    ''' <summary>
-    ''' Reads only the first row. On Nothing or an empty table it returns False and leaves
-    ''' parcialesxmateria unchanged.
-    ''' </summary>
-    Private Function Regresa_NumeroExamenesxParcial(ByVal DT As DataTable, ByRef parcialesxmateria As Short) As Boolean
-        'Aqui se obtiene el numero de examnes en el parcial
-        If DT IsNot Nothing AndAlso DT.Rows.Count > 0 Then
-            parcialesxmateria = DT.Rows(0)("parcialesxmateria")
-            Return True
-        Else
-            Return False
-        End If
-    End Function
 
 
 End Class

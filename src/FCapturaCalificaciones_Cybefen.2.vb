@@ -5,7 +5,7 @@ Partial Class FCapturaCalificaciones_Cybefen
     ''' Decides whether the form may close, based on the program mode and the salirr exit flag;
     ''' setting e.Cancel keeps the form open.
     ''' </summary>
-    Private Sub FCapturaCalificaciones_Medicina_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs)
+    Private Sub FCapturaCalificaciones_Medicina_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
         If obj_estado_programa = ComunesCalif.Comunes.ESTADO_PROGRAMA.CAPTURA Then
             ' SI closes without asking.
             If salirr = ComunesCalif.Comunes.SALIDA.SI Then

@@ -197,7 +197,7 @@ Partial Public Class FCapturaCalificaciones_Cybefen
     End Sub
 #End Region
 #Region "Codigo Iniciar Captura"
-    Private Sub Codigo_Iniciar_Captura(ByVal col_habilitar As FCapturaCalificaciones_Cybefen.COLUMNAS, ByRef iniciar_validacion As Boolean, ByRef dgv_datos As DataGridView, ByRef col_modificando As Short, ByRef ren_modificando As Short, ByVal no_clases_impartidas As Short)
+    Private Sub Codigo_Iniciar_Captura(ByVal col_habilitar As COLUMNAS, ByRef iniciar_validacion As Boolean, ByRef dgv_datos As DataGridView, ByRef col_modificando As Short, ByRef ren_modificando As Short, ByVal no_clases_impartidas As Short)
         Dim bandera As Boolean
         ' Capture always starts on row 0 of the enabled column unless the search below finds
         ' another row.

@@ -73,21 +73,6 @@ Partial Public Class FCapturaCalificaciones_Cybefen
         tb_no_acta.Visible = visible
         tb_no_acta.Refresh()
     End Sub
-    ''' <summary>
-    ''' Unknown cases return "¿?" instead of throwing.
-    ''' </summary>
-    Private Function Regresa_Cadena_Caso_Ponderacion(ByVal obj_caso_ponderacion As ComunesCalif.Comunes.CASOS_PONDERACION) As String
-        Select obj_caso_ponderacion
-            Case Comunes.CASOS_PONDERACION.USAR_PONDERACION_SIMPLE_PARCIALES
-                Return " USAR PONDERACION DE PARCIALES"
-            Case Comunes.CASOS_PONDERACION.CAPTURA_PROMEDIO_PARCIAL
-                Return " CAPTURA PROMEDIO PARCIAL "
-            Case Comunes.CASOS_PONDERACION.CAPTURA_EXAMEN_ORDINARIO
-                Return " CAPTURA EXAMEM ORDINARIO "
-            Case Else
-                Return "¿?"
-        End Select
-    End Function
     Private Function Verificar_Calificaciones_Extra_TituloxAlumnosyTipoExamen(ByVal clave_unica As String, ByVal ciclo As String, ByVal periodo As String, ByVal grupo As String, ByVal clave_materia As String, ByVal rpe As String, ByVal calificacion_anterior As String, ByVal calificacion_actual As String, ByVal plan As Int16, ByVal carrera As String, ByVal generacion As Int16, ByVal sqlconexion As SqlConnection) As Boolean
         Dim eliminar_extraordinario, eliminar_titulo As Boolean
         Dim mensaje_error As String

@@ -19,38 +19,10 @@ Partial Public Class FCapturaCalificaciones_Cybefen
         EXTRAMAL = 3
     End Enum
 
-    'constantes con los numeros de columnas del dgv
-    Enum COLUMNAS As Integer
-        'modifique estas columnas para las faltas
-        ORD = 9
-        EXTR = 10
-        TIT = 11
-        REG = 12
-        'nuevas columnas
-        FP1 = 3
-        P1 = 4
-        FP2 = 5
-        P2 = 6
-        FP3 = 7
-        P3 = 8
-        FP4 = 9
-        P4 = 10
-        FP5 = 11
-        P5 = 12
-        FP6 = 13
-        P6 = 14
-    End Enum
     Enum TVERIFICAR_EXAM
         EXAMEN_EXTRA = 0
         EXTRA_POND = 1
         TITULO = 2
-    End Enum
-    'definir los valores de retorno (1, 2 o 3)
-    Enum RET_VAL As Integer
-        INCORRECTO = 0
-        CORRECTO = 1
-        CONDICION = 2
-        CORRECTO_LETRA = 3
     End Enum
 
     'marca el nivel de la materia
@@ -170,29 +142,6 @@ Partial Public Class FCapturaCalificaciones_Cybefen
         Return dgv_datos
     End Function
 
-    'VERIFICAR SI LA MATERIA TIENE SOLO UN EXAMEN
-    Public Function verificaSiEs1ExamenMa(DT_materias1examen As DataTable, clave_materia As String) As Boolean
-        Dim x As Short = 0
-
-        If (clave_materia IsNot Nothing) Then
-            If DT_materias1examen IsNot Nothing AndAlso DT_materias1examen.Rows.Count > 0 Then
-                For x_i As Integer = 0 To DT_materias1examen.Rows.Count() - 1
-                    If clave_materia.ToString() = DT_materias1examen.Rows(x_i)("clave_materia") Then
-                        x = x + 1
-                    End If
-                Next
-            End If
-        End If
-
-
-        If (x = 1) Then
-            Return True
-        Else
-            Return False
-
-        End If
-
-    End Function
 
     ''' <summary>
     ''' This is a value type, so assigning it or passing it ByVal gives a copy. Changes to the copy
@@ -219,59 +168,5 @@ Partial Public Class FCapturaCalificaciones_Cybefen
 
     End Structure
 
-#Region "SoporteCambiarCalificacion"
-
-    ''' <summary>
-    ''' Resultado de laboratorio
-    ''' </summary>
-    Public Class ResultadoLaboratorio
-
-        Public Property Resultado As String
-        ''' <summary>
-        ''' Nothing means no laboratory key was assigned.
-        ''' </summary>
-        Public Property ClaveLaboratorio As Integer?
-
-    End Class
-
-    ''' <summary>
-    ''' Promedio parciales antes de modificar el examen
-    ''' </summary>
-    Public Class PromedioParcialAntesModificar
-
-        'Se suele decir que las propiedades son 
-        'un ejemplo de encapsulamiento
-        Public Property ClaveUnica As String
-        Public Property Calificacion As String
-
-        'Constructor
-        Public Sub New(ByVal claveUnica As String, ByVal calificacion As String)
-            Me.ClaveUnica = claveUnica
-            Me.Calificacion = calificacion
-        End Sub
-
-        'Sobre escribimos el metodo ToString
-        Public Overrides Function ToString() As String
-            ' For example, ClaveUnica "A1" with Calificacion "8" gives "ClaveUnica: A1,
-            ' Calificacion: 8".
-            Return String.Format("ClaveUnica: {0}, Calificacion: {1}", ClaveUnica, Calificacion)
-        End Function
-
-    End Class
-
-    ''' <summary>
-    ''' Para obtener promedio final excluyente y final de excluyente
-    ''' </summary>
-    Public Class CalificacionParcial
-        Public Property Calificacion As String
-        Public Property NumeroParcial As Integer
-
-        Public Sub New(ByVal calificacion As String, ByVal numeroParcial As Integer)
-            Me.Calificacion = calificacion
-            Me.NumeroParcial = numeroParcial
-        End Sub
-    End Class
-
-#End Region
 
 End Class 'finaliza class

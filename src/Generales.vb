@@ -4,6 +4,7 @@ Imports System.Data.SqlClient
 Module Generales
 
     Public Enum RET_VAL As Integer
+        NO_EJECUTA = -1
         INCORRECTO = 0
         CORRECTO = 1
         CONDICION = 2
