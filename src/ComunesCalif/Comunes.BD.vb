@@ -67,8 +67,9 @@ Namespace Global.ComunesCalif
         End Function
 
         ''' <summary>
-        ''' Capture dates of the active school cycles (clave_ciclo_escolar, periodo, fecha_inicio,
-        ''' fecha_fin). With no dates, or on error, Nothing and mensaje tells why.
+        ''' Capture dates (clave_ciclo_escolar, periodo, fecha_inicio, fecha_fin) of the cycle given
+        ''' to setCiclo, or of every cycle when none was. With no dates, or on error, Nothing and
+        ''' mensaje tells why.
         ''' </summary>
         Public Function Regresa_CiclosEscolares_BD(ByRef mensaje As String, ByVal cadena As String) As DataTable
 
@@ -76,6 +77,7 @@ Namespace Global.ComunesCalif
             Dim sqlconexion As New SqlConnection(cadena)
             Dim Ad As New SqlDataAdapter("Regresa_CiclosEscolares", sqlconexion)
             Ad.SelectCommand.CommandType = CommandType.StoredProcedure
+            Ad.SelectCommand.Parameters.Add("@ciclo", SqlDbType.Char, 9).Value = clave_ciclo_escolar
             Try
                 sqlconexion.Open()
                 DT = New DataTable
@@ -151,8 +153,7 @@ Namespace Global.ComunesCalif
 
         ''' <summary>
         ''' The subjects of a degree's study plan (clave_materia, materia, cve_carrera,
-        ''' cve_plan_estudios, numero_parciales, clave_materia_plan); clave_materia narrows it to one
-        ''' subject ("" = all). Empty when the plan has none, Nothing on error.
+        ''' cve_plan_estudios, numero_parciales); clave_materia narrows it to one subject ("" = all). Empty when the plan has none, Nothing on error.
         ''' </summary>
         Public Function Consulta_MateriasxPlaneEstudioxCarreraxPlan_TE(ByVal carrera As String, ByVal plan As Short, _
                 ByVal cadena As String, Optional ByVal clave_materia As String = "") As DataTable

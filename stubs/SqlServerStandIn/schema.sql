@@ -162,6 +162,17 @@ CREATE TABLE log_calificaciones (
 );
 
 -- issue 5
+-- What the capture screens read of a subject besides materias: its department, partials,
+-- social-service level (NULL for other subjects), whether it is English and whether it has a
+-- single exam.
+CREATE TABLE materias_detalle (
+    clave_materia int,
+    clave_departamento int,
+    numero_parciales int,
+    nivel_servicio_social int,
+    es_ingles int,
+    un_examen int
+);
 
 -- issue 6
 

@@ -72,6 +72,22 @@ INSERT INTO kardex VALUES
 INSERT INTO inscripciones VALUES (100004, 1234, 'Z99', '2026-2027', '01', 2020, '001', 2024, 6);
 
 -- issue 5
+-- Subject 1234 has 3 partials (department 10); 4321 is English with a single exam.
+INSERT INTO materias VALUES (4321, 'Ingles I', 2020, '001', 2);
+INSERT INTO materias_detalle VALUES
+    (1234, 10, 3, NULL, 0, 0),
+    (4321, 20, 2, NULL, 1, 1);
+
+-- An unpublished promedio parcial (type 9, captured in ordinary capture) of 100003.
+INSERT INTO alumnos_parciales VALUES
+    (100003, 1234, 'A01', '2026-2027', '01', 9, 9, '8', 0, 0, 0, 0, 2020, '001', 2024, '2026-12-01 00:00:00', '2026-12-02 00:00:00', 'captura', '2026-12-02 10:00:00');
+
+-- 100002 took subject 1234 before in group B01 of 2025-2026 02, weighted 40/60.
+INSERT INTO grupos VALUES (1234, 'B01', '2025-2026', '02', 5555);
+INSERT INTO inscripciones VALUES (100002, 1234, 'B01', '2025-2026', '02', 2020, '001', 2024, 1);
+INSERT INTO ponderaciones VALUES
+    ('2025-2026', '02', 'B01', 1234, 5555, 1, 40, 0, 1),
+    ('2025-2026', '02', 'B01', 1234, 5555, 2, 60, 0, 1);
 
 -- issue 6
 
