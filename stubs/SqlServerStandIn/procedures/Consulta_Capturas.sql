@@ -1,6 +1,9 @@
 -- Consulta_Capturas: everything a capture screen loads for one group (Comunes.Consulta_Capturas_BD).
 -- Parameters: @ciclo, @periodo, @grupo, @clave_materia, @captura, @ordinario (0 partial capture, 1 ordinary capture).
 -- The screens read the result sets BY POSITION; keep this order and these column names.
+-- ordinario is True for the stages 9 and 10 (captured in ordinary capture), False for the others.
+-- Boolean columns (ordinario, pagos_*, prorroga_pago) arrive as the text True/False, which VB
+-- compares with True and reads with CBool as it would a bit column.
 --  0 participants (one row per enrolled student, by alumno):
 --      clave_unica (column 0), alumno, cve_carrera, cve_plan_estudios, generacion, clave_materia, id_tipo_modalidad
 --  1 published partial-stage grades of the group (alumnos_parciales, publicada = 1; both modes):
@@ -9,8 +12,6 @@
 --      (numero_parcial is the stage: 1..6 for type 8, 9/10/11 for those types)
 --  2 captured but unpublished stages of this capture kind (ordinario = @ordinario), one row each:
 --      numero_parcial, ordinario
---      (ordinario is True for the stages 9 and 10, captured in ordinary capture; Boolean columns arrive
---      as the text True/False, which VB compares with True and CBool reads)
 --  3 kardex rows of the group's students in this cycle for the subject or their enrolment's subject:
 --      clave_unica, clave_materia, clave_tipo_examen (1 ord, 2 extra, 3 titulo), calificacion, estado_materia,
 --      numero_acta, fecha_acta, fecha_aplicacion_examen, fecha_entrega_calificaciones, mes,
