@@ -434,8 +434,9 @@ Partial Public Class FCapturaCalificaciones
     End Sub
 
     Private Sub dtp_fecha_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dtp_fecha_aplicacion.ValueChanged, dtp_fecha_entrega.ValueChanged, dtp_fecha_aplicacion.MouseCaptureChanged, dtp_fecha_entrega.MouseCaptureChanged
-        If iniciar_validacion = True AndAlso dgv_datos.Rows.Count > 0 Then
-            b_guardar.Enabled = CType(sender, DateTimePicker).Checked
+        ' A checked date is a change that can be saved.
+        If iniciar_validacion = True AndAlso CType(sender, DateTimePicker).Checked Then
+            b_guardar.Enabled = True
         End If
     End Sub
 

@@ -1,7 +1,7 @@
 -- Saves one student's captured grade. @ordinario 0: the unpublished partial grade (type 8) of
 -- partial @no_parcial, with its absences, replaces any earlier one. @ordinario 1: the ordinary
 -- grade (kardex type 1) replaces any earlier one, passed from 6 up. An empty @calif only removes.
--- Answers 1.
+-- A published partial grade is final and stays. Answers 1.
 
 DELETE FROM alumnos_parciales
 WHERE @ordinario = 0 AND clave_unica = @clave_unica AND clave_materia = @clave_materia
@@ -16,7 +16,11 @@ INSERT INTO alumnos_parciales (clave_unica, clave_materia, clave_grupo, clave_ci
 SELECT @clave_unica, @clave_materia, @clave_grupo, @ciclo, @periodo,
        @no_parcial, 8, @calif, @faltas, 0, 0, 0, @plan, @carrera, @generacion,
        @fecha_aplicacion_examen, @fecha_entrega_calificaciones, @modifico, @fecha_modificacion
-WHERE @ordinario = 0 AND trim(@calif) <> '';
+WHERE @ordinario = 0 AND trim(@calif) <> ''
+  AND NOT EXISTS (SELECT 1 FROM alumnos_parciales
+                  WHERE clave_unica = @clave_unica AND clave_materia = @clave_materia
+                    AND clave_grupo = @clave_grupo AND clave_ciclo_escolar = @ciclo AND periodo = @periodo
+                    AND numero_parcial = @no_parcial AND clave_tipo_examen = 8 AND publicada = 1);
 
 DELETE FROM kardex
 WHERE @ordinario = 1 AND clave_unica = @clave_unica AND clave_materia = @clave_materia

@@ -1,0 +1,130 @@
+Imports System.Data.SqlClient
+
+''' <summary>The capture screen's jobs on group C67 of subject 1234 (2 partials), as the grades system opens it.</summary>
+Module FCapturaCalificacionesTests
+
+    ''' <summary>Opens the screen for partial n (0 = ordinary capture) and shows it.</summary>
+    Private Function Abrir(ByVal parcial As Short, Optional ByVal facultad As String = "015") As FCapturaCalificaciones
+        Dim f As New FCapturaCalificaciones(Cadena, "2026-2027", "01", "1234", "C67", "5555", "captura", CType(IIf(parcial = 0, 1, parcial), Comunes.TIPOSEXAMEN_MEDICINA), _
+                                            "Materia de Ejemplo", "Profesor de Ejemplo", "7-8", 1, 2, parcial = 0, "001", 2020, facultad, "1"c, New ArrayList, "Profesores")
+        f.Show()
+        Application.DoEvents()
+        Return f
+    End Function
+
+    Private Function Consulta(ByVal sql As String) As DataTable
+        Dim DT As New DataTable
+        Using Ad As New SqlDataAdapter(sql, Cadena)
+            Ad.Fill(DT)
+        End Using
+        Return DT
+    End Function
+
+    Private Sub Capturar(ByVal dgv As DataGridView, ByVal ren As Integer, ByVal columna As String, ByVal valor As String)
+        dgv.CurrentCell = dgv.Rows(ren).Cells(columna)
+        dgv.BeginEdit(True)
+        dgv.EditingControl.Text = valor
+        dgv.EndEdit()
+    End Sub
+
+    Public Sub Abre_el_grupo_en_el_parcial_pedido()
+        Dim f As FCapturaCalificaciones = Abrir(2)
+        Igual(5, f.dgv_datos.Rows.Count, "alumnos")
+        Igual("parcial2", f.dgv_datos.CurrentCell.OwningColumn.Name, "se captura el parcial 2")
+        Igual("8", CStr(f.dgv_datos.Rows(0).Cells("parcial1").Value).Trim, "parcial 1 guardado")
+        Cierto(f.dgv_datos.Columns("parcial1").ReadOnly AndAlso Not f.dgv_datos.Columns("parcial2").ReadOnly, "solo el parcial 2 se edita")
+        Cierto(Not f.dgv_datos.Columns("calificacion").Visible, "sin columna de ordinario")
+        Igual(1.0, f.Opacity, "visible")
+    End Sub
+
+    Private Sub Tecla(ByVal f As Form, ByVal tecla As Keys)
+        GetType(Form).GetMethod("ProcessCmdKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, New Object() {New Message(), tecla})
+        Application.DoEvents()
+    End Sub
+
+    ''' <summary>A click on a control that the screen keeps hidden (PerformClick needs it visible).</summary>
+    Private Sub Clic(ByVal boton As Button)
+        GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(boton, New Object() {EventArgs.Empty})
+    End Sub
+
+    Public Sub Captura_formatea_la_calificacion_o_la_borra_y_pasa_a_las_faltas()
+        Dim f As FCapturaCalificaciones = Abrir(2)
+        Capturar(f.dgv_datos, 0, "parcial2", "8.5")
+        Igual("08.5", f.dgv_datos.Rows(0).Cells("parcial2").Value, "formateada")
+        Cierto(f.b_guardar.Enabled AndAlso f.b_cancelar.Enabled, "hay cambios que guardar")
+        Capturar(f.dgv_datos, 1, "parcial2", "12")
+        Igual("", f.dgv_datos.Rows(1).Cells("parcial2").Value, "rechazada")
+        f.dgv_datos.CurrentCell = f.dgv_datos.Rows(0).Cells("parcial2")
+        For i As Integer = 1 To 4
+            Tecla(f, Keys.Down)
+        Next
+        f.dgv_datos.CurrentCell = f.dgv_datos.Rows(4).Cells("parcial2")
+        f.dgv_datos.BeginEdit(True)
+        f.dgv_datos.EditingControl.Text = "9"
+        Tecla(f, Keys.Down)
+        Igual("09.0", f.dgv_datos.Rows(4).Cells("parcial2").Value, "confirmada con la flecha")
+        Igual("faltas2", f.dgv_datos.CurrentCell.OwningColumn.Name, "tras el último alumno, las faltas")
+        f.dgv_datos.BeginEdit(True)
+        f.dgv_datos.EditingControl.Text = "x"
+        Responder(DialogResult.OK)
+        Tecla(f, Keys.Enter)
+        Cierto(Mensajes.Last.Contains("Solamente se Permiten Números"), "faltas no numéricas")
+        Igual("", f.dgv_datos.Rows(0).Cells("faltas2").Value)
+    End Sub
+
+    Public Sub Guardar_pide_las_fechas_y_escribe_el_parcial()
+        Dim f As FCapturaCalificaciones = Abrir(2)
+        Capturar(f.dgv_datos, 3, "parcial2", "7.5")
+        Responder(DialogResult.OK)
+        f.b_guardar.PerformClick()
+        Cierto(Mensajes.Last.Contains("FECHA DE APLICACIÓN"), "falta la fecha")
+        f.dtp_fecha_aplicacion.Checked = True : f.dtp_fecha_aplicacion.Value = #11/2/2026#
+        f.dtp_fecha_entrega.Checked = True : f.dtp_fecha_entrega.Value = #11/5/2026#
+        f.b_guardar.PerformClick()
+        Dim DT As DataTable = Consulta("SELECT clave_unica, calificacion, publicada FROM alumnos_parciales WHERE clave_grupo = 'C67' AND numero_parcial = 2 ORDER BY clave_unica")
+        Igual(5, DT.Rows.Count, "un renglón por alumno con calificación; lo publicado se queda")
+        Igual("07.5", CStr(DT.Select("clave_unica = 100004")(0)("calificacion")).Trim, "la capturada")
+        Igual(0, CInt(DT.Select("clave_unica = 100004")(0)("publicada")), "sin publicar")
+        Cierto(f.dgv_datos.Rows(3).Cells("parcial2").ReadOnly AndAlso Not f.b_guardar.Enabled, "lo guardado se bloquea")
+    End Sub
+
+    Public Sub Cancelar_regresa_lo_guardado()
+        Dim f As FCapturaCalificaciones = Abrir(2)
+        Capturar(f.dgv_datos, 0, "parcial2", "5")
+        Responder(DialogResult.Yes)
+        Clic(f.b_cancelar)
+        Igual("9", CStr(f.dgv_datos.Rows(0).Cells("parcial2").Value).Trim, "la calificación guardada")
+        Cierto(Not f.b_guardar.Enabled, "nada que guardar")
+    End Sub
+
+    Public Sub Salir_y_cerrar_piden_confirmacion()
+        Dim f As FCapturaCalificaciones = Abrir(2)
+        f.Close()
+        Cierto(f.Visible, "el primer cierre se cancela")
+        Responder(DialogResult.No)
+        f.Close()
+        Cierto(f.Visible AndAlso Mensajes.Last.Contains("Está seguro que desea SALIR"), "se pregunta y se queda")
+        Responder(DialogResult.Yes)
+        f.b_salir.PerformClick()
+        Cierto(f.IsDisposed OrElse Not f.Visible, "sale")
+    End Sub
+
+    Public Sub Clic_en_un_alumno_bloqueado_dice_por_que()
+        Consulta("UPDATE ciclo_escolar SET pagos_captura_parciales = 1 WHERE periodo = '01'")
+        Try
+            Dim f As FCapturaCalificaciones = Abrir(2)
+            Dim moroso As DataGridViewCell = f.dgv_datos.Rows(4).Cells("parcial2")
+            Igual(Color.OrangeRed, moroso.Style.BackColor, "100067 no ha pagado")
+            Cierto(moroso.ReadOnly, "bloqueado")
+            Igual(Color.Yellow, f.dgv_datos.Rows(3).Cells("parcial2").Style.BackColor, "100004 tiene prórroga")
+            f.dgv_datos.CurrentCell = moroso
+            Responder(DialogResult.OK)
+            GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.dgv_datos, New Object() {New DataGridViewCellEventArgs(moroso.ColumnIndex, 4)})
+            Application.DoEvents()
+            Cierto(Mensajes.Last.Contains("Artículo 14") AndAlso Mensajes.Last.Contains("El alumno 100067 Tiene Calificacion : 6"), "el reglamento y la calificación guardada")
+        Finally
+            Consulta("UPDATE ciclo_escolar SET pagos_captura_parciales = 0 WHERE periodo = '01'")
+        End Try
+    End Sub
+
+End Module
