@@ -1,0 +1,78 @@
+Imports System.Data.SqlClient
+
+''' <summary>The laboratory capture screen's jobs on group C67 of subject 1234 (2 partials).</summary>
+Module FCapturaCalificacionesLaboratorioTests
+
+    ''' <summary>Opens the screen for partial n (0 = ordinary capture) as the grades system does, and shows it.</summary>
+    Private Function Abrir(ByVal parcial As Short, Optional ByVal facultad As String = "015", Optional ByVal tipo As Short = 1, Optional ByVal caso As Short = 0) As FCapturaCalificaciones_Laboratorio
+        Dim f As New FCapturaCalificaciones_Laboratorio(Cadena, "2026-2027", "01", "1234", "C67", "5555", "captura", CType(IIf(parcial = 0, tipo, parcial), Comunes.TIPOSEXAMEN_MEDICINA), _
+                                            "Laboratorio de Ejemplo", "Profesor de Ejemplo", "7-8", 1, 2, parcial = 0, "001", 2020, facultad, "1"c, New ArrayList, "Profesores", 0, caso)
+        f.Show()
+        Application.DoEvents()
+        Return f
+    End Function
+
+    Private Function Consulta(ByVal sql As String) As DataTable
+        Dim DT As New DataTable
+        Using Ad As New SqlDataAdapter(sql, Cadena)
+            Ad.Fill(DT)
+        End Using
+        Return DT
+    End Function
+
+    Private Sub Tecla(ByVal f As Form, ByVal tecla As Keys)
+        GetType(Form).GetMethod("ProcessCmdKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, New Object() {New Message(), tecla})
+        Application.DoEvents()
+    End Sub
+
+    Private Sub Escribir(ByVal dgv As DataGridView, ByVal ren As Integer, ByVal valor As String)
+        dgv.CurrentCell = dgv.Rows(ren).Cells(3)
+        dgv.BeginEdit(True)
+        dgv.EditingControl.Text = valor
+    End Sub
+
+    Public Sub Abre_el_grupo_con_la_columna_de_captura()
+        Dim f As FCapturaCalificaciones_Laboratorio = Abrir(2)
+        Igual(5, f.dgv_datos.Rows.Count, "alumnos")
+        Igual("parcial2", f.dgv_datos.CurrentCell.OwningColumn.Name, "columna 3: el parcial 2")
+        Igual("9", CStr(f.dgv_datos.Rows(0).Cells("parcial2").Value).Trim, "parcial 2 publicado")
+        Cierto(f.pb_logotipo.BackgroundImage IsNot Nothing AndAlso f.Opacity = 1.0, "con logotipo y visible")
+    End Sub
+
+    Public Sub Captura_valida_al_confirmar_y_formatea_el_ordinario()
+        Dim f As FCapturaCalificaciones_Laboratorio = Abrir(0)
+        Escribir(f.dgv_datos, 3, "7.5")
+        Tecla(f, Keys.Enter)
+        Igual("07.5", f.dgv_datos.Rows(3).Cells("calificacion").Value, "formateada")
+        Cierto(f.b_guardar.Enabled, "hay cambios que guardar")
+        Escribir(f.dgv_datos, 3, "12")
+        Tecla(f, Keys.Enter)
+        Igual("", f.dgv_datos.Rows(3).Cells("calificacion").Value, "mayor que 10: se borra")
+    End Sub
+
+    Public Sub Calcular_y_guardar_el_promedio()
+        Dim f As FCapturaCalificaciones_Laboratorio = Abrir(0, caso:=4)
+        Responder(DialogResult.Yes)
+        Responder(DialogResult.OK)
+        f.b_calcular.PerformClick()
+        Igual("06.5", f.dgv_datos.Rows(1).Cells("calificacion").Value, "promedio de 6 y 7")
+        Cierto(Mensajes.Last.Contains("NO tienen TODOS los PARCIALES"), "avisa de 100004")
+        f.dtp_fecha_aplicacion.Checked = True : f.dtp_fecha_aplicacion.Value = #12/10/2026#
+        f.dtp_fecha_entrega.Checked = True : f.dtp_fecha_entrega.Value = #12/14/2026#
+        Cierto(f.b_guardar.Enabled, "las fechas permiten guardar")
+        f.b_guardar.PerformClick()
+        Igual("06.5", CStr(Consulta("SELECT calificacion FROM kardex WHERE clave_grupo = 'C67' AND clave_unica = 100002 AND clave_tipo_examen = 1").Rows(0)(0)).Trim, "en el kardex")
+        Cierto(f.dgv_datos.Rows(1).Cells("calificacion").ReadOnly, "lo guardado se bloquea")
+    End Sub
+
+    Public Sub Salir_pregunta_y_cierra()
+        Dim f As FCapturaCalificaciones_Laboratorio = Abrir(2)
+        Responder(DialogResult.No)
+        f.b_salir.PerformClick()
+        Cierto(f.Visible, "se queda")
+        Responder(DialogResult.Yes)
+        f.b_salir.PerformClick()
+        Cierto(f.IsDisposed OrElse Not f.Visible, "sale")
+    End Sub
+
+End Module
