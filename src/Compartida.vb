@@ -418,7 +418,7 @@ Module Compartida
 #Region "ingles_portada"
     Public Function Valida_Clave_Ingles _
                 (ByVal clave_materia As String, ByVal DT_Ingles As DataTable) As Boolean
-        If Not DT_Ingles Is Nothing AndAlso DT_Ingles.Rows.Count - 1 <> 0 Then
+        If Not DT_Ingles Is Nothing AndAlso DT_Ingles.Rows.Count > 0 Then
             For i As Short = 0 To DT_Ingles.Rows.Count - 1
                 ' Exact string comparison, so keys that differ only by spaces do not match.
                 If CStr(DT_Ingles.Rows(i).Item("clave_materia")) = clave_materia Then

@@ -74,4 +74,12 @@ Module CompartidaTests
         Cierto(Compartida.Crea_Lista_Inicial2(lista, vacia, 5, False, "015", False, False, False, 2019, "3"c) Is lista, "sin datos deja la lista")
     End Sub
 
+    Public Sub Valida_Clave_Ingles_encuentra_la_materia_aun_con_una_sola()
+        Dim dt As New DataTable
+        dt.Columns.Add("clave_materia")
+        dt.Rows.Add("4321")
+        Cierto(Compartida.Valida_Clave_Ingles("4321", dt), "una sola materia de inglés")
+        Cierto(Not Compartida.Valida_Clave_Ingles("1234", dt), "otra materia")
+    End Sub
+
 End Module
