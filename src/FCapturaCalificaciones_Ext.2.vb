@@ -293,29 +293,43 @@ Partial Public Class FCapturaCalificaciones_Ext
             Return DT_gridview
         End Function
 
-        Private Sub dgv_datos_CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs)
+        ''' <summary>
+        ''' Puts in the row the grade of this exam type that the student already has saved (table 1
+        ''' of the group) and hands it on in calificacion to the kardex search.
+        ''' </summary>
+        Private Function Busca_Faltas_Calificaciones_ParcialesxClaveUnica2(ByVal DT_Parciales As DataTable, ByVal clave_unica As String, ByVal datos_renglon As DataRow, ByVal obj_tipo_examen As TIPOSEXAMEN_MEDICINA, ByRef calificacion As Double, ByRef num_parcial As Short, ByRef matricula As Short, ByVal facultad As String, ByVal plan As Short, ByVal carrera As String) As DataRow
+            For Each parcial As DataRow In DT_Parciales.Rows
+                If CStr(parcial("clave_unica")) = CStr(clave_unica) AndAlso parcial("clave_tipo_examen") = obj_tipo_examen AndAlso parcial("calificacion") IsNot DBNull.Value Then
+                    datos_renglon("extraordinario") = CStr(parcial("calificacion")).Trim
+                    If IsNumeric(parcial("calificacion")) Then calificacion = CDbl(parcial("calificacion"))
+                End If
+            Next
+            Return datos_renglon
+        End Function
+
+        Private Sub dgv_datos_CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgv_datos.CellEndEdit
             Codigo_CellEndEdit(iniciar_validacion, sender, e, modifico, obj_tipo_examen)
         End Sub
 
 
-        Private Sub dgv_datos_CellFormatting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellFormattingEventArgs)
+        Private Sub dgv_datos_CellFormatting(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellFormattingEventArgs) Handles dgv_datos.CellFormatting
             Codigo_CellFormatting(iniciar_validacion, sender, e, obj_tipo_examen)
         End Sub
 
-        Private Sub dgv_datos_EditingControlShowing(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs)
+        Private Sub dgv_datos_EditingControlShowing(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs) Handles dgv_datos.EditingControlShowing
             Codigo_EditingControlShowing(iniciar_validacion, sender, e, obj_tipo_examen)
         End Sub
 
-        Private Sub dgv_datos_CellErrorTextChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs)
+        Private Sub dgv_datos_CellErrorTextChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgv_datos.CellErrorTextChanged
             Codigo_CellErrorTextChanged(sender, e)
         End Sub
 
 
-        Private Sub dgv_datos_CellValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs)
+        Private Sub dgv_datos_CellValidating(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellValidatingEventArgs) Handles dgv_datos.CellValidating
             Codigo_CellValidating(iniciar_validacion, salirr, invalidar, e)
         End Sub
 
-        Private Sub dgv_datos_CellMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellMouseEventArgs)
+        Private Sub dgv_datos_CellMouseDown(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellMouseEventArgs) Handles dgv_datos.CellMouseDown
             Codigo_CellMouseDown(e, ren_modificando)
         End Sub
 

@@ -5,6 +5,116 @@ Partial Public Class FCapturaCalificaciones_Ext
     Inherits System.Windows.Forms.Form
 
     'datos que recibe el formulario desde el formulario de grupos disponibles
+    Dim lclave_materia_kardex As ArrayList
+
+    Public Sub New(ByVal cadena_conexion As String, _
+                        ByVal ciclo_escolar As String, _
+                        ByVal priodo As String, _
+                        ByVal cve_materia As String, _
+                        ByVal grupo As String, _
+                        ByVal rpeprofesor As String, _
+                        ByVal nombre_captura As String, _
+                        ByVal tipo_examen_capturar As TIPOSEXAMEN_MEDICINA, _
+                        ByVal nombre_materia As String, _
+                        ByVal nombre_profesor As String, _
+                        ByVal horario As String, _
+                        ByVal nivel_materia1 As Short, _
+                        ByVal parcialesxmateria1 As Short, _
+                        ByVal carrera1 As String, _
+                        ByVal plan1 As Short, _
+                        ByVal facultad1 As String, _
+                        ByVal lclave_materia_kardex As ArrayList, _
+                        ByVal grupoUsuario As String)
+        ' Llamada necesaria para el Diseñador.
+        InitializeComponent()
+
+        clave_ciclo_escolar = ciclo_escolar
+        periodo = priodo
+        clave_materia = cve_materia
+        clave_grupo = grupo
+        rpe_profesor = rpeprofesor
+        captura_calificacion = nombre_captura
+        obj_tipo_examen = tipo_examen_capturar
+        nivel_materia = nivel_materia1
+        parcialesxmateria = parcialesxmateria1
+        carrera = carrera1
+        plan = plan1
+        facultad = facultad1
+        Me.lclave_materia_kardex = lclave_materia_kardex
+        Me.grupoUsuario = grupoUsuario.ToLower
+
+        suma_extra_medicina = 0
+        col_modificando = 0
+        ren_modificando = 0
+        modifico = False
+        iniciar_validacion = False
+        salirr = SALIDA.NO
+        obj_estado_programa = ESTADO_PROGRAMA.NORMAL
+
+        ' Kept before the connection is built from My.Settings.conexion below; keep this order.
+        My.Settings.ChangeConnectionString = cadena_conexion
+        sqlconexion = New System.Data.SqlClient.SqlConnection(My.Settings.conexion.ToString)
+
+        lab_materia.Text = nombre_materia
+        lab_profesor.Text = nombre_profesor
+        lab_horario.Text = horario
+    End Sub
+
+    ''' <summary>
+    ''' Loads the group and fills the grid with the students who may sit the exam; the
+    ''' extraordinario column (3) is the one captured.
+    ''' </summary>
+    Private Sub FCapturaCalificaciones_Ext_Load(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Load
+        Dim msg As String = ""
+        Dim existen_calificaciones_extra As Boolean = False
+        Dim existen_calificaciones_parcial_extra As Boolean = False
+        Dim no_acta_ext As String = ""
+        Dim indice_extra As Short = 0
+
+        OBJ_COMUNES_CALIF = New Comunes
+        ds_datos = OBJ_COMUNES_CALIF.Consulta_Capturas_BD(clave_ciclo_escolar, periodo, clave_grupo, clave_materia, "", 1, My.Settings.conexion)
+        If ds_datos Is Nothing OrElse ds_datos.Tables.Count = 0 Then
+            MessageBox.Show("NO fué posible mostrar las Calificaciones", "AVISO", MessageBoxButtons.OK, MessageBoxIcon.Warning)
+            salirr = SALIDA.ERROR
+            Me.Close()
+            Return
+        End If
+        DT_Inscripciones = ds_datos.Tables(0)
+        DT_Ingles = OBJ_COMUNES_CALIF.Regresa_Claves_Ingles_TE(My.Settings.conexion)
+        Compartida.Regresa_Area(ds_datos.Tables(4), area_materia)
+        OBJ_COMUNES_CALIF.Regresa_NivelServicioSocial(ds_datos.Tables(8), nivel_servicio_social)
+        DT_fechas_ciclo_escolar = OBJ_COMUNES_CALIF.Regresa_CiclosEscolares_BD(msg, My.Settings.conexion)
+
+        Dim DT_gridview As DataTable = Crea_Columnas_DataTablexCodigo()
+        dgv_datos.DataSource = DT_gridview
+        dgv_datos = Prepara_Columnas_DataGridView(dgv_datos)
+        For i As Short = 0 To ds_datos.Tables(0).Rows.Count - 1
+            DT_gridview = Inserta_Renglones_DataTablexCodigo2(ds_datos.Tables(0).Rows(i), DT_gridview, i, ds_datos, obj_tipo_examen, existen_calificaciones_extra, no_acta_ext, indice_extra, existen_calificaciones_parcial_extra, lclave_materia_kardex, OBJ_COMUNES_CALIF, plan, carrera, facultad)
+        Next
+
+        col_modificando = DT_gridview.Columns("extraordinario").Ordinal
+        columna_activa_habilitada = col_modificando
+        dgv_datos.Columns(col_modificando).ReadOnly = False
+        iniciar_validacion = True
+    End Sub
+
+    ''' <summary>
+    ''' Enter, Tab and the arrows validate the grade being captured before the grid moves on; a
+    ''' grade that ValidarDatos refuses is cleared and the cell keeps the focus.
+    ''' </summary>
+    Protected Overrides Function ProcessCmdKey(ByRef msg As System.Windows.Forms.Message, ByVal keyData As System.Windows.Forms.Keys) As Boolean
+        If iniciar_validacion AndAlso dgv_datos.RowCount > 0 AndAlso dgv_datos.CurrentCell IsNot Nothing AndAlso (dgv_datos.Focused OrElse dgv_datos.IsCurrentCellInEditMode) Then
+            Select Case keyData
+                Case Keys.Enter, Keys.Tab, Keys.Up, Keys.Down
+                    ren_modificando = dgv_datos.CurrentCell.RowIndex
+                    If ValidarDatos(iniciar_validacion, dgv_datos, obj_areas, area_materia, col_modificando, ren_modificando, obj_tipo_validacion, obj_tipo_examen, departamento, nivel_servicio_social, nivel_materia, clave_materia, DT_Ingles) = RET_VAL.INCORRECTO Then
+                        Limpiar_Celda_ValorErroneo(dgv_datos, col_modificando, ren_modificando)
+                        Return True
+                    End If
+            End Select
+        End If
+        Return MyBase.ProcessCmdKey(msg, keyData)
+    End Function
 
     'Variable global de configuracion de ponderaciones 
 
@@ -134,7 +244,7 @@ Partial Public Class FCapturaCalificaciones_Ext
         dgv_datos.CurrentCell = dgv_datos.Rows(ren_modificando).Cells(col_modificando)
     End Sub
 
-    Private Sub b_guardar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub b_guardar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles b_guardar.Click
 
         'A partir de PERIODO 20113 plan 98 y subsecuentes
         'esta pantalla se usara para Extraordinario,Título, Suficiencia [Servicio Social], o todos los exámen correspondientes a SEGUNDA OPORTUNIDAD + FECHA ENTREGA DE CALIFICACIONES
@@ -230,11 +340,49 @@ Partial Public Class FCapturaCalificaciones_Ext
         End If
     End Sub
 
-    Private Sub b_cancelar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    ''' <summary>
+    ''' After the teacher confirms, writes each grade of the extraordinario column through
+    ''' Inserta_Parciales_BD with the row's career, plan and generation; the students whose grade
+    ''' could not be written are listed in tb_errores. True when every grade was written.
+    ''' </summary>
+    Private Function Codigo_b_guardar(ByRef dgv_datos As DataGridView, ByVal obj_tipo_examen As Short, ByVal clave_ciclo_escolar As String, ByVal periodo As String, ByVal clave_materia As String, ByVal clave_grupo As String, ByVal rpe_profesor As String, ByVal captura_calificacion As String, ByRef lab_guardando As Label, ByRef modifico As Boolean, ByVal DT_Inscripciones As DataTable, ByVal fecha_entrega As Date, ByVal chb_no_acta As CheckBox, ByVal tb_no_acta As TextBox, ByVal fecha_aplicacion As Date, ByRef existen_datos As Boolean, ByRef error_sistema As Boolean, ByVal plan As Short, ByVal carrera As String) As Boolean
+        If MessageBox.Show("¿ Está seguro(a) que desea guardar ? ", "AVISO", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) <> Windows.Forms.DialogResult.Yes Then
+            Return False
+        End If
+        dgv_datos.EndEdit()
+        dgv_datos.Columns(col_modificando).ReadOnly = True
+        lab_guardando.Visible = True
+        lab_guardando.Refresh()
+        For Each renglon As DataGridViewRow In dgv_datos.Rows
+            Dim calificacion As Object = renglon.Cells("extraordinario").Value
+            If calificacion IsNot Nothing AndAlso calificacion IsNot DBNull.Value AndAlso CStr(calificacion) <> "" Then
+                existen_datos = True
+                Dim errorr As String = ""
+                Select Case Inserta_Parciales_BD(clave_ciclo_escolar, periodo, clave_materia, clave_grupo, obj_tipo_examen, captura_calificacion, errorr, CStr(renglon.Cells("clave_unica").Value), CStr(renglon.Cells("cve_carrera").Value), CStr(renglon.Cells("cve_plan_estudios").Value), CShort(renglon.Cells("generacion").Value), CStr(calificacion), fecha_aplicacion.ToShortDateString, fecha_entrega.ToShortDateString)
+                    Case INSERCION.DAT_DUPLICADOS
+                        Compartida.Insertar_Tb_Error(tb_errores, renglon, " La calificación ya estaba guardada.")
+                    Case INSERCION.FALLO
+                        error_sistema = True
+                        Compartida.Insertar_Tb_Error(tb_errores, renglon, " NO se guardó la calificación. " & errorr)
+                End Select
+            End If
+        Next
+        lab_guardando.Visible = False
+        lab_guardando.Refresh()
+        modifico = error_sistema
+        If error_sistema Then
+            MessageBox.Show("NO se guardaron todas las calificaciones", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
+        Else
+            MessageBox.Show("Se guardaron las calificaciones", "AVISO", MessageBoxButtons.OK, MessageBoxIcon.Information)
+        End If
+        Return Not error_sistema
+    End Function
+
+    Private Sub b_cancelar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles b_cancelar.Click
 
     End Sub
 
-    Private Sub b_salir_Click(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub b_salir_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles b_salir.Click
 
         ' Outside NORMAL state, leaving mid-correction must be confirmed. Answering Yes writes a
         ' log row before exiting.
@@ -259,7 +407,7 @@ Partial Public Class FCapturaCalificaciones_Ext
 
     End Sub
 
-    Private Sub FCapturaCalificaciones_Shown(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub FCapturaCalificaciones_Shown(ByVal sender As Object, ByVal e As System.EventArgs) Handles Me.Shown
 
         'validar si puede modificar calificaciones o no
         If facultad = "009" Then
@@ -272,7 +420,7 @@ Partial Public Class FCapturaCalificaciones_Ext
         End If
 
 
-        Me.MuestraMorosos(dgv_datos, columna_activa_habilitada, ds_datos) 'muestra los morosos, maestros jubilados o licencia
+        MuestraMorosos(dgv_datos, columna_activa_habilitada, ds_datos) 'muestra los morosos, maestros jubilados o licencia
 
 
         If dgv_datos.Rows.Count > 0 Then
@@ -314,7 +462,7 @@ Partial Public Class FCapturaCalificaciones_Ext
 
     End Sub
 
-    Private Sub dgv_datos_CellValueChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs)
+    Private Sub dgv_datos_CellValueChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgv_datos.CellValueChanged
         ' Changes made before iniciar_validacion is set do not enable the buttons or mark
         ' modifico.
         If iniciar_validacion Then
@@ -382,7 +530,7 @@ Partial Public Class FCapturaCalificaciones_Ext
         If row.Item("fecha_acta") IsNot Nothing AndAlso row.Item("fecha_acta") IsNot DBNull.Value Then fecha_acta = row.Item("fecha_acta")
     End Sub
 
-    Private Sub tb_no_acta_regular_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub tb_no_acta_regular_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles tb_no_acta.TextChanged
         If iniciar_validacion Then
             ' At least four characters are needed to enable saving. Any shorter text disables the
             ' button again.
@@ -396,7 +544,7 @@ Partial Public Class FCapturaCalificaciones_Ext
         End If
     End Sub
 
-    Private Sub dtp_fecha_aplicacion_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs)
+    Private Sub dtp_fecha_aplicacion_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dtp_fecha_aplicacion.ValueChanged
         If iniciar_validacion Then
             'verficar qe este selecconado el check
             If CType(sender, DateTimePicker).Checked Then
@@ -418,7 +566,7 @@ Partial Public Class FCapturaCalificaciones_Ext
         End If
     End Sub
 
-    Private Sub b_calcular_Click(ByVal sender As Object, ByVal e As System.EventArgs)
+    Private Sub b_calcular_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles b_calcular.Click
         If iniciar_validacion Then
             Dim resultado As String = ""
             If ds_datos IsNot Nothing AndAlso ds_datos.Tables.Count > 0 Then
