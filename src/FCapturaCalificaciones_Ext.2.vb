@@ -307,6 +307,20 @@ Partial Public Class FCapturaCalificaciones_Ext
             Return datos_renglon
         End Function
 
+        ''' <summary>
+        ''' Faculty 009: a student with a parcial-extraordinario grade (type 11 in table 1 of the
+        ''' group) sits the extraordinary as well (datos_ext_ord); the row is returned as it came.
+        ''' </summary>
+        Private Function Busca_Calificaciones_ParcialExtraOrdinarioxClaveUnica(ByVal DT_Parciales As DataTable, ByVal clave_unica As String, ByVal datos_renglon As DataRow, ByVal obj_tipo_examen As TIPOSEXAMEN_MEDICINA, ByRef existen_calificaciones_parcial_extra As Boolean, ByVal DT_Inscripciones As DataTable, ByVal calificacion As Double, ByVal facultad As String, ByRef datos_ext_ord As Boolean) As DataRow
+            For Each parcial As DataRow In DT_Parciales.Rows
+                If CStr(parcial("clave_unica")) = CStr(clave_unica) AndAlso parcial("clave_tipo_examen") = TIPOSEXAMEN_MEDICINA.MEDICINA_EXTRAORDINARIO_PARCIAL_ALUMNO Then
+                    existen_calificaciones_parcial_extra = True
+                    datos_ext_ord = True
+                End If
+            Next
+            Return datos_renglon
+        End Function
+
         Private Sub dgv_datos_CellEndEdit(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles dgv_datos.CellEndEdit
             Codigo_CellEndEdit(iniciar_validacion, sender, e, modifico, obj_tipo_examen)
         End Sub

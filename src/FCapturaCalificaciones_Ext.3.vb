@@ -658,4 +658,69 @@ Partial Public Class FCapturaCalificaciones_Ext
         Return parametros_out
     End Function
 
+    ''' <summary>
+    ''' For each student enrolled in the subject (table 6 of the group), the grade he brings from
+    ''' his previous group of the subject, weighted with that group's weighting of each partial.
+    ''' The grades go to DS_CalificacionesAlumnos.Tables(0) (clave_unica, clave_materia,
+    ''' calificacion) and their rows are returned; students with no previous group are named in
+    ''' msg_error_bloquear, and a database failure comes back in msg_error_ponderacion.
+    ''' </summary>
+    Private Function Crea_lPonderacion_ExtraOrdinario(ByVal DT_Inscripciones As DataTable, ByVal clave_materia As String, ByVal clave_ciclo_escolar As String, ByVal periodo As String, ByVal lponderacion As ArrayList, ByRef DS_CalificacionesAlumnos As DataSet, ByRef msg_error As String, ByRef msg_error_bloquear As String, ByRef msg_error_ponderacion As String) As ArrayList
+        Dim adap As New SqlClient.SqlDataAdapter("Consulta_Calificaciones_Grupo_Anterior", sqlconexion)
+        lponderacion = New ArrayList
+        DS_CalificacionesAlumnos = New DataSet
+        Dim DT_Calificaciones As DataTable = DS_CalificacionesAlumnos.Tables.Add("calificaciones")
+        DT_Calificaciones.Columns.Add("clave_unica")
+        DT_Calificaciones.Columns.Add("clave_materia")
+        DT_Calificaciones.Columns.Add("calificacion")
+        Try
+            adap.SelectCommand.CommandType = CommandType.StoredProcedure
+            adap.SelectCommand.Parameters.Add("@clave_unica", SqlDbType.Int, 7)
+            adap.SelectCommand.Parameters.Add("@clave_materia", SqlDbType.Int, 5).Value = clave_materia
+            adap.SelectCommand.Parameters.Add("@ciclo", SqlDbType.Char, 9).Value = clave_ciclo_escolar
+            adap.SelectCommand.Parameters.Add("@periodo", SqlDbType.Char, 2).Value = periodo
+            For Each inscripcion As DataRow In DT_Inscripciones.Rows
+                Dim DTP As New DataTable
+                Dim suma As Double = 0
+                Dim pesos As Double = 0
+                adap.SelectCommand.Parameters("@clave_unica").Value = inscripcion("clave_unica")
+                adap.Fill(DTP)
+                For Each parcial As DataRow In DTP.Rows
+                    If IsNumeric(parcial("calificacion")) Then
+                        ' A fraction weight n stands for 1 / n.
+                        Dim peso As Double = IIf(parcial("es_fraccion") = 1, 1 / parcial("ponderacion"), parcial("ponderacion"))
+                        suma += CDbl(parcial("calificacion")) * peso
+                        pesos += peso
+                    End If
+                Next
+                If pesos > 0 Then
+                    lponderacion.Add(DT_Calificaciones.Rows.Add(inscripcion("clave_unica"), clave_materia, Format(suma / pesos, "0.0")))
+                Else
+                    msg_error_bloquear &= IIf(msg_error_bloquear = "", "", ", ") & CStr(inscripcion("clave_unica"))
+                End If
+            Next
+        Catch ex As Exception
+            msg_error_ponderacion = ex.Message
+        End Try
+        adap.Dispose()
+        Return lponderacion
+    End Function
+
+    ''' <summary>
+    ''' Writes each weighted grade of lponderacion (rows with clave_unica and calificacion) into the
+    ''' student's cell of column col_modificando; resultado is SI_INSERTO when one was written.
+    ''' </summary>
+    Private Function Inserta_lPonderacion_DataGrid(ByVal lponderacion As ArrayList, ByVal dgv_datos As DataGridView, ByRef resultado As INSERTO_PONDERACION, ByVal col_modificando As Int16) As DataGridView
+        resultado = INSERTO_PONDERACION.NO_INSERTO
+        For Each ponderacion As DataRow In lponderacion
+            For Each renglon As DataGridViewRow In dgv_datos.Rows
+                If CStr(renglon.Cells("clave_unica").Value) = CStr(ponderacion("clave_unica")) Then
+                    renglon.Cells(col_modificando).Value = ponderacion("calificacion")
+                    resultado = INSERTO_PONDERACION.SI_INSERTO
+                End If
+            Next
+        Next
+        Return dgv_datos
+    End Function
+
 End Class
