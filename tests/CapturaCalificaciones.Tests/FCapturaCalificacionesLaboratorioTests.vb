@@ -1,12 +1,12 @@
 Imports System.Data.SqlClient
 
-''' <summary>The laboratory capture screen's jobs on group C67 of subject 1234 (2 partials).</summary>
+''' <summary>The laboratory capture screen's jobs on group C67 of subject 1234 (3 partials).</summary>
 Module FCapturaCalificacionesLaboratorioTests
 
     ''' <summary>Opens the screen for partial n (0 = ordinary capture) as the grades system does, and shows it.</summary>
     Private Function Abrir(ByVal parcial As Short, Optional ByVal facultad As String = "015", Optional ByVal tipo As Short = 1, Optional ByVal caso As Short = 0) As FCapturaCalificaciones_Laboratorio
         Dim f As New FCapturaCalificaciones_Laboratorio(Cadena, "2026-2027", "01", "1234", "C67", "5555", "captura", CType(IIf(parcial = 0, tipo, parcial), Comunes.TIPOSEXAMEN_MEDICINA), _
-                                            "Laboratorio de Ejemplo", "Profesor de Ejemplo", "7-8", 1, 2, parcial = 0, "001", 2020, facultad, "1"c, New ArrayList, "Profesores", 0, caso)
+                                            "Laboratorio de Ejemplo", "Profesor de Ejemplo", "7-8", 1, 3, parcial = 0, "001", 2020, facultad, "1"c, New ArrayList, "Profesores", 0, caso)
         f.Show()
         Application.DoEvents()
         Return f
@@ -55,13 +55,13 @@ Module FCapturaCalificacionesLaboratorioTests
         Responder(DialogResult.Yes)
         Responder(DialogResult.OK)
         f.b_calcular.PerformClick()
-        Igual("06.5", f.dgv_datos.Rows(1).Cells("calificacion").Value, "promedio de 6 y 7")
+        Igual("06.0", f.dgv_datos.Rows(1).Cells("calificacion").Value, "promedio de 6, 7 y 5")
         Cierto(Mensajes.Last.Contains("NO tienen TODOS los PARCIALES"), "avisa de 100004")
         f.dtp_fecha_aplicacion.Checked = True : f.dtp_fecha_aplicacion.Value = #12/10/2026#
         f.dtp_fecha_entrega.Checked = True : f.dtp_fecha_entrega.Value = #12/14/2026#
         Cierto(f.b_guardar.Enabled, "las fechas permiten guardar")
         f.b_guardar.PerformClick()
-        Igual("06.5", CStr(Consulta("SELECT calificacion FROM kardex WHERE clave_grupo = 'C67' AND clave_unica = 100002 AND clave_tipo_examen = 1").Rows(0)(0)).Trim, "en el kardex")
+        Igual("06.0", CStr(Consulta("SELECT calificacion FROM kardex WHERE clave_grupo = 'C67' AND clave_unica = 100002 AND clave_tipo_examen = 1").Rows(0)(0)).Trim, "en el kardex")
         Cierto(f.dgv_datos.Rows(1).Cells("calificacion").ReadOnly, "lo guardado se bloquea")
     End Sub
 

@@ -1,12 +1,12 @@
 Imports System.Data.SqlClient
 
-''' <summary>The capture screen's jobs on group C67 of subject 1234 (2 partials), as the grades system opens it.</summary>
+''' <summary>The capture screen's jobs on group C67 of subject 1234 (3 partials), as the grades system opens it.</summary>
 Module FCapturaCalificacionesTests
 
     ''' <summary>Opens the screen for partial n (0 = ordinary capture) and shows it.</summary>
     Private Function Abrir(ByVal parcial As Short, Optional ByVal facultad As String = "015", Optional ByVal tipo As Short = 1, Optional ByVal caso As Short = 0) As FCapturaCalificaciones
         Dim f As New FCapturaCalificaciones(Cadena, "2026-2027", "01", "1234", "C67", "5555", "captura", CType(IIf(parcial = 0, tipo, parcial), Comunes.TIPOSEXAMEN_MEDICINA), _
-                                            "Materia de Ejemplo", "Profesor de Ejemplo", "7-8", 1, 2, parcial = 0, "001", 2020, facultad, "1"c, New ArrayList, "Profesores", caso)
+                                            "Materia de Ejemplo", "Profesor de Ejemplo", "7-8", 1, 3, parcial = 0, "001", 2020, facultad, "1"c, New ArrayList, "Profesores", caso)
         f.Show()
         Application.DoEvents()
         Return f
@@ -134,15 +134,15 @@ Module FCapturaCalificacionesTests
         Responder(DialogResult.Yes)
         Responder(DialogResult.OK)
         f.b_calcular.PerformClick()
-        Igual("08.5", f.dgv_datos.Rows(0).Cells("calificacion").Value, "promedio de 8 y 9")
-        Igual("09.5", f.dgv_datos.Rows(2).Cells("calificacion").Value, "promedio de 9 y 10")
+        Igual("09.0", f.dgv_datos.Rows(0).Cells("calificacion").Value, "promedio de 8, 9 y 10")
+        Igual("06.0", f.dgv_datos.Rows(1).Cells("calificacion").Value, "promedio de 6, 7 y 5")
         Cierto(Mensajes.Last.Contains("NO tienen TODOS los PARCIALES"), "avisa de 100004")
-        Igual("", Convert.ToString(f.dgv_datos.Rows(3).Cells("calificacion").Value).Trim, "a 100004 le falta el parcial 2")
+        Igual("", Convert.ToString(f.dgv_datos.Rows(3).Cells("calificacion").Value).Trim, "a 100004 le faltan parciales")
         f.dtp_fecha_aplicacion.Checked = True : f.dtp_fecha_aplicacion.Value = #12/10/2026#
         f.dtp_fecha_entrega.Checked = True : f.dtp_fecha_entrega.Value = #12/14/2026#
         f.b_guardar.PerformClick()
         Dim DT As DataTable = Consulta("SELECT clave_unica, calificacion, estado_materia FROM kardex WHERE clave_grupo = 'C67' AND clave_tipo_examen = 1 ORDER BY clave_unica")
-        Igual("100001 08.5 A,100002 06.5 A,100003 09.5 A,100067 05.5 R", String.Join(",", DT.Rows.Cast(Of DataRow).Select(Function(r) r(0) & " " & CStr(r(1)).Trim & " " & r(2))), "el ordinario en el kardex")
+        Igual("100001 09.0 A,100002 06.0 A,100003 09.0 A,100067 06.0 A", String.Join(",", DT.Rows.Cast(Of DataRow).Select(Function(r) r(0) & " " & CStr(r(1)).Trim & " " & r(2))), "el ordinario en el kardex")
     End Sub
 
     Public Sub Ver_parciales_los_oculta_y_los_vuelve_a_mostrar()
