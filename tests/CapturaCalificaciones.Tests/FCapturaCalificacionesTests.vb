@@ -154,4 +154,39 @@ Module FCapturaCalificacionesTests
         Cierto(f.dgv_datos.Columns("parcial2").Visible, "otra vez")
     End Sub
 
+    Public Sub Corregir_la_ponderacion_abre_el_examen_o_vuelve_a_promediar()
+        Responder(DialogResult.OK)
+        Dim f As FCapturaCalificaciones = Abrir(0, caso:=Comunes.CASOS_MEDICINA.TOMANDO_PARCIALES)
+        Cierto(Mensajes.Last.Contains("Se Termino el Proceso de Calculo"), "al abrir se promedian los parciales")
+        Igual("09.0", f.dgv_datos.Rows(0).Cells("calificacion").Value)
+        Cierto(f.dgv_datos.Columns("calificacion").ReadOnly AndAlso f.b_CambiarPonderacion.Visible AndAlso f.b_CambiarPonderacion.Enabled, "calculada; se puede corregir")
+        Hacer(Sub(d)
+                  CType(d, FCorregir).chb_examen_ordinario.CheckState = CheckState.Checked
+                  CType(d, FCorregir).b_aceptar.PerformClick()
+              End Sub)
+        f.b_CambiarPonderacion.PerformClick()
+        Cierto(Not f.dgv_datos.Columns("calificacion").ReadOnly, "se captura el examen ordinario")
+        f.dgv_datos.Rows(0).Cells("calificacion").Value = "05.0"
+        Hacer(Sub(d)
+                  CType(d, FCorregir).chb_promedio_parcial.CheckState = CheckState.Checked
+                  CType(d, FCorregir).b_aceptar.PerformClick()
+              End Sub)
+        Responder(DialogResult.OK)
+        f.b_CambiarPonderacion.PerformClick()
+        Igual("09.0", f.dgv_datos.Rows(0).Cells("calificacion").Value, "promediado otra vez")
+        Cierto(f.dgv_datos.Columns("calificacion").ReadOnly, "y bloqueado")
+    End Sub
+
+    Public Sub Recalcular_en_Derecho_promedia_a_quien_tiene_todos_los_parciales()
+        Dim f As New FCapturaCalificaciones(Cadena, "2026-2027", "01", "6767", "D67", "5555", "captura", Comunes.TIPOSEXAMEN_MEDICINA.ORDINARIO, _
+                                            "Derecho de Ejemplo", "Profesor de Ejemplo", "7-8", 1, 3, True, "001", 2018, "020", "1"c, New ArrayList, "Profesores")
+        f.Show()
+        Application.DoEvents()
+        Cierto(f.bRecalcular.Visible AndAlso f.dgv_datos.Rows(1).Cells("calificacion").ReadOnly, "Derecho anterior a 2019; 100002 sin parciales bloqueado")
+        Responder(DialogResult.OK)
+        f.bRecalcular.PerformClick()
+        Igual("08.0", f.dgv_datos.Rows(0).Cells("calificacion").Value, "promedio de 7, 8 y 9")
+        Cierto(Mensajes.Last.Contains("NO tienen TODOS los PARCIALES") AndAlso f.b_guardar.Enabled, "avisa de 100002; se puede guardar")
+    End Sub
+
 End Module
