@@ -75,4 +75,47 @@ Module FCapturaCalificacionesLaboratorioTests
         Cierto(f.IsDisposed OrElse Not f.Visible, "sale")
     End Sub
 
+    Public Sub Cancelar_regresa_lo_guardado()
+        Dim f As FCapturaCalificaciones_Laboratorio = Abrir(2)
+        Escribir(f.dgv_datos, 0, "5")
+        f.dgv_datos.EndEdit()
+        Cierto(f.b_cancelar.Enabled, "hay cambios")
+        Responder(DialogResult.Yes)
+        GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.b_cancelar, New Object() {EventArgs.Empty})
+        Igual("9", CStr(f.dgv_datos.Rows(0).Cells("parcial2").Value).Trim, "la calificación guardada")
+    End Sub
+
+    Public Sub Ver_parciales_del_alumno()
+        Dim f As FCapturaCalificaciones_Laboratorio = Abrir(0, tipo:=9)
+        Responder(DialogResult.OK)
+        f.b_ver_parciales.PerformClick()
+        Cierto(Mensajes.Last.Contains("Parcial 1: 8") AndAlso Mensajes.Last.Contains("Parcial 3: 10"), "los de 100001")
+    End Sub
+
+    Public Sub Clic_en_un_alumno_moroso_dice_por_que()
+        Consulta("UPDATE ciclo_escolar SET pagos_captura_parciales = 1 WHERE periodo = '01'")
+        Try
+            Dim f As FCapturaCalificaciones_Laboratorio = Abrir(2)
+            Igual(Color.OrangeRed, f.dgv_datos.Rows(4).Cells(3).Style.BackColor, "100067 no ha pagado")
+            f.dgv_datos.CurrentCell = f.dgv_datos.Rows(3).Cells(3)
+            Responder(DialogResult.OK)
+            GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.dgv_datos, New Object() {New DataGridViewCellEventArgs(3, 3)})
+            Application.DoEvents()
+            Cierto(Mensajes.Last.Contains("Prórroga de Pago") OrElse Mensajes.Last.Contains("Prorroga de Pago"), "100004 tiene prórroga")
+        Finally
+            Consulta("UPDATE ciclo_escolar SET pagos_captura_parciales = 0 WHERE periodo = '01'")
+        End Try
+    End Sub
+
+    Public Sub Recalcular_en_Derecho()
+        Dim f As New FCapturaCalificaciones_Laboratorio(Cadena, "2026-2027", "01", "6767", "D67", "5555", "captura", Comunes.TIPOSEXAMEN_MEDICINA.ORDINARIO, _
+                                            "Derecho de Ejemplo", "Profesor de Ejemplo", "7-8", 1, 3, True, "001", 2018, "020", "1"c, New ArrayList, "Profesores", 0)
+        f.Show()
+        Application.DoEvents()
+        Responder(DialogResult.OK)
+        f.bRecalcular.PerformClick()
+        Igual("08.0", f.dgv_datos.Rows(0).Cells("calificacion").Value, "promedio de 7, 8 y 9")
+        Cierto(f.b_guardar.Enabled, "se puede guardar")
+    End Sub
+
 End Module
