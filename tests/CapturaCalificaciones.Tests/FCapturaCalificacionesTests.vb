@@ -86,6 +86,9 @@ Module FCapturaCalificacionesTests
         Igual("07.5", CStr(DT.Select("clave_unica = 100004")(0)("calificacion")).Trim, "la capturada")
         Igual(0, CInt(DT.Select("clave_unica = 100004")(0)("publicada")), "sin publicar")
         Cierto(f.dgv_datos.Rows(3).Cells("parcial2").ReadOnly AndAlso Not f.b_guardar.Enabled, "lo guardado se bloquea")
+        f.dgv_datos.Rows(3).Cells("parcial2").Value = ""
+        f.b_guardar.PerformClick()
+        Igual(0, Consulta("SELECT 1 FROM alumnos_parciales WHERE clave_grupo = 'C67' AND numero_parcial = 2 AND clave_unica = 100004").Rows.Count, "borrada la que se vació")
     End Sub
 
     Public Sub Cancelar_regresa_lo_guardado()
@@ -187,6 +190,39 @@ Module FCapturaCalificacionesTests
         f.bRecalcular.PerformClick()
         Igual("08.0", f.dgv_datos.Rows(0).Cells("calificacion").Value, "promedio de 7, 8 y 9")
         Cierto(Mensajes.Last.Contains("NO tienen TODOS los PARCIALES") AndAlso f.b_guardar.Enabled, "avisa de 100002; se puede guardar")
+    End Sub
+
+    Public Sub Sin_parcial_o_sin_alumnos_avisa_y_cierra()
+        Responder(DialogResult.OK)
+        Dim f As FCapturaCalificaciones = Abrir(4)
+        Cierto(Mensajes.Last.Contains("Esta materia solo tiene 3 parciales") AndAlso (f.IsDisposed OrElse Not f.Visible), "no hay parcial 4")
+        Responder(DialogResult.OK)
+        f = New FCapturaCalificaciones(Cadena, "2026-2027", "01", "1234", "X00", "5555", "captura", Comunes.TIPOSEXAMEN_MEDICINA.PARCIAL_1, _
+                                       "Materia de Ejemplo", "Profesor de Ejemplo", "7-8", 1, 3, False, "001", 2020, "015", "1"c, New ArrayList, "Profesores")
+        f.Show()
+        Application.DoEvents()
+        Cierto(Mensajes.Last.Contains("No se encontraron datos") AndAlso (f.IsDisposed OrElse Not f.Visible), "grupo sin alumnos")
+    End Sub
+
+    Public Sub Columna_de_captura_cierre_y_salida_segun_el_caso()
+        Igual(6S, Regresa_ColumnaxTipoExamen(3, 2, False, False), "parcial 2: después de sus faltas")
+        Igual(9S, Regresa_ColumnaxTipoExamen(3, 1, True, False), "ordinario con 3 parciales")
+        Igual(15S, Regresa_ColumnaxTipoExamen(6, 1, True, False), "ordinario con 6 parciales")
+
+        Dim vacio As New DataGridView
+        Responder(DialogResult.Yes)
+        Igual(Comunes.SALIDA.Ciclo_Reinicio, ValidaCerrar("profesores", True, 1, vacio, False, True, Comunes.SALIDA.NO), "sin alumnos: volver a cargar")
+        Responder(DialogResult.No)
+        Igual(Comunes.SALIDA.Si, ValidaCerrar("profesores", True, 1, vacio, False, True, Comunes.SALIDA.NO), "o cerrar")
+
+        Dim forma As New Form
+        forma.Show()
+        Dim salirr As Comunes.SALIDA = Comunes.SALIDA.NO
+        Codigo_b_salir(forma, Nothing, salirr, True, Comunes.ESTADO_PROGRAMA.LEGAL)
+        Cierto(salirr = Comunes.SALIDA.NO AndAlso forma.Visible, "con cambios fuera de modificación no sale")
+        Responder(DialogResult.Yes, forma)
+        Codigo_b_salir(forma, Nothing, salirr, True, Comunes.ESTADO_PROGRAMA.FASE_MODIFICACION)
+        Cierto(salirr = Comunes.SALIDA.SALIR AndAlso Mensajes.Last.Contains("GUARDAR los cambios"), "en modificación pregunta y sale")
     End Sub
 
 End Module
