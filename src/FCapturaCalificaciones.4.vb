@@ -225,7 +225,7 @@ Partial Public Class FCapturaCalificaciones
         If OBJ_COMUNES_CALIF.Es_Faltas(col_modificando, ordinario) Then
             obj_tipo_validacion = TIPO_VALIDACION.FALTAS_NO_CLASES
             Dim faltas As Object = dgv_datos.Rows(ren_modificando).Cells(col_modificando).Value
-            If faltas IsNot DBNull.Value AndAlso faltas IsNot Nothing AndAlso CStr(faltas).Trim <> "" AndAlso Not (IsNumeric(faltas) AndAlso CStr(faltas).Trim Like "#*" AndAlso Not CStr(faltas).Contains(".")) Then
+            If faltas IsNot DBNull.Value AndAlso faltas IsNot Nothing AndAlso CStr(faltas).Trim Like "*[!0-9]*" Then
                 invalidar = True
                 MessageBox.Show("Solamente se Permiten Números", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 dgv_datos.Rows(ren_modificando).Cells(col_modificando).Value = ""
