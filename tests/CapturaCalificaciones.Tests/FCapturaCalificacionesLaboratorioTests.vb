@@ -116,6 +116,12 @@ Module FCapturaCalificacionesLaboratorioTests
         f.bRecalcular.PerformClick()
         Igual("08.0", f.dgv_datos.Rows(0).Cells("calificacion").Value, "promedio de 7, 8 y 9")
         Cierto(f.b_guardar.Enabled, "se puede guardar")
+        Responder(DialogResult.OK)
+        f = New FCapturaCalificaciones_Laboratorio(Cadena, "2026-2027", "01", "6767", "E67", "5555", "captura", Comunes.TIPOSEXAMEN_MEDICINA.ORDINARIO, _
+                                            "Derecho de Ejemplo", "Profesor de Ejemplo", "7-8", 1, 3, True, "001", 2018, "020", "1"c, New ArrayList, "Profesores", 0)
+        f.Show()
+        Application.DoEvents()
+        Cierto(Mensajes.Last.Contains("Faltan alumnos con los: 3 parciales") AndAlso f.Visible AndAlso f.dgv_datos.Columns("calificacion").ReadOnly, "nadie tiene los parciales: bloqueado")
     End Sub
 
 End Module

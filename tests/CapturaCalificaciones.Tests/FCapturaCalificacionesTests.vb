@@ -192,7 +192,7 @@ Module FCapturaCalificacionesTests
         Cierto(Mensajes.Last.Contains("NO tienen TODOS los PARCIALES") AndAlso f.b_guardar.Enabled, "avisa de 100002; se puede guardar")
     End Sub
 
-    Public Sub Sin_parcial_o_sin_alumnos_avisa_y_cierra()
+    Public Sub Sin_parcial_sin_alumnos_o_sin_parciales_avisa()
         Responder(DialogResult.OK)
         Dim f As FCapturaCalificaciones = Abrir(4)
         Cierto(Mensajes.Last.Contains("Esta materia solo tiene 3 parciales") AndAlso (f.IsDisposed OrElse Not f.Visible), "no hay parcial 4")
@@ -202,6 +202,12 @@ Module FCapturaCalificacionesTests
         f.Show()
         Application.DoEvents()
         Cierto(Mensajes.Last.Contains("No se encontraron datos") AndAlso (f.IsDisposed OrElse Not f.Visible), "grupo sin alumnos")
+        Responder(DialogResult.OK)
+        f = New FCapturaCalificaciones(Cadena, "2026-2027", "01", "6767", "E67", "5555", "captura", Comunes.TIPOSEXAMEN_MEDICINA.ORDINARIO, _
+                                       "Derecho de Ejemplo", "Profesor de Ejemplo", "7-8", 1, 3, True, "001", 2018, "020", "1"c, New ArrayList, "Profesores")
+        f.Show()
+        Application.DoEvents()
+        Cierto(Mensajes.Last.Contains("Faltan alumnos con los: 3 parciales") AndAlso f.Visible AndAlso f.dgv_datos.Columns("calificacion").ReadOnly, "Derecho sin parciales: a la vista y bloqueado")
     End Sub
 
     Public Sub Columna_de_captura_cierre_y_salida_segun_el_caso()
