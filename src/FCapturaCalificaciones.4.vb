@@ -200,7 +200,7 @@ Partial Public Class FCapturaCalificaciones
     ''' had them all.
     ''' </summary>
     Private Function Calcular_SD_Derecho_WIN(ByVal DT_Parciales As DataTable, ByVal DT_Alumnos As DataTable, ByVal parcialesxmateria As Short, ByVal DS_Ponderaciones As DataSet, ByRef base_datos_completa As Boolean, ByVal mostrar As Boolean, ByVal OBJ_COMUNES_CALIF As ComunesCalif.Comunes, ByVal materias_de_parciales_opcionales As Boolean) As String
-        Dim msg As String = Calcular_Promedio_Ordinario(DT_Parciales, DT_Alumnos, parcialesxmateria, True, "020", obj_tipo_examen, lclave_materia_kardex_ponderacion, plan, carrera)
+        Dim msg As String = Calcular_Promedio_Ordinario(DT_Parciales, DT_Alumnos, parcialesxmateria, True, facultad, obj_tipo_examen, lclave_materia_kardex_ponderacion, plan, carrera)
         base_datos_completa = (msg = "")
         Return msg
     End Function
