@@ -200,7 +200,7 @@ Partial Public Class FCapturaCalificaciones
     ''' had them all.
     ''' </summary>
     Private Function Calcular_SD_Derecho_WIN(ByVal DT_Parciales As DataTable, ByVal DT_Alumnos As DataTable, ByVal parcialesxmateria As Short, ByVal DS_Ponderaciones As DataSet, ByRef base_datos_completa As Boolean, ByVal mostrar As Boolean, ByVal OBJ_COMUNES_CALIF As ComunesCalif.Comunes, ByVal materias_de_parciales_opcionales As Boolean) As String
-        Dim msg As String = Calcular_Promedio_Ordinario(DT_Parciales, DT_Alumnos, parcialesxmateria, True, "020", obj_tipo_examen, lclave_materia_kardex_ponderacion, plan, carrera)
+        Dim msg As String = Calcular_Promedio_Ordinario(DT_Parciales, DT_Alumnos, parcialesxmateria, True, facultad, obj_tipo_examen, lclave_materia_kardex_ponderacion, plan, carrera)
         base_datos_completa = (msg = "")
         Return msg
     End Function
@@ -225,7 +225,7 @@ Partial Public Class FCapturaCalificaciones
         If OBJ_COMUNES_CALIF.Es_Faltas(col_modificando, ordinario) Then
             obj_tipo_validacion = TIPO_VALIDACION.FALTAS_NO_CLASES
             Dim faltas As Object = dgv_datos.Rows(ren_modificando).Cells(col_modificando).Value
-            If faltas IsNot DBNull.Value AndAlso faltas IsNot Nothing AndAlso CStr(faltas).Trim <> "" AndAlso Not (IsNumeric(faltas) AndAlso CStr(faltas).Trim Like "#*" AndAlso Not CStr(faltas).Contains(".")) Then
+            If faltas IsNot DBNull.Value AndAlso faltas IsNot Nothing AndAlso CStr(faltas).Trim Like "*[!0-9]*" Then
                 invalidar = True
                 MessageBox.Show("Solamente se Permiten Números", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 dgv_datos.Rows(ren_modificando).Cells(col_modificando).Value = ""
@@ -434,8 +434,9 @@ Partial Public Class FCapturaCalificaciones
     End Sub
 
     Private Sub dtp_fecha_ValueChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles dtp_fecha_aplicacion.ValueChanged, dtp_fecha_entrega.ValueChanged, dtp_fecha_aplicacion.MouseCaptureChanged, dtp_fecha_entrega.MouseCaptureChanged
-        If iniciar_validacion = True AndAlso dgv_datos.Rows.Count > 0 Then
-            b_guardar.Enabled = CType(sender, DateTimePicker).Checked
+        ' A checked date is a change that can be saved.
+        If iniciar_validacion = True AndAlso CType(sender, DateTimePicker).Checked Then
+            b_guardar.Enabled = True
         End If
     End Sub
 
