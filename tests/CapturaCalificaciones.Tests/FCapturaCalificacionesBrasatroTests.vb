@@ -1,0 +1,131 @@
+Imports System.Data.SqlClient
+Imports System.Reflection
+Imports ComunesCalif.Comunes
+
+''' <summary>
+''' FCapturaCalificaciones_Brasatro as the grades system opens it, on groups M81 (partials) and M82
+''' (ordinario by stages) of subject 1234.
+''' </summary>
+Module FCapturaCalificacionesBrasatroTests
+
+    ''' <summary>The screen for the group and exam, shown; a partial capture first asks for the classes taught.</summary>
+    Function AbrirMedicina(ByVal tipo As Type, ByVal grupo As String, ByVal examen As TIPOSEXAMEN_MEDICINA, ByVal ordinario As Boolean, Optional ByVal clases As String = "28") As Form
+        Dim f As Form = CType(Activator.CreateInstance(tipo, Cadena, "2026-2027", "01", "1234", grupo, "5555", "captura", examen, "Materia de Ejemplo", "Profesor de Ejemplo", "7-9", 1S, 3S, ordinario, "001", 2020S, "015", "A"c, 0S), Form)
+        If Not ordinario Then
+            Hacer(Sub(d)
+                      CType(d.Controls("tb_no_clases"), TextBox).Text = clases
+                      CType(d.Controls("b_aceptar"), Button).PerformClick()
+                  End Sub)
+        End If
+        f.Show()
+        Application.DoEvents()
+        Return f
+    End Function
+
+    ''' <summary>A key as the form receives it before the grid.</summary>
+    Sub Tecla(ByVal f As Form, ByVal tecla As Keys)
+        Dim msg As New Message()
+        GetType(Form).GetMethod("ProcessCmdKey", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, New Object() {msg, tecla})
+    End Sub
+
+    ''' <summary>Types a value in a cell of the capture column and presses the key.</summary>
+    Sub Capturar(ByVal f As Form, ByVal dgv As DataGridView, ByVal col As Integer, ByVal ren As Integer, ByVal valor As String, Optional ByVal clave As Keys = Keys.Enter)
+        dgv.Focus()
+        dgv.CurrentCell = dgv.Rows(ren).Cells(col)
+        dgv.BeginEdit(True)
+        If dgv.EditingControl IsNot Nothing Then dgv.EditingControl.Text = valor Else dgv.Rows(ren).Cells(col).Value = valor
+        Tecla(f, clave)
+    End Sub
+
+    Function Consulta(ByVal sql As String) As String
+        Dim DT As New DataTable
+        Using Ad As New SqlDataAdapter(sql, Cadena)
+            Ad.Fill(DT)
+        End Using
+        Return String.Join(";", DT.Rows.Cast(Of DataRow).Select(Function(r) String.Join(",", r.ItemArray.Select(Function(v) Convert.ToString(v).Trim()))))
+    End Function
+
+    Sub Ejecuta(ByVal sql As String)
+        Using cn As New SqlConnection(Cadena)
+            cn.Open()
+            Call New SqlCommand(sql, cn).ExecuteNonQuery()
+        End Using
+    End Sub
+
+    Public Sub Abrir_grupo_carga_parciales_y_pide_clases_impartidas()
+        Dim f = CType(AbrirMedicina(GetType(FCapturaCalificaciones_Brasatro), "M81", TIPOSEXAMEN_MEDICINA.P3, False), FCapturaCalificaciones_Brasatro)
+        Igual(3, f.dgv_datos.Rows.Count, "alumnos")
+        Igual("9", CStr(f.dgv_datos.Rows(0).Cells("parcial1").Value), "parcial 1 publicado")
+        Igual("28", f.tb_no_clases.Text, "clases impartidas")
+        Cierto(Not f.dgv_datos.Columns(COLUMNAS.FP3).ReadOnly AndAlso f.dgv_datos.Columns(COLUMNAS.FP2).ReadOnly, "se captura el parcial 3")
+        Cierto(f.b_parc_ordinario.Enabled AndAlso f.b_parc_ordinario.Text = "PARCIAL 3", "botón de la etapa")
+    End Sub
+
+    Public Sub Capturar_valida_formatea_y_pasa_a_faltas()
+        Dim f = CType(AbrirMedicina(GetType(FCapturaCalificaciones_Brasatro), "M81", TIPOSEXAMEN_MEDICINA.P3, False), FCapturaCalificaciones_Brasatro)
+        Dim dgv = f.dgv_datos
+        Capturar(f, dgv, COLUMNAS.FP3, 0, "8")
+        Capturar(f, dgv, COLUMNAS.FP3, 1, "12")
+        Igual("", CStr(dgv.Rows(1).Cells(COLUMNAS.FP3).Value), "calificación mayor a 10 se borra")
+        Capturar(f, dgv, COLUMNAS.FP3, 1, "sd")
+        Igual("SD", CStr(dgv.Rows(1).Cells(COLUMNAS.FP3).Value))
+        Capturar(f, dgv, COLUMNAS.FP3, 2, "7")
+        Igual("07.0", CStr(dgv.Rows(2).Cells(COLUMNAS.FP3).Value), "última fila formateada")
+        Cierto(Not dgv.Columns(COLUMNAS.P3).ReadOnly AndAlso dgv.Columns(COLUMNAS.FP3).ReadOnly, "sigue con las faltas")
+        Capturar(f, dgv, COLUMNAS.P3, 0, "x")
+        Igual("", CStr(dgv.Rows(0).Cells(COLUMNAS.P3).Value), "faltas solo números")
+    End Sub
+
+    Public Sub Guardar_parcial_escribe_calificaciones_y_faltas()
+        Dim f = CType(AbrirMedicina(GetType(FCapturaCalificaciones_Brasatro), "M81", TIPOSEXAMEN_MEDICINA.P3, False), FCapturaCalificaciones_Brasatro)
+        Dim dgv = f.dgv_datos
+        For i As Integer = 0 To 2
+            dgv.Rows(i).Cells(COLUMNAS.FP3).Value = {"08.0", "SD", "07.5"}(i)
+            dgv.Rows(i).Cells(COLUMNAS.P3).Value = CStr(i)
+        Next
+        Responder(DialogResult.Yes)
+        f.b_parc_ordinario.PerformClick()
+        Igual("100001,08.0,0,0;100002,SD,1,0;100003,07.5,2,0", Consulta("SELECT clave_unica, calificacion, faltas, publicada FROM alumnos_parciales WHERE clave_grupo = 'M81' AND numero_parcial = 3 AND clave_tipo_examen = 8 ORDER BY clave_unica"))
+        Cierto(f.dgv_datos.ReadOnly AndAlso Not f.gb_guardar.Enabled, "la captura queda cerrada")
+        Ejecuta("DELETE FROM alumnos_parciales WHERE clave_grupo = 'M81' AND numero_parcial = 3")
+    End Sub
+
+    Public Sub Guardar_ordinario_por_etapas_pondera_y_llega_al_kardex()
+        Dim f = CType(AbrirMedicina(GetType(FCapturaCalificaciones_Brasatro), "M82", TIPOSEXAMEN_MEDICINA.ORD, True), FCapturaCalificaciones_Brasatro)
+        Dim col As Integer = f.dgv_datos.Columns("parcial_ordinario").Index
+        Cierto(Not f.dgv_datos.Columns(col).ReadOnly AndAlso f.b_parc_ordinario.Enabled, "abre en el examen ordinario")
+        For i As Integer = 0 To 2
+            f.dgv_datos.Rows(i).Cells(col).Value = {"08.0", "06.0", "SD"}(i)
+        Next
+        Responder(DialogResult.Yes)
+        f.b_parc_ordinario.PerformClick()
+        Igual("100001,08.0;100002,06.0;100003,SD", Consulta("SELECT clave_unica, calificacion FROM alumnos_parciales WHERE clave_grupo = 'M82' AND clave_tipo_examen = 10 ORDER BY clave_unica"))
+        f.Dispose()
+
+        Ejecuta("UPDATE alumnos_parciales SET publicada = 1 WHERE clave_grupo = 'M82'")
+        f = CType(AbrirMedicina(GetType(FCapturaCalificaciones_Brasatro), "M82", TIPOSEXAMEN_MEDICINA.ORD, True), FCapturaCalificaciones_Brasatro)
+        Cierto(f.b_ordinario.Visible AndAlso Not f.b_ordinario.Enabled, "el ordinario espera las fechas")
+        f.dtp_fecha_aplicacion.Checked = True
+        f.dtp_fecha_entrega.Checked = True
+        f.dtp_fecha_entrega.Value = New Date(2026, 12, 15)
+        Cierto(f.b_ordinario.Enabled, "con las fechas se puede guardar")
+        Responder(DialogResult.Yes)
+        f.b_ordinario.PerformClick()
+        Igual("100001,08.5,A;100002,06.5,A;100003,SD,R", Consulta("SELECT clave_unica, calificacion, estado_materia FROM kardex WHERE clave_grupo = 'M82' AND clave_tipo_examen = 1 ORDER BY clave_unica"))
+        Ejecuta("DELETE FROM kardex WHERE clave_grupo = 'M82'; DELETE FROM alumnos_parciales WHERE clave_grupo = 'M82' AND clave_tipo_examen = 10")
+    End Sub
+
+    Public Sub Salir_pregunta_y_cerrar_sin_salir_lo_impide()
+        Dim f = CType(AbrirMedicina(GetType(FCapturaCalificaciones_Brasatro), "M81", TIPOSEXAMEN_MEDICINA.P3, False), FCapturaCalificaciones_Brasatro)
+        f.Close()
+        Cierto(f.Visible, "el primer cierre se detiene")
+        Responder(DialogResult.No)
+        f.Close()
+        Cierto(f.Visible, "No se queda")
+        f.b_cancelar.PerformClick()
+        Responder(DialogResult.Yes)
+        f.b_salir.PerformClick()
+        Cierto(Not f.Visible, "Salir cierra")
+    End Sub
+
+End Module
