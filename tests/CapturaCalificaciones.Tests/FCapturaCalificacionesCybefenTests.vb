@@ -1,0 +1,56 @@
+Imports ComunesCalif.Comunes
+
+''' <summary>FCapturaCalificaciones_Cybefen, started as its twin Brasatro is, on groups M81 and M82 of subject 1234.</summary>
+Module FCapturaCalificacionesCybefenTests
+
+    Private Function Abrir(ByVal grupo As String, ByVal examen As TIPOSEXAMEN_MEDICINA, ByVal ordinario As Boolean) As FCapturaCalificaciones_Cybefen
+        Return CType(AbrirMedicina(GetType(FCapturaCalificaciones_Cybefen), grupo, examen, ordinario, "25"), FCapturaCalificaciones_Cybefen)
+    End Function
+
+    Public Sub Abrir_grupo_arranca_como_su_gemelo()
+        Dim f = Abrir("M81", TIPOSEXAMEN_MEDICINA.PARCIAL_3, False)
+        Igual(3, f.dgv_datos.Rows.Count, "alumnos")
+        Igual("7", CStr(f.dgv_datos.Rows(1).Cells("parcial2").Value), "parcial 2 publicado")
+        Igual("25", f.tb_no_clases.Text, "clases impartidas")
+        Cierto(Not f.dgv_datos.Columns(COLUMNAS.FP3).ReadOnly, "se captura el parcial 3")
+        Cierto(Not f.b_corregir.Visible, "sin ordinario no hay corrección")
+    End Sub
+
+    Public Sub Capturar_y_guardar_parcial()
+        Dim f = Abrir("M81", TIPOSEXAMEN_MEDICINA.PARCIAL_3, False)
+        Capturar(f, f.dgv_datos, COLUMNAS.FP3, 0, "9.5")
+        Capturar(f, f.dgv_datos, COLUMNAS.FP3, 1, "abc")
+        Igual("", CStr(f.dgv_datos.Rows(1).Cells(COLUMNAS.FP3).Value), "valor inválido se borra")
+        Capturar(f, f.dgv_datos, COLUMNAS.FP3, 1, "NP")
+        Responder(DialogResult.Yes)
+        f.b_parc_ordinario.PerformClick()
+        Igual("100001,9.5;100002,NP", Consulta("SELECT clave_unica, calificacion FROM alumnos_parciales WHERE clave_grupo = 'M81' AND numero_parcial = 3 ORDER BY clave_unica"))
+        Ejecuta("DELETE FROM alumnos_parciales WHERE clave_grupo = 'M81' AND numero_parcial = 3")
+    End Sub
+
+    Public Sub Guardar_etapa_del_ordinario()
+        Dim f = Abrir("M82", TIPOSEXAMEN_MEDICINA.ORDINARIO, True)
+        Dim col As Integer = f.dgv_datos.Columns("parcial_ordinario").Index
+        f.dgv_datos.Rows(0).Cells(col).Value = "10.0"
+        Responder(DialogResult.No)
+        f.b_parc_ordinario.PerformClick()
+        Igual("", Consulta("SELECT calificacion FROM alumnos_parciales WHERE clave_grupo = 'M82' AND clave_tipo_examen = 10"), "No no guarda")
+        Responder(DialogResult.Yes)
+        f.b_parc_ordinario.PerformClick()
+        Igual("100001,10.0", Consulta("SELECT clave_unica, calificacion FROM alumnos_parciales WHERE clave_grupo = 'M82' AND clave_tipo_examen = 10"))
+        Ejecuta("DELETE FROM alumnos_parciales WHERE clave_grupo = 'M82' AND clave_tipo_examen = 10")
+    End Sub
+
+    Public Sub Salir_y_guardia_de_cierre()
+        Dim f = Abrir("M81", TIPOSEXAMEN_MEDICINA.PARCIAL_3, False)
+        f.Close()
+        Cierto(f.Visible, "el primer cierre se detiene")
+        Responder(DialogResult.No)
+        f.b_salir.PerformClick()
+        Cierto(f.Visible, "No se queda")
+        Responder(DialogResult.Yes)
+        f.b_salir.PerformClick()
+        Cierto(Not f.Visible, "Salir cierra")
+    End Sub
+
+End Module
