@@ -469,4 +469,158 @@ Module Captura_Calificaciones_MEDICINA
         End Try
     End Function
 
+    Public Function Inserta_lPonderacion_DataGridCYBEFEN(ByVal lponderacion As DataSet, ByVal dgv_datos As DataGridView, ByRef col_modificando As Int16, _
+                                                           ByVal existe_parcial_ordinario As Boolean, ByVal existe_promedio_parcial As Boolean, ByVal existe_ordinario As Boolean, _
+                    ByRef obj_inserto_ponderacion As ComunesCalif.Comunes.INSERTO_PONDERACION, ByRef regreso As Boolean, ByVal ds_datos As DataSet, ByVal clave_materia As String) As DataGridView
+
+        ' The helper is created on first use and then reused.
+        Dim OBJ_COMUNES_CALIF As ComunesCalif.Comunes = Nothing
+        If OBJ_COMUNES_CALIF Is Nothing Then
+            OBJ_COMUNES_CALIF = New ComunesCalif.Comunes
+        End If
+
+
+        'Recorrer el arreglo lponderacion y debemos sacar la clave unica | calificacion | numero parcial
+        If Not (lponderacion Is Nothing) AndAlso lponderacion.Tables.Count > 0 AndAlso lponderacion.Tables(0).Rows.Count > 0 Then
+
+            ' This groups all rows by clave_unica. A repeated partial for the same student is
+            ' added again rather than replaced.
+            Dim dicCalifPorParcial As New Dictionary(Of Int32, List(Of CalificacionParcial))
+            For Each dr As DataRow In lponderacion.Tables(0).Rows
+                Dim id = Convert.ToInt32(dr("clave_unica"))
+                Dim cal = dr("calificacion").ToString().Trim()
+                Dim noP = Convert.ToInt32(dr("numero_parcial"))
+
+                If dicCalifPorParcial.ContainsKey(id) = False Then
+                    dicCalifPorParcial.Add(id, New List(Of CalificacionParcial))
+                End If
+
+                dicCalifPorParcial(id).Add(New CalificacionParcial(cal, noP))
+            Next
+
+            For Each id As Int32 In dicCalifPorParcial.Keys
+                Dim lcp = dicCalifPorParcial(id)
+                ' Non-numeric marks such as SD or NP are left out of the average.
+                Dim lcpNum = lcp.Where(Function(x) IsNumeric(x.Calificacion)).ToList()
+
+                ' The average is taken only with exactly two numeric grades, whatever their
+                ' partial numbers. For example, 7 and 8 give 7.5. One numeric grade, or three,
+                ' goes to the mark rules below.
+                If lcpNum.Count = 2 Then
+                    Dim promedio = lcpNum.Select(Function(x) Convert.ToDouble(x.Calificacion)).Average()
+
+                    ' Only the first grid row with this clave_unica is written. If no row matches,
+                    ' nothing changes and the insert flag keeps its old value.
+                    For Each row As DataGridViewRow In dgv_datos.Rows
+                        If Convert.ToInt32(row.Cells("clave_unica").Value) = id Then
+                            row.Cells(col_modificando).Value = FormatearNumero(promedio)
+                            ' For a one-exam subject, an average below 6 gets the SD grade type,
+                            ' not the type of its own number.
+                            If verificaSiEs1ExamenMa(ds_datos.Tables(14), clave_materia) = True AndAlso promedio < 6 Then
+                                row.Cells(col_modificando + 1).Value = OBJ_COMUNES_CALIF.Regresa_TipoSDxCalificacion("SD", Nothing)
+                            Else
+                                row.Cells(col_modificando + 1).Value = OBJ_COMUNES_CALIF.Regresa_TipoSDxCalificacion(CStr(promedio), Nothing)
+                            End If
+                            obj_inserto_ponderacion = ComunesCalif.Comunes.INSERTO_PONDERACION.SE_INSERTO_PONDERACION
+                            Exit For
+                        End If
+                    Next
+
+
+                Else
+                    ' Both partials are SD, so the final grade and its type are SD.
+                    If lcp.Any(Function(x) x.Calificacion = "SD" And x.NumeroParcial = 9) AndAlso lcp.Any(Function(x) x.Calificacion = "SD" And x.NumeroParcial = 10) Then
+                        For Each row As DataGridViewRow In dgv_datos.Rows
+                            If Convert.ToInt32(row.Cells("clave_unica").Value) = id Then
+                                row.Cells(col_modificando).Value = "SD"
+                                row.Cells(col_modificando + 1).Value = OBJ_COMUNES_CALIF.Regresa_TipoSDxCalificacion("SD", Nothing)
+                                obj_inserto_ponderacion = ComunesCalif.Comunes.INSERTO_PONDERACION.SE_INSERTO_PONDERACION
+                                Exit For
+                            End If
+                        Next
+
+                    ElseIf lcp.Any(Function(x) IsNumeric(x.Calificacion) AndAlso Convert.ToDouble(x.Calificacion) < 6 And IsNumeric(x.Calificacion) AndAlso Convert.ToDouble(x.Calificacion) >= 5 And x.NumeroParcial = 9) AndAlso lcp.Any(Function(x) x.Calificacion = "SD" And x.NumeroParcial = 10) Then
+                        For Each row As DataGridViewRow In dgv_datos.Rows
+                            If Convert.ToInt32(row.Cells("clave_unica").Value) = id Then
+                                row.Cells(col_modificando).Value = "SD"
+                                If verificaSiEs1ExamenMa(ds_datos.Tables(14), clave_materia) = True Then
+                                    row.Cells(col_modificando + 1).Value = OBJ_COMUNES_CALIF.Regresa_TipoSDxCalificacion("SD", Nothing)
+                                Else
+                                    row.Cells(col_modificando + 1).Value = OBJ_COMUNES_CALIF.Regresa_TipoSDxCalificacion("05.5", Nothing)
+                                End If
+                                obj_inserto_ponderacion = ComunesCalif.Comunes.INSERTO_PONDERACION.SE_INSERTO_PONDERACION
+                                Exit For
+                            End If
+                        Next
+
+                    ElseIf lcp.Any(Function(x) IsNumeric(x.Calificacion) AndAlso Convert.ToDouble(x.Calificacion) < 5 And x.NumeroParcial = 9) AndAlso lcp.Any(Function(x) x.Calificacion = "SD" And x.NumeroParcial = 10) Then
+                        For Each row As DataGridViewRow In dgv_datos.Rows
+                            If Convert.ToInt32(row.Cells("clave_unica").Value) = id Then
+                                row.Cells(col_modificando).Value = "SD"
+                                ' An "RM" in the column to the left keeps the SD type. Otherwise
+                                ' the type of 04.5 is used.
+                                If row.Cells(col_modificando - 1).Value.trim() = "RM" Then
+                                    row.Cells(col_modificando + 1).Value = OBJ_COMUNES_CALIF.Regresa_TipoSDxCalificacion("SD", Nothing)
+                                    obj_inserto_ponderacion = ComunesCalif.Comunes.INSERTO_PONDERACION.SE_INSERTO_PONDERACION
+                                Else
+                                    row.Cells(col_modificando + 1).Value = OBJ_COMUNES_CALIF.Regresa_TipoSDxCalificacion("04.5", Nothing)
+                                    obj_inserto_ponderacion = ComunesCalif.Comunes.INSERTO_PONDERACION.SE_INSERTO_PONDERACION
+                                End If
+
+                                Exit For
+                            End If
+                        Next
+
+                    ElseIf lcp.Any(Function(x) IsNumeric(x.Calificacion) AndAlso Convert.ToDouble(x.Calificacion) >= 5 And x.NumeroParcial = 9) AndAlso lcp.Any(Function(x) x.Calificacion = "SD" And x.NumeroParcial = 10) Then
+                        For Each row As DataGridViewRow In dgv_datos.Rows
+                            If Convert.ToInt32(row.Cells("clave_unica").Value) = id Then
+                                row.Cells(col_modificando).Value = "SD"
+                                If row.Cells(col_modificando - 1).Value.trim() = "RM" Then
+                                    row.Cells(col_modificando + 1).Value = OBJ_COMUNES_CALIF.Regresa_TipoSDxCalificacion("SD", Nothing)
+                                    obj_inserto_ponderacion = ComunesCalif.Comunes.INSERTO_PONDERACION.SE_INSERTO_PONDERACION
+                                Else
+                                    row.Cells(col_modificando + 1).Value = OBJ_COMUNES_CALIF.Regresa_TipoSDxCalificacion("05.5", Nothing)
+                                    obj_inserto_ponderacion = ComunesCalif.Comunes.INSERTO_PONDERACION.SE_INSERTO_PONDERACION
+                                End If
+
+                                Exit For
+                            End If
+                        Next
+
+                    ElseIf lcp.Any(Function(x) IsNumeric(x.Calificacion) AndAlso Convert.ToDouble(x.Calificacion) <= 5 And x.NumeroParcial = 9) AndAlso lcp.Any(Function(x) x.Calificacion = "SD" And x.NumeroParcial = 10) Then
+                        For Each row As DataGridViewRow In dgv_datos.Rows
+                            If Convert.ToInt32(row.Cells("clave_unica").Value) = id Then
+                                row.Cells(col_modificando).Value = "05.0"
+                                row.Cells(col_modificando + 1).Value = OBJ_COMUNES_CALIF.Regresa_TipoSDxCalificacion("4.0", Nothing)
+                                obj_inserto_ponderacion = ComunesCalif.Comunes.INSERTO_PONDERACION.SE_INSERTO_PONDERACION
+                                Exit For
+                            End If
+                        Next
+
+                    ElseIf lcp.Any(Function(x) IsNumeric(x.Calificacion) AndAlso Convert.ToDouble(x.Calificacion) >= 6 And x.NumeroParcial = 9) AndAlso lcp.Any(Function(x) x.Calificacion = "NP" And x.NumeroParcial = 10) Then
+                        For Each row As DataGridViewRow In dgv_datos.Rows
+                            If Convert.ToInt32(row.Cells("clave_unica").Value) = id Then
+                                row.Cells(col_modificando).Value = "SD"
+                                row.Cells(col_modificando + 1).Value = OBJ_COMUNES_CALIF.Regresa_TipoSDxCalificacion("05.5", Nothing)
+                                obj_inserto_ponderacion = ComunesCalif.Comunes.INSERTO_PONDERACION.SE_INSERTO_PONDERACION
+                                Exit For
+                            End If
+                        Next
+
+                    End If
+                End If
+
+
+            Next
+
+        End If
+
+        ' This is set to True even when no row was written.
+        regreso = True
+
+        ' The same grid passed in is returned, with its cells changed in place.
+        Inserta_lPonderacion_DataGridCYBEFEN = dgv_datos
+
+    End Function
+
 End Module

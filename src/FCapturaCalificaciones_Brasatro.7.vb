@@ -25,7 +25,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
             Dim regreso As Boolean = False
             Dim mensaje As String = Calcular_Promedio_Parcial_o_Parcial_Ordinario_MEDICINA(Me.ds_datos.Tables(1), Me.ds_datos.Tables(0), Me.parcialesxmateria, Me.ordinario, Me.facultad, Me.obj_tipo_examen, False, False, True, Me.col_modificando, True, Me.lPonderaciones_Grupos_Anteriores, Me.DS_CalificacionesAlumnos)
             If mensaje <> "" Then MessageBox.Show(mensaje, "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Information)
-            Me.dgv_datos = Inserta_lPonderacion_DataGridCYBEFEN(Me.DS_CalificacionesAlumnos, Me.dgv_datos, Me.col_modificando, True, True, False, inserto, regreso)
+            Me.dgv_datos = Inserta_lPonderacion_DataGridCYBEFEN(Me.DS_CalificacionesAlumnos, Me.dgv_datos, Me.col_modificando, True, True, False, inserto, regreso, Me.ds_datos, Me.clave_materia)
         End If
         Codigo_b_guardar(Me.dgv_datos, Me.obj_tipo_examen, Me.clave_ciclo_escolar, Me.periodo, Me.clave_materia, Me.clave_grupo, Me.rpe_profesor, Me.captura_calificacion, Me.lab_guardando, Me.modifico, Me.DT_Inscripciones, Me.DT_Faltas, Me.ordinario, calificaciones_promedio_parcial, Me.dtp_fecha_entrega.Value.ToString(), Me.chb_no_acta, Me.tb_no_acta, Me.dtp_fecha_entrega.Value.ToString(), hayCalificaciones, Me.lPonderaciones_Grupos_Anteriores, Me.DS_CalificacionesAlumnos, ocurrio_error, Me.dtp_fecha_aplicacion.Value.ToString())
     End Sub

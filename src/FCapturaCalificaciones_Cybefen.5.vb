@@ -222,7 +222,7 @@ Partial Public Class FCapturaCalificaciones_Cybefen
                     End If
                 Next
 
-                dgv_datos.Rows(col_modificando).ReadOnly = False
+                dgv_datos.Columns(col_modificando).ReadOnly = False
                 dgv_datos.Focus()
             Else
                 obj_estado_programa = ESTADO_PROGRAMA.Sin_caso

@@ -360,7 +360,17 @@ Partial Public Class FCapturaCalificaciones_Cybefen
         Dim ocurrio_error As Boolean = False
         Dim hayCalificaciones As Boolean = False
         Dim calificaciones_promedio_parcial As Boolean = False
-        Codigo_b_guardar(Me.dgv_datos, Me.obj_tipo_examen, Me.clave_ciclo_escolar, Me.periodo, Me.clave_materia, Me.clave_grupo, Me.rpe_profesor, Me.captura_calificacion, Me.lab_guardando, Me.modifico, Me.DT_Inscripciones, Me.DT_Faltas, Me.ordinario, calificaciones_promedio_parcial, Me.dtp_fecha_entrega.Value.ToString(), Me.chb_no_acta, Me.tb_no_acta, Me.dtp_fecha_entrega.Value.ToString(), hayCalificaciones, Me.lPonderaciones_Grupos_Anteriores, Me.DS_CalificacionesAlumnos, ocurrio_error, Me.dtp_fecha_aplicacion.Value.ToString())
+        ' The weighted ordinario is the average of the partial average and the ordinary exam.
+        If Me.ordinario AndAlso Me.obj_tipo_examen = Comunes.TIPOSEXAMEN_MEDICINA.ORD Then
+            Dim inserto As Comunes.INSERTO_PONDERACION
+            Dim regreso As Boolean = False
+            Dim mensaje As String = Calcular_Promedio_Parcial_o_Parcial_Ordinario_MEDICINA(Me.ds_datos.Tables(1), Me.ds_datos.Tables(0), Me.parcialesxmateria, Me.ordinario, Me.facultad, Me.obj_tipo_examen, False, False, True, Me.col_modificando, True, Me.lPonderaciones_Grupos_Anteriores, Me.DS_CalificacionesAlumnos)
+            If mensaje <> "" Then MessageBox.Show(mensaje, "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Information)
+            Me.dgv_datos = Inserta_lPonderacion_DataGridCYBEFEN(Me.DS_CalificacionesAlumnos, Me.dgv_datos, Me.col_modificando, True, True, False, inserto, regreso, Me.ds_datos, Me.clave_materia)
+        End If
+        If Codigo_b_guardar(Me.dgv_datos, Me.obj_tipo_examen, Me.clave_ciclo_escolar, Me.periodo, Me.clave_materia, Me.clave_grupo, Me.rpe_profesor, Me.captura_calificacion, Me.lab_guardando, Me.modifico, Me.DT_Inscripciones, Me.DT_Faltas, Me.ordinario, calificaciones_promedio_parcial, Me.dtp_fecha_entrega.Value.ToString(), Me.chb_no_acta, Me.tb_no_acta, Me.dtp_fecha_entrega.Value.ToString(), hayCalificaciones, Me.lPonderaciones_Grupos_Anteriores, Me.DS_CalificacionesAlumnos, ocurrio_error, Me.dtp_fecha_aplicacion.Value.ToString()) AndAlso Me.obj_estado_programa = Comunes.ESTADO_PROGRAMA.Correccion_Calificaciones Then
+            Termina_Correccion()
+        End If
     End Sub
 
     Private Sub b_salir_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles b_salir.Click
@@ -369,6 +379,39 @@ Partial Public Class FCapturaCalificaciones_Cybefen
 
     Private Sub b_cancelar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles b_cancelar.Click
         Codigo_b_cancelar(Me.dgv_datos, Me.obj_tipo_examen, Me.clave_ciclo_escolar, Me.periodo, Me.clave_materia, Me.clave_grupo, Me.rpe_profesor, Me.captura_calificacion, Me.tb_no_acta.Text, Me.dtp_fecha_aplicacion.Value.ToString(), Me.col_modificando, Me.ren_modificando, Me.lab_guardando, Me.modifico, Me.no_clases_impartidas)
+    End Sub
+
+    ''' <summary>
+    ''' Ends a correction once the corrected exam is saved: the weighted ordinario is worked out
+    ''' again from the grid's partial average and ordinary exam and rewritten in the kardex; the
+    ''' extraordinario and titulo that the new grade no longer needs are deleted and reloaded.
+    ''' </summary>
+    Private Sub Termina_Correccion()
+        Dim columna_OP As Short = Me.parcialesxmateria * 2 + 7
+        Dim DT As New DataTable
+        DT.Columns.Add("clave_unica")
+        DT.Columns.Add("calificacion")
+        DT.Columns.Add("numero_parcial", GetType(Integer))
+        For Each renglon As DataGridViewRow In Me.dgv_datos.Rows
+            DT.Rows.Add(renglon.Cells("clave_unica").Value, renglon.Cells("promedio_parcial").Value, 9)
+            DT.Rows.Add(renglon.Cells("clave_unica").Value, renglon.Cells("parcial_ordinario").Value, 10)
+        Next
+        Me.DS_CalificacionesAlumnos = New DataSet
+        Me.DS_CalificacionesAlumnos.Tables.Add(DT)
+        Dim inserto As Comunes.INSERTO_PONDERACION
+        Dim regreso As Boolean = False
+        Me.dgv_datos = Inserta_lPonderacion_DataGridCYBEFEN(Me.DS_CalificacionesAlumnos, Me.dgv_datos, columna_OP, True, True, True, inserto, regreso, Me.ds_datos, Me.clave_materia)
+        Dim fecha As String = Me.dtp_fecha_entrega.Value.ToString()
+        Me.dgv_datos = EliminarCalificacionesKardex_x_Correccion(Me.dgv_datos, fecha, Me.tb_no_acta.Text, fecha, Comunes.TIPOSEXAMEN_MEDICINA.MEDICINA_ORDINARIO, Me.clave_ciclo_escolar, Me.periodo, Me.clave_grupo, Me.rpe_profesor, Me.captura_calificacion, Me.ordinario, False)
+        For Each anterior As Comunes.CORRECIONES In CType(Me.lista_correcciones(2), ArrayList)
+            For Each renglon As DataGridViewRow In Me.dgv_datos.Rows
+                If CStr(renglon.Cells("clave_unica").Value) = CStr(anterior.clave_unica) Then
+                    Verificar_Calificaciones_Extra_TituloxAlumnosyTipoExamen(anterior.clave_unica, Me.clave_ciclo_escolar, Me.periodo, Me.clave_grupo, Me.clave_materia, Me.rpe_profesor, CStr(anterior.calificacion), CStr(renglon.Cells("ordinario").Value), renglon.Cells("cve_plan_estudios").Value, renglon.Cells("cve_carrera").Value, renglon.Cells("generacion").Value, New SqlConnection(My.Settings.conexion))
+                End If
+            Next
+        Next
+        Actualiza_Calificaciones_DataGridView_ExtraTitulo(Me.clave_materia, Me.clave_grupo, Me.clave_ciclo_escolar, Me.periodo, Me.rpe_profesor, Me.dgv_datos, New SqlConnection(My.Settings.conexion))
+        Me.obj_estado_programa = Comunes.ESTADO_PROGRAMA.Sin_caso
     End Sub
 
 End Class

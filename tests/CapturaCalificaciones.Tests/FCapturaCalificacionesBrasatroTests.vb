@@ -85,7 +85,7 @@ Module FCapturaCalificacionesBrasatroTests
         Next
         Responder(DialogResult.Yes)
         f.b_parc_ordinario.PerformClick()
-        Igual("100001,08.0,0,0;100002,SD,1,0;100003,07.5,2,0", Consulta("SELECT clave_unica, calificacion, faltas, publicada FROM alumnos_parciales WHERE clave_grupo = 'M81' AND numero_parcial = 3 AND clave_tipo_examen = 8 ORDER BY clave_unica"))
+        Igual("100081,08.0,0,0;100082,SD,1,0;100083,07.5,2,0", Consulta("SELECT clave_unica, calificacion, faltas, publicada FROM alumnos_parciales WHERE clave_grupo = 'M81' AND numero_parcial = 3 AND clave_tipo_examen = 8 ORDER BY clave_unica"))
         Cierto(f.dgv_datos.ReadOnly AndAlso Not f.gb_guardar.Enabled, "la captura queda cerrada")
         Ejecuta("DELETE FROM alumnos_parciales WHERE clave_grupo = 'M81' AND numero_parcial = 3")
     End Sub
@@ -99,7 +99,7 @@ Module FCapturaCalificacionesBrasatroTests
         Next
         Responder(DialogResult.Yes)
         f.b_parc_ordinario.PerformClick()
-        Igual("100001,08.0;100002,06.0;100003,SD", Consulta("SELECT clave_unica, calificacion FROM alumnos_parciales WHERE clave_grupo = 'M82' AND clave_tipo_examen = 10 ORDER BY clave_unica"))
+        Igual("100081,08.0;100082,06.0;100083,SD", Consulta("SELECT clave_unica, calificacion FROM alumnos_parciales WHERE clave_grupo = 'M82' AND clave_tipo_examen = 10 ORDER BY clave_unica"))
         f.Dispose()
 
         Ejecuta("UPDATE alumnos_parciales SET publicada = 1 WHERE clave_grupo = 'M82'")
@@ -111,7 +111,7 @@ Module FCapturaCalificacionesBrasatroTests
         Cierto(f.b_ordinario.Enabled, "con las fechas se puede guardar")
         Responder(DialogResult.Yes)
         f.b_ordinario.PerformClick()
-        Igual("100001,08.5,A;100002,06.5,A;100003,SD,R", Consulta("SELECT clave_unica, calificacion, estado_materia FROM kardex WHERE clave_grupo = 'M82' AND clave_tipo_examen = 1 ORDER BY clave_unica"))
+        Igual("100081,08.5,A;100082,06.5,A;100083,SD,R", Consulta("SELECT clave_unica, calificacion, estado_materia FROM kardex WHERE clave_grupo = 'M82' AND clave_tipo_examen = 1 ORDER BY clave_unica"))
         Ejecuta("DELETE FROM kardex WHERE clave_grupo = 'M82'; DELETE FROM alumnos_parciales WHERE clave_grupo = 'M82' AND clave_tipo_examen = 10")
     End Sub
 

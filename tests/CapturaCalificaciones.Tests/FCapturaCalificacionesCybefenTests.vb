@@ -24,7 +24,7 @@ Module FCapturaCalificacionesCybefenTests
         Capturar(f, f.dgv_datos, COLUMNAS.FP3, 1, "NP")
         Responder(DialogResult.Yes)
         f.b_parc_ordinario.PerformClick()
-        Igual("100001,9.5;100002,NP", Consulta("SELECT clave_unica, calificacion FROM alumnos_parciales WHERE clave_grupo = 'M81' AND numero_parcial = 3 ORDER BY clave_unica"))
+        Igual("100081,9.5;100082,NP", Consulta("SELECT clave_unica, calificacion FROM alumnos_parciales WHERE clave_grupo = 'M81' AND numero_parcial = 3 ORDER BY clave_unica"))
         Ejecuta("DELETE FROM alumnos_parciales WHERE clave_grupo = 'M81' AND numero_parcial = 3")
     End Sub
 
@@ -37,7 +37,7 @@ Module FCapturaCalificacionesCybefenTests
         Igual("", Consulta("SELECT calificacion FROM alumnos_parciales WHERE clave_grupo = 'M82' AND clave_tipo_examen = 10"), "No no guarda")
         Responder(DialogResult.Yes)
         f.b_parc_ordinario.PerformClick()
-        Igual("100001,10.0", Consulta("SELECT clave_unica, calificacion FROM alumnos_parciales WHERE clave_grupo = 'M82' AND clave_tipo_examen = 10"))
+        Igual("100081,10.0", Consulta("SELECT clave_unica, calificacion FROM alumnos_parciales WHERE clave_grupo = 'M82' AND clave_tipo_examen = 10"))
         Ejecuta("DELETE FROM alumnos_parciales WHERE clave_grupo = 'M82' AND clave_tipo_examen = 10")
     End Sub
 
@@ -51,6 +51,27 @@ Module FCapturaCalificacionesCybefenTests
         Responder(DialogResult.Yes)
         f.b_salir.PerformClick()
         Cierto(Not f.Visible, "Salir cierra")
+    End Sub
+
+    Public Sub Corregir_examen_ordinario_repondera_el_kardex_y_borra_el_extraordinario()
+        Dim f = Abrir("M92", TIPOSEXAMEN_MEDICINA.ORDINARIO, True)
+        Cierto(f.b_corregir.Visible, "con ordinario se puede corregir")
+        Hacer(Sub(d)
+                  Dim dlg = CType(d, FCorregir)
+                  dlg.chb_examen_ordinario.CheckState = CheckState.Checked
+                  dlg.b_aceptar.PerformClick()
+              End Sub)
+        f.b_corregir.PerformClick()
+        Dim col As Integer = f.dgv_datos.Columns("parcial_ordinario").Index
+        Cierto(Not f.b_corregir.Visible AndAlso Not f.dgv_datos.Rows(1).Cells(col).ReadOnly, "reabre el examen ordinario")
+        Igual("", CStr(f.dgv_datos.Rows(1).Cells("ordinario").Value), "el ordinario se vacía")
+        f.dgv_datos.Rows(1).Cells(col).Value = "08.0"
+        Responder(DialogResult.Yes)
+        f.b_parc_ordinario.PerformClick()
+        Igual("100081,09.0;100082,07.0;100083,07.5", Consulta("SELECT clave_unica, calificacion FROM kardex WHERE clave_grupo = 'M92' AND clave_tipo_examen = 1 ORDER BY clave_unica"), "ordinario ponderado")
+        Igual("", Consulta("SELECT calificacion FROM kardex WHERE clave_grupo = 'M92' AND clave_tipo_examen = 2"), "ya no necesita extraordinario")
+        Igual("", CStr(f.dgv_datos.Rows(1).Cells("extraordinario").Value), "la columna se recarga")
+        Igual("08.0", Consulta("SELECT calificacion FROM alumnos_parciales WHERE clave_grupo = 'M92' AND clave_tipo_examen = 10 AND clave_unica = 100082"))
     End Sub
 
 End Module
