@@ -128,4 +128,62 @@ Module FCapturaCalificacionesBrasatroTests
         Cierto(Not f.Visible, "Salir cierra")
     End Sub
 
+    Public Sub Ponderacion_del_ordinario_promedia_dos_y_resuelve_SD_NP()
+        ' Per student: partial average (9), ordinary exam (10), the column left of the grade; expected grade and type.
+        Dim casos As String(,) = {{"07.0", "08.0", "", "07.5", "EO"}, {"SD", "SD", "", "SD", "RM"}, {"05.5", "SD", "", "SD", "EE"},
+                                  {"04.0", "SD", "RM", "SD", "RM"}, {"04.0", "SD", "EO", "SD", "ET"}, {"07.0", "NP", "", "SD", "EE"}, {"05.0", "06.0", "", "05.5", "EE"}}
+        Dim dgv As New DataGridView()
+        For Each nombre In {"clave_unica", "anterior", "calificacion", "reg_adm"}
+            dgv.Columns.Add(nombre, nombre)
+        Next
+        Dim DT As New DataTable
+        DT.Columns.Add("clave_unica")
+        DT.Columns.Add("calificacion")
+        DT.Columns.Add("numero_parcial", GetType(Integer))
+        For i As Integer = 0 To casos.GetLength(0) - 1
+            dgv.Rows.Add(i + 1, casos(i, 2), "", "")
+            DT.Rows.Add(i + 1, casos(i, 0), 9)
+            DT.Rows.Add(i + 1, casos(i, 1), 10)
+        Next
+        Dim DS As New DataSet
+        DS.Tables.Add(DT)
+        Dim ds_datos As New DataSet
+        For i As Integer = 0 To 14
+            ds_datos.Tables.Add(New DataTable)
+        Next
+        ds_datos.Tables(14).Columns.Add("clave_materia")
+        Dim inserto As INSERTO_PONDERACION
+        Dim regreso As Boolean
+        Inserta_lPonderacion_DataGridCYBEFEN(DS, dgv, 2S, True, True, False, inserto, regreso, ds_datos, "1234")
+        For i As Integer = 0 To casos.GetLength(0) - 1
+            Igual(casos(i, 3) & " " & casos(i, 4), dgv.Rows(i).Cells(2).Value & " " & dgv.Rows(i).Cells(3).Value, "caso " & i)
+        Next
+        Igual(INSERTO_PONDERACION.SE_INSERTO_PONDERACION, inserto)
+        ' A subject of one exam takes the SD type when the average fails.
+        ds_datos.Tables(14).Rows.Add("1234")
+        Inserta_lPonderacion_DataGridCYBEFEN(DS, dgv, 2S, True, True, False, inserto, regreso, ds_datos, "1234")
+        Igual("RM", CStr(dgv.Rows(6).Cells(3).Value), "materia de un examen")
+        Igual("RM", CStr(dgv.Rows(2).Cells(3).Value), "materia de un examen, SD")
+    End Sub
+
+    Public Sub Ponderacion_avisa_quien_no_tiene_las_dos_calificaciones()
+        Dim alumnos As New DataTable
+        alumnos.Columns.Add("clave_unica")
+        alumnos.Columns.Add("alumno")
+        alumnos.Rows.Add("1", "ANA")
+        alumnos.Rows.Add("2", "LUIS")
+        Dim parciales As New DataTable
+        For Each c In {"clave_unica", "clave_tipo_examen", "calificacion", "numero_parcial"}
+            parciales.Columns.Add(c)
+        Next
+        parciales.Rows.Add("1", 9, "08.0", 9)
+        parciales.Rows.Add("1", 10, "07.0", 10)
+        parciales.Rows.Add("2", 9, "06.0", 9)
+        parciales.Rows.Add("2", 8, "06.0", 1)
+        Dim DS As DataSet = Nothing
+        Dim mensaje As String = Calcular_Promedio_Parcial_o_Parcial_Ordinario_MEDICINA(parciales, alumnos, 2S, True, "015", TIPOSEXAMEN_MEDICINA.ORD, False, False, True, 9S, True, Nothing, DS)
+        Cierto(mensaje.Contains("LUIS") AndAlso Not mensaje.Contains("ANA"), mensaje)
+        Igual(3, DS.Tables(0).Rows.Count, "las del ordinario, no los parciales")
+    End Sub
+
 End Module
