@@ -179,6 +179,13 @@ CREATE TABLE materias_detalle (
 -- issue 7
 
 -- issue 8
+-- Laboratory of a subject in a degree's plan (procedure Consulta_MateriaLaboratorio).
+CREATE TABLE materias_laboratorio (
+    clave_materia int,
+    cve_carrera char(3),
+    cve_plan_estudios int,
+    clave_laboratorio int
+);
 
 -- issue 9
 
