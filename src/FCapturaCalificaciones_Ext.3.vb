@@ -387,7 +387,7 @@ Partial Public Class FCapturaCalificaciones_Ext
         ' Outside NORMAL state, leaving mid-correction must be confirmed. Answering Yes writes a
         ' log row before exiting.
         If Me.obj_estado_programa = ESTADO_PROGRAMA.NORMAL Then
-            Codigo_b_salir(sender, salirr, modifico)
+            Codigo_b_salir(Me, sender, salirr, modifico, obj_estado_programa)
         Else
             Dim resp As DialogResult
             resp = MessageBox.Show("No a terminado el proceso de CORRECCIÓN." & _
@@ -398,7 +398,7 @@ Partial Public Class FCapturaCalificaciones_Ext
                 'GRABAR UN LOG QUE NOS INDIQUE QUE NO TERMINO LA CORRECION DE EXÁMENES EXTRAORDINARIOS para ese GRUPO
                 Compartida.InsertaLogInscripciones_BD(clave_ciclo_escolar, periodo, My.Settings.conexion.ToString, "Salio sin haber terminado la corrección de calificaciones, para: " & obj_tipo_examen.ToString, plan, carrera, captura_calificacion, clave_grupo, clave_materia, 0)
                 salirr = SALIDA.SALIR
-                Codigo_b_salir(sender, salirr, modifico)
+                Codigo_b_salir(Me, sender, salirr, modifico, obj_estado_programa)
             Else
                 ' NO_SALIR tells the calling menu to keep the form open.
                 salirr = SALIDA.NO_SALIR

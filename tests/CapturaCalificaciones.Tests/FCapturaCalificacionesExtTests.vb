@@ -1,0 +1,131 @@
+''' <summary>
+''' The extraordinary-exam screen as the grades system opens it: subject 4321, group E01 of
+''' 2026-2027/01 (seed.sql, issue 10), where 200001 and 200003 failed the ordinario.
+''' </summary>
+Module FCapturaCalificacionesExtTests
+
+    Private Function Abrir(Optional ByVal facultad As String = "001", Optional ByVal grupo As String = "E01") As FCapturaCalificaciones_Ext
+        Dim f As New FCapturaCalificaciones_Ext(Cadena, "2026-2027", "01", "4321", grupo, "5555", "captura", _
+            Comunes.TIPOSEXAMEN_MEDICINA.EXTRAORDINARIO, "FARMACOLOGIA", "PROFESOR DE EJEMPLO", "LU 7-9", 1, 2, "001", 2020, _
+            facultad, New ArrayList, "Captura")
+        f.Show()
+        Application.DoEvents()
+        Return f
+    End Function
+
+    ''' <summary>Types the grade in the student's extraordinario cell and presses Enter.</summary>
+    Private Sub Capturar(ByVal f As FCapturaCalificaciones_Ext, ByVal renglon As Integer, ByVal calificacion As String)
+        f.dgv_datos.Focus()
+        f.dgv_datos.CurrentCell = f.dgv_datos.Rows(renglon).Cells("extraordinario")
+        f.dgv_datos.BeginEdit(True)
+        f.dgv_datos.EditingControl.Text = calificacion
+        SendKeys.SendWait("{ENTER}")
+        Application.DoEvents()
+    End Sub
+
+    Private Function Celda(ByVal f As FCapturaCalificaciones_Ext, ByVal renglon As Integer) As String
+        Return Convert.ToString(f.dgv_datos.Rows(renglon).Cells("extraordinario").Value)
+    End Function
+
+    Private Function Dato(ByVal sql As String) As Object
+        Using cn As New SqlClient.SqlConnection(Cadena), cmd As New SqlClient.SqlCommand(sql, cn)
+            cn.Open()
+            Return cmd.ExecuteScalar()
+        End Using
+    End Function
+
+    Private Sub Fechas(ByVal f As FCapturaCalificaciones_Ext, ByVal aplicacion As Date, ByVal entrega As Date)
+        f.dtp_fecha_aplicacion.Value = aplicacion
+        f.dtp_fecha_aplicacion.Checked = True
+        f.dtp_fecha_entrega.Value = entrega
+        f.dtp_fecha_entrega.Checked = True
+    End Sub
+
+    Public Sub Abre_el_grupo_con_los_alumnos_que_reprobaron_el_ordinario()
+        Dim f = Abrir()
+        Igual(2, f.dgv_datos.Rows.Count, "alumnos con derecho")
+        Igual("200001", Convert.ToString(f.dgv_datos.Rows(0).Cells("clave_unica").Value))
+        Igual("200003", Convert.ToString(f.dgv_datos.Rows(1).Cells("clave_unica").Value))
+        Igual("IBARRA SOLIS JUAN", Convert.ToString(f.dgv_datos.Rows(1).Cells("nombre_alumno").Value))
+        Cierto(Not f.dgv_datos.Columns("extraordinario").ReadOnly AndAlso f.dgv_datos.Columns("nombre_alumno").ReadOnly, "solo el extraordinario se captura")
+        Cierto(Not f.dgv_datos.Columns("cve_carrera").Visible, "carrera oculta")
+        Igual("FARMACOLOGIA", f.lab_materia.Text)
+        Cierto(Not f.b_guardar.Enabled, "fuera de la facultad 009 no guarda sin captura")
+        Cierto(f.pb_logotipo.BackgroundImage IsNot Nothing, "logotipo de la facultad")
+    End Sub
+
+    Public Sub Captura_valida_la_calificacion_y_limpia_la_erronea()
+        Dim f = Abrir()
+        Capturar(f, 0, "12")
+        Igual("", Celda(f, 0), "mayor que 10")
+        Responder(DialogResult.OK)
+        Capturar(f, 0, "abc")
+        Igual("", Celda(f, 0), "letras")
+        Cierto(Mensajes.Last().Contains("Solamente se Permiten Números"), "avisa")
+        Capturar(f, 0, "8")
+        Igual("8", Celda(f, 0), "calificación válida")
+        Cierto(f.b_guardar.Enabled AndAlso f.b_cancelar.Enabled, "habilita guardar")
+    End Sub
+
+    Public Sub Guarda_cada_calificacion_capturada()
+        Dim f = Abrir()
+        Fechas(f, #1/10/2027#, #1/12/2027#)
+        Capturar(f, 1, "7")
+        Responder(DialogResult.Yes)
+        Responder(DialogResult.OK)
+        f.b_guardar.PerformClick()
+        Igual("7", Dato("SELECT calificacion FROM alumnos_parciales WHERE clave_unica = 200003 AND clave_materia = 4321 AND clave_grupo = 'E01' AND clave_tipo_examen = 10 AND numero_parcial = 10 AND publicada = 0"), "guardada")
+        Igual("2027-01-10", Convert.ToDateTime(Dato("SELECT fecha_aplicacion_examen FROM alumnos_parciales WHERE clave_unica = 200003 AND clave_tipo_examen = 10")).ToString("yyyy-MM-dd"))
+        Igual(0L, Convert.ToInt64(Dato("SELECT COUNT(*) FROM alumnos_parciales WHERE clave_unica = 200001 AND clave_tipo_examen = 10")), "sin calificación no se guarda")
+        Cierto(Mensajes.Last().Contains("Se guardaron las calificaciones"), "avisa")
+        ' Saved again, the grade is reported as already there.
+        Responder(DialogResult.Yes)
+        Responder(DialogResult.OK)
+        f.b_guardar.PerformClick()
+        Cierto(f.tb_errores.Text.Contains("200003") AndAlso f.tb_errores.Text.Contains("ya estaba guardada"), "duplicada")
+    End Sub
+
+    Public Sub Guardar_pide_las_fechas_y_su_orden()
+        Dim f = Abrir()
+        Capturar(f, 0, "9")
+        Responder(DialogResult.OK)
+        f.b_guardar.PerformClick()
+        Cierto(Mensajes.Last().Contains("FECHA DE APLICACIÓN DEL EXAMEN"), "falta la fecha de aplicación")
+        Fechas(f, #1/12/2027#, #1/10/2027#)
+        Responder(DialogResult.OK)
+        f.b_guardar.PerformClick()
+        Cierto(Not f.dtp_fecha_entrega.Checked, "entrega antes de aplicación: se quita la entrega")
+        Igual(0L, Convert.ToInt64(Dato("SELECT COUNT(*) FROM alumnos_parciales WHERE clave_unica = 200001 AND clave_tipo_examen = 10")), "nada guardado")
+    End Sub
+
+    Public Sub Pondera_el_extraordinario_de_medicina_con_el_grupo_anterior()
+        Dim f = Abrir("009")
+        Cierto(f.b_guardar.Enabled, "la facultad 009 puede guardar")
+        Responder(DialogResult.Yes)
+        Responder(DialogResult.OK)
+        f.b_calcular.PerformClick()
+        Igual("5.2", Celda(f, 0), "(6 x 60 + 4 x 40) / 100")
+        Igual("", Celda(f, 1), "sin grupo anterior")
+        Cierto(Mensajes.Last().Contains("Se terminó la ponderación"), "avisa")
+    End Sub
+
+    Public Sub Sale_tras_confirmar()
+        Dim f = Abrir()
+        Responder(DialogResult.No)
+        f.b_salir.PerformClick()
+        Cierto(f.Visible, "No: sigue abierta")
+        Responder(DialogResult.Yes)
+        f.b_salir.PerformClick()
+        Cierto(f.IsDisposed OrElse Not f.Visible, "Sí: se cierra")
+        Cierto(Mensajes.Last().Contains("Desea SALIR"), "pregunta")
+    End Sub
+
+    Public Sub Sin_alumnos_con_derecho_avisa_y_cierra()
+        Responder(DialogResult.OK)
+        Dim f = Abrir(grupo:="E02")
+        Application.DoEvents()
+        Cierto(Mensajes.Last().Contains("No hay Alumnos que tengan derecho"), "avisa")
+        Cierto(f.IsDisposed OrElse Not f.Visible, "se cierra")
+    End Sub
+
+End Module
