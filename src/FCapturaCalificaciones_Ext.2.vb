@@ -181,7 +181,7 @@ Partial Public Class FCapturaCalificaciones_Ext
         End Function
         Private Function Prepara_Columnas_DataGridView(ByVal dgv_datos As DataGridView) As DataGridView
 
-            dgv_datos = Configura_Columna(dgv_datos, "Numero", "Num.", True, True, True, DataGridViewContentAlignment.NotSet, DataGridViewContentAlignment.MiddleCenter, Color.White)
+            dgv_datos = Configura_Columna(dgv_datos, "numero", "Num.", True, True, True, DataGridViewContentAlignment.NotSet, DataGridViewContentAlignment.MiddleCenter, Color.White)
             dgv_datos = Configura_Columna(dgv_datos, "clave_unica", "Clave Única", True, True, False, DataGridViewContentAlignment.MiddleCenter, DataGridViewContentAlignment.MiddleCenter, Color.LightGray, 1)
             dgv_datos = Configura_Columna(dgv_datos, "nombre_alumno", "Nombre de Alumno", True, True, False, DataGridViewContentAlignment.MiddleCenter, DataGridViewContentAlignment.MiddleLeft, Color.White)
             ' Extraordinario is the only editable column; the rest are read-only.

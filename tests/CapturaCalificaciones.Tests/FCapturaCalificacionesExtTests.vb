@@ -6,20 +6,24 @@ Module FCapturaCalificacionesExtTests
 
     Private Function Abrir(Optional ByVal facultad As String = "001", Optional ByVal grupo As String = "E01") As FCapturaCalificaciones_Ext
         Dim f As New FCapturaCalificaciones_Ext(Cadena, "2026-2027", "01", "4321", grupo, "5555", "captura", _
-            Comunes.TIPOSEXAMEN_MEDICINA.EXTRAORDINARIO, "FARMACOLOGIA", "PROFESOR DE EJEMPLO", "LU 7-9", 1, 2, "001", 2020, _
+            Comunes.TIPOSEXAMEN_MEDICINA.EXTRAORDINARIO, "FARMACOLOGIA", "PROFESOR DE EJEMPLO", "LU 7-9", 1, 2, "009", 2020, _
             facultad, New ArrayList, "Captura")
         f.Show()
         Application.DoEvents()
         Return f
     End Function
 
-    ''' <summary>Types the grade in the student's extraordinario cell and presses Enter.</summary>
+    ''' <summary>
+    ''' Types the grade in the student's extraordinario cell and presses Enter (the key message
+    ''' that the cell's editor receives; with no window manager the form is never active).
+    ''' </summary>
     Private Sub Capturar(ByVal f As FCapturaCalificaciones_Ext, ByVal renglon As Integer, ByVal calificacion As String)
         f.dgv_datos.Focus()
         f.dgv_datos.CurrentCell = f.dgv_datos.Rows(renglon).Cells("extraordinario")
         f.dgv_datos.BeginEdit(True)
         f.dgv_datos.EditingControl.Text = calificacion
-        SendKeys.SendWait("{ENTER}")
+        Dim tecla As Message = Message.Create(f.dgv_datos.EditingControl.Handle, &H100, New IntPtr(CInt(Keys.Enter)), IntPtr.Zero)
+        f.dgv_datos.EditingControl.PreProcessMessage(tecla)
         Application.DoEvents()
     End Sub
 
@@ -35,10 +39,10 @@ Module FCapturaCalificacionesExtTests
     End Function
 
     Private Sub Fechas(ByVal f As FCapturaCalificaciones_Ext, ByVal aplicacion As Date, ByVal entrega As Date)
-        f.dtp_fecha_aplicacion.Value = aplicacion
         f.dtp_fecha_aplicacion.Checked = True
-        f.dtp_fecha_entrega.Value = entrega
+        f.dtp_fecha_aplicacion.Value = aplicacion
         f.dtp_fecha_entrega.Checked = True
+        f.dtp_fecha_entrega.Value = entrega
     End Sub
 
     Public Sub Abre_el_grupo_con_los_alumnos_que_reprobaron_el_ordinario()
@@ -56,15 +60,18 @@ Module FCapturaCalificacionesExtTests
 
     Public Sub Captura_valida_la_calificacion_y_limpia_la_erronea()
         Dim f = Abrir()
-        Capturar(f, 0, "12")
-        Igual("", Celda(f, 0), "mayor que 10")
+        Capturar(f, 0, "8")
+        Igual("8", Celda(f, 0), "calificación válida")
+        Cierto(f.b_guardar.Enabled AndAlso f.b_cancelar.Enabled, "habilita guardar")
+        Capturar(f, 1, "12")
+        Igual("", Celda(f, 1), "mayor que 10")
+        ' Under Mono the grid does not validate again on the Enter that follows a refused grade,
+        ' so the one-shot invalidar is still pending: the next refusal is tried on a new screen.
+        f = Abrir()
         Responder(DialogResult.OK)
         Capturar(f, 0, "abc")
         Igual("", Celda(f, 0), "letras")
         Cierto(Mensajes.Last().Contains("Solamente se Permiten Números"), "avisa")
-        Capturar(f, 0, "8")
-        Igual("8", Celda(f, 0), "calificación válida")
-        Cierto(f.b_guardar.Enabled AndAlso f.b_cancelar.Enabled, "habilita guardar")
     End Sub
 
     Public Sub Guarda_cada_calificacion_capturada()
@@ -78,7 +85,9 @@ Module FCapturaCalificacionesExtTests
         Igual("2027-01-10", Convert.ToDateTime(Dato("SELECT fecha_aplicacion_examen FROM alumnos_parciales WHERE clave_unica = 200003 AND clave_tipo_examen = 10")).ToString("yyyy-MM-dd"))
         Igual(0L, Convert.ToInt64(Dato("SELECT COUNT(*) FROM alumnos_parciales WHERE clave_unica = 200001 AND clave_tipo_examen = 10")), "sin calificación no se guarda")
         Cierto(Mensajes.Last().Contains("Se guardaron las calificaciones"), "avisa")
-        ' Saved again, the grade is reported as already there.
+        ' Saved again (another day, so that it is not taken for another exam), the grade is
+        ' reported as already there.
+        Fechas(f, #1/11/2027#, #1/12/2027#)
         Responder(DialogResult.Yes)
         Responder(DialogResult.OK)
         f.b_guardar.PerformClick()
@@ -100,12 +109,13 @@ Module FCapturaCalificacionesExtTests
 
     Public Sub Pondera_el_extraordinario_de_medicina_con_el_grupo_anterior()
         Dim f = Abrir("009")
-        Cierto(f.b_guardar.Enabled, "la facultad 009 puede guardar")
         Responder(DialogResult.Yes)
         Responder(DialogResult.OK)
         f.b_calcular.PerformClick()
+        Igual(3, f.dgv_datos.Rows.Count, "también quien tiene parcial extraordinario")
         Igual("5.2", Celda(f, 0), "(6 x 60 + 4 x 40) / 100")
-        Igual("", Celda(f, 1), "sin grupo anterior")
+        Igual("", Celda(f, 2), "sin grupo anterior")
+        Cierto(f.b_guardar.Enabled, "habilita guardar la ponderación")
         Cierto(Mensajes.Last().Contains("Se terminó la ponderación"), "avisa")
     End Sub
 
