@@ -1,11 +1,11 @@
 ''' <summary>
-''' The extraordinary-exam screen as the grades system opens it: subject 4321, group E01 of
+''' The extraordinary-exam screen as the grades system opens it: subject 9010, group E01 of
 ''' 2026-2027/01 (seed.sql, issue 10), where 200001 and 200003 failed the ordinario.
 ''' </summary>
 Module FCapturaCalificacionesExtTests
 
     Private Function Abrir(Optional ByVal facultad As String = "001", Optional ByVal grupo As String = "E01") As FCapturaCalificaciones_Ext
-        Dim f As New FCapturaCalificaciones_Ext(Cadena, "2026-2027", "01", "4321", grupo, "5555", "captura", _
+        Dim f As New FCapturaCalificaciones_Ext(Cadena, "2026-2027", "01", "9010", grupo, "5555", "captura", _
             Comunes.TIPOSEXAMEN_MEDICINA.EXTRAORDINARIO, "FARMACOLOGIA", "PROFESOR DE EJEMPLO", "LU 7-9", 1, 2, "009", 2020, _
             facultad, New ArrayList, "Captura")
         f.Show()
@@ -81,7 +81,7 @@ Module FCapturaCalificacionesExtTests
         Responder(DialogResult.Yes)
         Responder(DialogResult.OK)
         f.b_guardar.PerformClick()
-        Igual("7", Dato("SELECT calificacion FROM alumnos_parciales WHERE clave_unica = 200003 AND clave_materia = 4321 AND clave_grupo = 'E01' AND clave_tipo_examen = 10 AND numero_parcial = 10 AND publicada = 0"), "guardada")
+        Igual("7", Dato("SELECT calificacion FROM alumnos_parciales WHERE clave_unica = 200003 AND clave_materia = 9010 AND clave_grupo = 'E01' AND clave_tipo_examen = 10 AND numero_parcial = 10 AND publicada = 0"), "guardada")
         Igual("2027-01-10", Convert.ToDateTime(Dato("SELECT fecha_aplicacion_examen FROM alumnos_parciales WHERE clave_unica = 200003 AND clave_tipo_examen = 10")).ToString("yyyy-MM-dd"))
         Igual(0L, Convert.ToInt64(Dato("SELECT COUNT(*) FROM alumnos_parciales WHERE clave_unica = 200001 AND clave_tipo_examen = 10")), "sin calificación no se guarda")
         Cierto(Mensajes.Last().Contains("Se guardaron las calificaciones"), "avisa")
