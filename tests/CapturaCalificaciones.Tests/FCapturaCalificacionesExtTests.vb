@@ -130,6 +130,20 @@ Module FCapturaCalificacionesExtTests
         Cierto(Mensajes.Last().Contains("Desea SALIR"), "pregunta")
     End Sub
 
+    Public Sub Quien_debe_pagos_no_se_captura()
+        Dim f = Abrir(grupo:="E03")
+        Igual(Color.OrangeRed, f.dgv_datos.Rows(0).Cells("extraordinario").Style.BackColor, "adeudo")
+        Igual(Color.Yellow, f.dgv_datos.Rows(1).Cells("extraordinario").Style.BackColor, "prórroga")
+        Responder(DialogResult.OK)
+        f.dgv_datos.CurrentCell = f.dgv_datos.Rows(0).Cells("extraordinario")
+        f.dgv_datos.BeginEdit(True)
+        Application.DoEvents()
+        Cierto(Mensajes.Last().Contains("Artículo 14"), "avisa el reglamento")
+        Cierto(f.dgv_datos.Rows(0).Cells("extraordinario").ReadOnly, "bloquea la celda")
+        Capturar(f, 1, "6")
+        Igual("6", Celda(f, 1), "con prórroga sí se captura")
+    End Sub
+
     Public Sub Sin_alumnos_con_derecho_avisa_y_cierra()
         Responder(DialogResult.OK)
         Dim f = Abrir(grupo:="E02")
