@@ -4,8 +4,8 @@
 ''' </summary>
 Module FCapturaCalificacionesExtTests
 
-    Private Function Abrir(Optional ByVal facultad As String = "001", Optional ByVal grupo As String = "E01") As FCapturaCalificaciones_Ext
-        Dim f As New FCapturaCalificaciones_Ext(Cadena, "2026-2027", "01", "9010", grupo, "5555", "captura", _
+    Private Function Abrir(Optional ByVal facultad As String = "001", Optional ByVal grupo As String = "E01", Optional ByVal materia As String = "9010") As FCapturaCalificaciones_Ext
+        Dim f As New FCapturaCalificaciones_Ext(Cadena, "2026-2027", "01", materia, grupo, "5555", "captura", _
             Comunes.TIPOSEXAMEN_MEDICINA.EXTRAORDINARIO, "FARMACOLOGIA", "PROFESOR DE EJEMPLO", "LU 7-9", 1, 2, "009", 2020, _
             facultad, New ArrayList, "Captura")
         f.Show()
@@ -72,6 +72,15 @@ Module FCapturaCalificacionesExtTests
         Capturar(f, 0, "abc")
         Igual("", Celda(f, 0), "letras")
         Cierto(Mensajes.Last().Contains("Solamente se Permiten Números"), "avisa")
+    End Sub
+
+    Public Sub En_ingles_solo_se_acepta_AC_o_NA()
+        Dim f = Abrir(grupo:="E04", materia:="4321")
+        Capturar(f, 0, "8")
+        Igual("", Celda(f, 0), "un número")
+        f = Abrir(grupo:="E04", materia:="4321")
+        Capturar(f, 0, "AC")
+        Igual("AC", Celda(f, 0))
     End Sub
 
     Public Sub Guarda_cada_calificacion_capturada()
