@@ -126,8 +126,8 @@ Namespace Global.ComunesCalif
         End Enum
 
         Public Enum ESTADO_PROGRAMA As Integer
-            NORMAL = 0
             LEGAL = 0
+            NORMAL = 1
             NINGUNO = 1
             CAPTURA = 1
             FASE_MODIFICACION = 1

@@ -137,6 +137,13 @@ Module FCapturaCalificacionesExtTests
         f.b_salir.PerformClick()
         Cierto(f.IsDisposed OrElse Not f.Visible, "Sí: se cierra")
         Cierto(Mensajes.Last().Contains("Desea SALIR"), "pregunta")
+
+        f = Abrir()
+        Capturar(f, 0, "8")
+        Responder(DialogResult.Yes)
+        f.b_salir.PerformClick()
+        Cierto(Mensajes.Last().Contains("GUARDAR los cambios"), "con cambios sin guardar recuerda guardarlos")
+        Cierto(f.IsDisposed OrElse Not f.Visible, "y sale")
     End Sub
 
     Public Sub Quien_debe_pagos_no_se_captura()
