@@ -74,4 +74,21 @@ Module FCapturaCalificacionesCybefenTests
         Igual("08.0", Consulta("SELECT calificacion FROM alumnos_parciales WHERE clave_grupo = 'M92' AND clave_tipo_examen = 10 AND clave_unica = 100082"))
     End Sub
 
+    Public Sub Captura_Ponderacion_guarda_solo_si_suma_cien()
+        Dim f As New Captura_Ponderacion(Cadena, "2026-2027", "01", "1234", "M92", "5555", "captura", 1, "Materia", "Profesor", "7-9", 1, 2, True, "001", 2020, "015", "A"c, False)
+        Hacer(Sub(d)
+                  f.tb_pond1.Text = "40"
+                  f.tb_pond2.Text = "50"
+                  Responder(DialogResult.OK, f)
+                  Hacer(Sub(g)
+                            f.tb_pond2.Text = "60"
+                            f.b_guardar.PerformClick()
+                        End Sub)
+                  f.b_guardar.PerformClick()
+              End Sub)
+        f.ShowDialog()
+        Cierto(Mensajes.Any(Function(m) m.Contains("menos de 100%")), "90% no se guarda")
+        Igual("1,40,0;2,60,0", Consulta("SELECT numero_parcial, ponderacion, es_fraccion FROM ponderaciones WHERE clave_grupo = 'M92' ORDER BY numero_parcial"))
+    End Sub
+
 End Module
