@@ -6,7 +6,7 @@ Partial Public Class FCapturaCalificaciones_Cybefen
 
     Private Sub FCapturaCalificaciones_CybefenLoad(ByVal sender As Object, ByVal e As System.EventArgs) Handles MyBase.Load
 
-        ' Load resets state and replaces the Comunes instance created by the field initializer.
+        ' Load resets state and replaces the Comunes instance created by the constructor.
         EntraCorregir = False
         ds_datos = New DataSet
         regresa = False
