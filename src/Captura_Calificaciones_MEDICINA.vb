@@ -140,20 +140,30 @@ Module Captura_Calificaciones_MEDICINA
     End Function
 
     ''' <summary>
-    ''' Classes taught in the partial: numero_clases of the row whose numero_parcial equals the exam
-    ''' type (DBNull counts as 0). With no such row the ByRef value is left as it was.
+    ''' Takes numero_clases from the row whose numero_parcial equals the exam type, with DBNull
+    ''' counted as 0. For rows (1,12) and (2,15) and type 2 the result is 15. If several rows match,
+    ''' the last one wins. With no match the ByRef value is left as it was.
     ''' </summary>
     Public Sub Regresa_No_Clases_Parciales(ByVal DT_NoClases As DataTable, ByRef no_clases_p1 As Short, ByVal obj_tipo_examen As Short)
-        If DT_NoClases IsNot Nothing Then
-            For Each renglon As DataRow In DT_NoClases.Rows
-                If renglon("numero_parcial") IsNot DBNull.Value AndAlso renglon("numero_parcial") = obj_tipo_examen Then
-                    no_clases_p1 = IIf(renglon("numero_clases") Is DBNull.Value, 0, renglon("numero_clases"))
+        If Not DT_NoClases Is Nothing AndAlso DT_NoClases.Rows.Count > 0 Then
+            For i As Short = 0 To DT_NoClases.Rows.Count - 1 Step 1
+                If Not DT_NoClases.Rows(i).Item("numero_parcial") Is DBNull.Value Then
+                    If Not DT_NoClases.Rows(i).Item("numero_parcial") Is Nothing Then
+                        If DT_NoClases.Rows(i).Item("numero_parcial") = obj_tipo_examen Then
+                            no_clases_p1 = IIf(DT_NoClases.Rows(i).Item("numero_clases") Is DBNull.Value, 0, DT_NoClases.Rows(i).Item("numero_clases"))
+                        End If
+                    End If
                 End If
             Next
+        Else
+            'No hay no. de clases impartidas capturadas para el parcial.
         End If
     End Sub
 
-    ''' <summary>Empties the refused cell and puts the cursor back on it.</summary>
+    ''' <summary>
+    ''' Sets the cell to "", refreshes the editor so it shows the cleared text, and moves the
+    ''' current cell back to it.
+    ''' </summary>
     Public Sub Limpiar_Celda_ValorErroneo(ByRef dgv_datos As DataGridView, ByVal col_modificando As Short, ByVal ren_modificando As Short)
         dgv_datos.Rows(ren_modificando).Cells(col_modificando).Value() = ""
         dgv_datos.RefreshEdit()

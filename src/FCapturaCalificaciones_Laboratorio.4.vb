@@ -131,15 +131,6 @@ Partial Public Class FCapturaCalificaciones_Laboratorio
 
 #End Region 'Validar Calificaciones.
 
-    ''' <summary>
-    ''' Sets the cell to "", refreshes the editor so it shows the cleared text, and moves the
-    ''' current cell back to it.
-    ''' </summary>
-    Private Sub Limpiar_Celda_ValorErroneo(ByRef dgv_datos As DataGridView, ByVal col_modificando As Short, ByVal ren_modificando As Short)
-        dgv_datos.Rows(ren_modificando).Cells(col_modificando).Value() = ""
-        dgv_datos.RefreshEdit()
-        dgv_datos.CurrentCell = dgv_datos.Rows(ren_modificando).Cells(col_modificando)
-    End Sub
 
 #Region "Botones"
     Private Sub b_guardar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles b_guardar.Click
@@ -373,26 +364,6 @@ Partial Public Class FCapturaCalificaciones_Laboratorio
     End Sub
 
 
-    ''' <summary>
-    ''' Takes numero_clases from the row whose numero_parcial equals the exam type, with DBNull
-    ''' counted as 0. For rows (1,12) and (2,15) and type 2 the result is 15. If several rows match,
-    ''' the last one wins. With no match the ByRef value is left as it was.
-    ''' </summary>
-    Private Sub Regresa_No_Clases_Parciales(ByVal DT_NoClases As DataTable, ByRef no_clases_p1 As Short, ByVal obj_tipo_examen As Short)
-        If Not DT_NoClases Is Nothing AndAlso DT_NoClases.Rows.Count > 0 Then
-            For i As Short = 0 To DT_NoClases.Rows.Count - 1 Step 1
-                If Not DT_NoClases.Rows(i).Item("numero_parcial") Is DBNull.Value Then
-                    If Not DT_NoClases.Rows(i).Item("numero_parcial") Is Nothing Then
-                        If DT_NoClases.Rows(i).Item("numero_parcial") = obj_tipo_examen Then
-                            no_clases_p1 = IIf(DT_NoClases.Rows(i).Item("numero_clases") Is DBNull.Value, 0, DT_NoClases.Rows(i).Item("numero_clases"))
-                        End If
-                    End If
-                End If
-            Next
-        Else
-            'No hay no. de clases impartidas capturadas para el parcial.
-        End If
-    End Sub
 
 #Region "No de Clases Impartidas Erroneamente Sin Parcial, se completa la información"
     ''' <summary>
