@@ -1,5 +1,3 @@
-Imports System.Data.SqlClient
-
 ''' <summary>Types of the weighted (medicine) capture.</summary>
 Module Captura_Calificaciones_MEDICINA
 

@@ -1,5 +1,3 @@
-Imports System.Data.SqlClient
-
 ''' <summary>The start of the screen, as its twin FCapturaCalificaciones_Brasatro has it, and its buttons.</summary>
 Partial Public Class FCapturaCalificaciones_Cybefen
     Inherits System.Windows.Forms.Form

@@ -1,6 +1,3 @@
-Imports System.Data.SqlClient
-Imports ComunesCalif.Comunes
-
 Partial Public Class FCapturaCalificaciones_Laboratorio
     Inherits System.Windows.Forms.Form
 

@@ -1,5 +1,3 @@
-Imports System.Data.SqlClient
-
 ''' <summary>Values shared by the capture screens that have no copy of their own.</summary>
 Module Generales
 

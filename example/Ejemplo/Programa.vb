@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ''' <summary>
 ''' Does the grades system's part: opens the screen of CapturaCalificaciones named on the command
 ''' line with the constructor arguments that follow it, runs it, and prints its answer.

@@ -1,5 +1,3 @@
-Imports System.Data.SqlClient
-
 Namespace Global.ComunesCalif
 
     Partial Public Class Comunes

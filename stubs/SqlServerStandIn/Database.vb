@@ -1,5 +1,3 @@
-Imports Mono.Data.Sqlite
-
 ''' <summary>
 ''' The rows and columns that one SELECT returned.
 ''' </summary>

@@ -1,5 +1,3 @@
-Imports System.Data.SqlClient
-
 ''' <summary>Compartida's database functions against the stand-in (group Z99 of subject 1234).</summary>
 Module CompartidaBDTests
 

@@ -1,5 +1,3 @@
-Imports ComunesCalif.Comunes
-
 ''' <summary>
 ''' Comunes' database methods against the stand-in, on the seeded group A01 of subject 1234
 ''' (cycle 2026-2027 01, rpe 5555, students 100001-100005, three partials).

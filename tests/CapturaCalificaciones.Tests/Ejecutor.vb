@@ -1,5 +1,3 @@
-Imports System.Reflection
-
 ''' <summary>
 ''' Runs every test on the one UI thread, one after another: each Public Sub without parameters
 ''' of a Module whose name ends in "Tests". Ends with the line "N passed, N failed".

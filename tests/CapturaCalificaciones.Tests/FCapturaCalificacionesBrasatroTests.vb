@@ -1,7 +1,3 @@
-Imports System.Data.SqlClient
-Imports System.Reflection
-Imports ComunesCalif.Comunes
-
 ''' <summary>
 ''' FCapturaCalificaciones_Brasatro as the grades system opens it, on groups M81 (partials) and M82
 ''' (ordinario by stages) of subject 1234.

@@ -1,5 +1,3 @@
-Imports ComunesCalif.Comunes
-
 ''' <summary>FCapturaCalificaciones_Cybefen, started as its twin Brasatro is, on groups M81 and M82 of subject 1234.</summary>
 Module FCapturaCalificacionesCybefenTests
 

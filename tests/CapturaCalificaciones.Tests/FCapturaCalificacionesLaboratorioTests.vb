@@ -1,5 +1,3 @@
-Imports System.Data.SqlClient
-
 ''' <summary>The laboratory capture screen's jobs on group C67 of subject 1234 (3 partials).</summary>
 Module FCapturaCalificacionesLaboratorioTests
 
