@@ -49,11 +49,7 @@ Partial Public Class FCapturaCalificaciones
         DT_Faltas = DS_Datos.Tables(TABLAS.FALTAS)
         DT_materias1examen = DS_Datos.Tables(TABLAS.UNEXAMEN)
 
-        For Each row As DataRow In DS_Datos.Tables(TABLAS.NO_CLASES).Rows
-            If row.Item("numero_parcial") IsNot DBNull.Value AndAlso row.Item("numero_parcial") = obj_tipo_examen AndAlso row.Item("numero_clases") IsNot DBNull.Value Then
-                no_clases_p1 = row.Item("numero_clases")
-            End If
-        Next
+        Regresa_No_Clases_Parciales(DS_Datos.Tables(TABLAS.NO_CLASES), no_clases_p1, obj_tipo_examen)
 
         If ordinario = False Then
             Mostrar_Diagolo_NumeroParciales(parcialesxmateria, mostrar_dialogo, no_clases_impartidas, ordinario)

@@ -470,7 +470,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
                                                 End If
                                             End If
 
-                                            ValidarRenglon_Faltas_o_Parciales(obj_tipo_examen, dgv_datos, ren_modificando, col_modificando, obj_tipo_validacion, iniciar_validacion, "DOWN", es_ordinario)
+                                            ValidarRenglon_Faltas_o_Parciales(obj_tipo_examen, dgv_datos, ren_modificando, col_modificando, obj_tipo_validacion, iniciar_validacion, "DOWN", es_ordinario, ordinario)
                                             iniciar_validacion = True
 
                                             If dgv_datos.Focused = True Then
@@ -517,7 +517,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
                                                 dgv_datos.RefreshEdit()
                                             End If
 
-                                            ValidarRenglon_Faltas_o_Parciales(obj_tipo_examen, dgv_datos, ren_modificando, col_modificando, obj_tipo_validacion, iniciar_validacion, "DOWN", es_ordinario)
+                                            ValidarRenglon_Faltas_o_Parciales(obj_tipo_examen, dgv_datos, ren_modificando, col_modificando, obj_tipo_validacion, iniciar_validacion, "DOWN", es_ordinario, ordinario)
                                             iniciar_validacion = True
 
                                             If dgv_datos.Focused = True Then

@@ -345,7 +345,7 @@ Partial Public Class FCapturaCalificaciones_Cybefen
                                             End If
                                         End If
 
-                                        ValidarRenglon_Faltas_o_Parciales(obj_tipo_examen, dgv_datos, ren_modificando, col_modificando, obj_tipo_validacion, iniciar_validacion, "DOWN", bandera)
+                                        ValidarRenglon_Faltas_o_Parciales(obj_tipo_examen, dgv_datos, ren_modificando, col_modificando, obj_tipo_validacion, iniciar_validacion, "DOWN", bandera, ordinario)
                                         iniciar_validacion = True
                                         ''Se envia el mensaje para renovar el aspectoo de la celda
                                         If dgv_datos.Focused Then
@@ -388,7 +388,7 @@ Partial Public Class FCapturaCalificaciones_Cybefen
                                             End If
                                         End If
 
-                                        ValidarRenglon_Faltas_o_Parciales(obj_tipo_examen, dgv_datos, ren_modificando, col_modificando, obj_tipo_validacion, iniciar_validacion, "DOWN", bandera)
+                                        ValidarRenglon_Faltas_o_Parciales(obj_tipo_examen, dgv_datos, ren_modificando, col_modificando, obj_tipo_validacion, iniciar_validacion, "DOWN", bandera, ordinario)
                                         iniciar_validacion = True
                                         ''Se envia el mensaje para renovar el aspectoo de la celda
                                         If dgv_datos.Focused Then

@@ -286,40 +286,6 @@ Partial Public Class FCapturaCalificaciones_Cybefen
         Return False
     End Function
 
-    ''' <summary>
-    ''' Only used for partials. Odd column indexes hold grades and even ones hold absences. Only the
-    ''' column being edited is left writable. From an absences column, DOWN goes back to the grade
-    ''' column at row 0 with PARCIALES validation, and other keys do nothing. From a grade column,
-    ''' UP moves to the absences column at the last row and any other key moves there at row 0, with
-    ''' FALTAS validation.
-    ''' </summary>
-    Private Sub ValidarRenglon_Faltas_o_Parciales(ByRef obj_tipo_examen As Comunes.TIPOSEXAMEN_MEDICINA, ByRef dgv_datos As DataGridView, ByRef ren_modificando As Short, ByRef col_modificando As Short, ByRef obj_tipo_validacion As Comunes.TIPO_VALIDACION, ByRef iniciar_validacion As Boolean, ByVal tecla As String, ByVal habilitar_celda As Boolean)
-        If Not Me.ordinario Then
-            If col_modificando Mod 2 = 0 Then
-                If tecla = "DOWN" Then
-                    iniciar_validacion = False
-                    dgv_datos.Columns(col_modificando).ReadOnly = True
-                    ren_modificando = 0
-                    col_modificando = col_modificando - 1
-                    dgv_datos.Columns(col_modificando).ReadOnly = False
-                    dgv_datos.RefreshEdit()
-                    obj_tipo_validacion = Comunes.TIPO_VALIDACION.PARCIALES
-                End If
-            Else
-                iniciar_validacion = False
-                dgv_datos.Columns(col_modificando).ReadOnly = True
-                If tecla = "UP" Then
-                    ren_modificando = dgv_datos.Rows.Count - 1
-                Else
-                    ren_modificando = 0
-                End If
-                col_modificando = col_modificando + 1
-                dgv_datos.Columns(col_modificando).ReadOnly = False
-                dgv_datos.RefreshEdit()
-                obj_tipo_validacion = Comunes.TIPO_VALIDACION.FALTAS
-            End If
-        End If
-    End Sub
 
     Private Sub Mostrar_Diagolo_NumeroParciales(ByVal parcialesxmateria As Short, ByRef mostrar_dialgo As Boolean, ByRef no_clases_impartidas As Short, ByVal ordinario As Boolean)
 

@@ -500,7 +500,7 @@ Partial Public Class FCapturaCalificaciones_Ext
                                 ' Catch below then reports it as "only numbers".
                                 val_aprobada = dgv_datos.Rows(ren_modificando).Cells(col_modificando).Value
 
-                                If Not Validar_Calificacion_Numerica(val_aprobada) Then
+                                If Not OBJ_COMUNES_CALIF.Validar_Calificacion_Numerica(val_aprobada) Then
                                     invalidar = True
                                     MessageBox.Show("Caracter NO Permitido", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                     Return RET_VAL.INCORRECTO
@@ -549,7 +549,7 @@ Partial Public Class FCapturaCalificaciones_Ext
                             ' judged by its rounded value.
                             val_aprobada = CInt(dgv_datos.Rows(ren_modificando).Cells(col_modificando).Value)
 
-                            If Not Validar_Calificacion_Numerica(val_aprobada) Then
+                            If Not OBJ_COMUNES_CALIF.Validar_Calificacion_Numerica(val_aprobada) Then
                                 invalidar = True
                                 MessageBox.Show("Caracter NO Permitido", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                                 Return RET_VAL.INCORRECTO

@@ -176,23 +176,6 @@ Partial Public Class FCapturaCalificaciones_Ext
         Return True 'notifico que esta BIEN EL VALOR
     End Function
 
-    Private Function Validar_Calificacion_Numerica(ByVal calificacion As String) As Boolean
-        Try
-
-            ' Only the characters are checked, not the format. An empty string returns True. A
-            ' null string throws on Length and returns False from the Catch.
-            For i As Int16 = 0 To calificacion.Length - 1
-                If Not Char.IsDigit(calificacion(i)) AndAlso CStr(calificacion(i)) <> "." Then
-                    Return False
-                End If
-            Next
-
-        Catch ex As Exception
-            Return False
-        End Try
-        Return True
-    End Function
-
     Private Function Validar_Datos_Kardex(ByVal obj_tipo_examen As TIPOSEXAMEN_MEDICINA, ByVal tb_no_acta As TextBox, ByVal dt_fecha_acta As DateTimePicker, ByRef existen_datos As Boolean, ByRef no_Acta As String, ByRef fecha_acta As String) As Boolean
         ' A record number of more than three characters needs the date picker checked. A checked
         ' date needs at least three characters, so a three-character number passes both tests.

@@ -38,9 +38,7 @@ Partial Public Class FCapturaCalificaciones_Laboratorio
         DT_Ingles = OBJ_COMUNES_CALIF.Regresa_Claves_Ingles_TE(My.Settings.conexion)
         OBJ_COMUNES_CALIF.Regresa_NivelServicioSocial(DS_Datos.Tables(8), nivel_servicio_social)
         bandera_es_servicio_social = DS_Datos.Tables(8).Rows.Count > 0
-        If DS_Datos.Tables(9).Rows.Count > 0 Then
-            parcialesxmateria = DS_Datos.Tables(9).Rows(0).Item("parcialesxmateria")
-        End If
+        Regresa_NumeroExamenesxParcial(DS_Datos.Tables(9), parcialesxmateria)
         DT_Inscripciones = DS_Datos.Tables(6)
         DT_Faltas = DS_Datos.Tables(7)
         DT_materias1examen = DS_Datos.Tables(14)

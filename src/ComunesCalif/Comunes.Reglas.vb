@@ -152,14 +152,17 @@ Namespace Global.ComunesCalif
             Return valor.ToString(IIf(web, "00.0", "0.0"), Globalization.CultureInfo.InvariantCulture)
         End Function
 
-        ''' <summary>Only digits and "." (twin of FCapturaCalificaciones_Ext's own check).</summary>
         Public Function Validar_Calificacion_Numerica(ByVal calificacion As String) As Boolean
             Try
+
+                ' Only the characters are checked, not the format. An empty string returns True. A
+                ' null string throws on Length and returns False from the Catch.
                 For i As Int16 = 0 To calificacion.Length - 1
                     If Not Char.IsDigit(calificacion(i)) AndAlso CStr(calificacion(i)) <> "." Then
                         Return False
                     End If
                 Next
+
             Catch ex As Exception
                 Return False
             End Try

@@ -85,6 +85,7 @@ Module FCapturaCalificacionesCybefenTests
                   f.b_guardar.PerformClick()
               End Sub)
         f.ShowDialog()
+        f.Dispose()
         Cierto(Mensajes.Any(Function(m) m.Contains("menos de 100%")), "90% no se guarda")
         Igual("1,40,0;2,60,0", Consulta("SELECT numero_parcial, ponderacion, es_fraccion FROM ponderaciones WHERE clave_grupo = 'M92' ORDER BY numero_parcial"))
     End Sub
