@@ -203,6 +203,37 @@ Module Captura_Calificaciones_MEDICINA
         End If
     End Sub
 
+    Public Sub Habilita_Controles_Parciales(ByVal ordinario As Boolean, ByVal chb_no_faltas As CheckBox, ByVal gb_no_clases As GroupBox)
+        ' For ordinario the classes group is hidden rather than disabled.
+        If Not ordinario Then
+            chb_no_faltas.Enabled = True
+            chb_no_faltas.Refresh()
+            gb_no_clases.Enabled = True
+        Else
+            gb_no_clases.Visible = False
+            gb_no_clases.Refresh()
+        End If
+    End Sub
+
+    Public Sub Mostrar_Diagolo_NumeroParciales(ByVal parcialesxmateria As Short, ByRef mostrar_dialgo As Boolean, ByRef no_clases_impartidas As Short, ByVal ordinario As Boolean, ByVal lab_no_clases As Label, ByVal tb_no_clases As TextBox, ByVal chb_no_faltas As CheckBox, ByVal obj_tipo_examen As Short, ByVal no_clases_p1 As Short)
+
+        lab_no_clases.Text = "Parcial " & obj_tipo_examen.ToString
+        'reasignar el numeor de la clase impartidas
+        lab_no_clases.Visible = True
+        lab_no_clases.Refresh()
+        tb_no_clases.Visible = True
+        tb_no_clases.Refresh()
+        chb_no_faltas.Visible = True
+        chb_no_faltas.Refresh()
+        ' A nonzero no_clases_p1 is reused as the classes-taught count, and the dialog flag is
+        ' cleared.
+        If no_clases_p1 <> 0 Then
+            mostrar_dialgo = False
+            no_clases_impartidas = no_clases_p1
+        End If
+
+    End Sub
+
     ''' <summary>
     ''' In the weighted grid the partials hold the grade in the odd column and the absences in the
     ''' even one (COLUMNAS.FP1 = 3, P1 = 4); the ordinario capture has no absences.

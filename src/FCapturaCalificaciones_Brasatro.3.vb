@@ -264,18 +264,6 @@ Partial Public Class FCapturaCalificaciones_Brasatro
         sqlconexion = New SqlConnection(My.Settings.conexion.ToString)
     End Sub
 
-    Private Sub Habilita_Controles_Parciales(ByVal ordinario As Boolean)
-        ' For ordinario the classes group is hidden rather than disabled.
-        If Not ordinario Then
-            Me.chb_no_faltas.Enabled = True
-            Me.chb_no_faltas.Refresh()
-            Me.gb_no_clases.Enabled = True
-        Else
-            Me.gb_no_clases.Visible = False
-            Me.gb_no_clases.Refresh()
-        End If
-    End Sub
-
     Public Sub New(ByVal cadena_conexion As String, ByVal ciclo_escolar As String, ByVal priodo As String, ByVal cve_materia As String, ByVal grupo As String, ByVal rpeprofesor As String, ByVal nombre_captura As String, ByVal tipo_examen_capturar As Comunes.TIPOSEXAMEN_MEDICINA, ByVal nombre_materia As String, ByVal nombre_profesor As String, ByVal horario As String, ByVal nivel_materia1 As Short, ByVal parcialesxmateria1 As Short, ByVal ordinario1 As Boolean, ByVal carrera1 As String, ByVal plan1 As Short, ByVal facultad1 As String, ByVal grado As Char, ByVal obj_caso_ponderacion1 As Short)
         InitializeComponent()
         obj_caso_ponderacion = CType(obj_caso_ponderacion1, Comunes.CASOS_PONDERACION)
@@ -320,7 +308,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
         ' My.Settings.conexion.
         My.Settings.ChangeConnectionString = cadena_conexion
         sqlconexion = New SqlConnection(My.Settings.conexion.ToString)
-        Habilita_Controles_Parciales(ordinario)
+        Habilita_Controles_Parciales(ordinario, Me.chb_no_faltas, Me.gb_no_clases)
         ' Ordinario with exam type 1 enables the ordinario group and disables the classes group.
         ' For faculties 009 and 824 the exam type is then replaced by 9, so everything after this
         ' uses 9, not the value passed in.
@@ -356,24 +344,6 @@ Partial Public Class FCapturaCalificaciones_Brasatro
     End Function
 
 
-    Private Sub Mostrar_Diagolo_NumeroParciales(ByVal parcialesxmateria As Short, ByRef mostrar_dialgo As Boolean, ByRef no_clases_impartidas As Short, ByVal ordinario As Boolean)
-
-        Me.lab_no_clases.Text = "Parcial " & Me.obj_tipo_examen.ToString
-        'reasignar el numeor de la clase impartidas
-        Me.lab_no_clases.Visible = True
-        Me.lab_no_clases.Refresh()
-        Me.tb_no_clases.Visible = True
-        Me.tb_no_clases.Refresh()
-        Me.chb_no_faltas.Visible = True
-        Me.chb_no_faltas.Refresh()
-        ' A nonzero no_clases_p1 is reused as the classes-taught count, and the dialog flag is
-        ' cleared.
-        If Me.no_clases_p1 <> 0 Then
-            mostrar_dialogo = False
-            no_clases_impartidas = Me.no_clases_p1
-        End If
-
-    End Sub
 
 
 

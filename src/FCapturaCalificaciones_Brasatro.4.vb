@@ -163,7 +163,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
         If ordinario = False Then 'Conservo esta validacion pra evitar lanzar el formulario de clases impartidas cuando es materia integradora por ejemplo fisica
             ' Runs only when the load is not ordinario. For ordinario, mostrar_dialgo and
             ' no_clases_impartidas keep whatever the caller passed in.
-            Mostrar_Diagolo_NumeroParciales(parcialesxmateria, mostrar_dialgo, no_clases_impartidas, ordinario)
+            Mostrar_Diagolo_NumeroParciales(parcialesxmateria, mostrar_dialgo, no_clases_impartidas, ordinario, Me.lab_no_clases, Me.tb_no_clases, Me.chb_no_faltas, Me.obj_tipo_examen, Me.no_clases_p1)
         End If
 
         Return True

@@ -95,7 +95,7 @@ Partial Public Class FCapturaCalificaciones_Cybefen
         ' The dialog about the number of partials is only prepared when the capture is not
         ' ordinario.
         If Not ordinario Then
-            Mostrar_Diagolo_NumeroParciales(parcialesxmateria, mostrar_dialgo, no_clases_impartidas, ordinario)
+            Mostrar_Diagolo_NumeroParciales(parcialesxmateria, mostrar_dialgo, no_clases_impartidas, ordinario, Me.lab_no_clases, Me.tb_no_clases, Me.chb_no_faltas, Me.obj_tipo_examen, Me.no_clases_p1)
         End If
         Return True
     End Function

@@ -239,7 +239,7 @@ Partial Public Class FCapturaCalificaciones_Cybefen
         ' My.Settings.conexion.
         My.Settings.ChangeConnectionString = cadena_conexion
         sqlconexion = New SqlConnection(My.Settings.conexion.ToString)
-        Habilita_Controles_Parciales(ordinario)
+        Habilita_Controles_Parciales(ordinario, Me.chb_no_faltas, Me.gb_no_clases)
         ' Ordinario with exam type 1 enables the ordinario group and disables the classes group.
         ' For faculties 009 and 092 the exam type is then replaced by 9, so everything after this
         ' uses 9, not the value passed in.
@@ -263,18 +263,6 @@ Partial Public Class FCapturaCalificaciones_Cybefen
         bandera_es_servicio_social = False
     End Sub
 
-    Private Sub Habilita_Controles_Parciales(ByVal ordinario As Boolean)
-        ' For ordinario the classes group is hidden rather than disabled.
-        If Not ordinario Then
-            Me.chb_no_faltas.Enabled = True
-            Me.chb_no_faltas.Refresh()
-            Me.gb_no_clases.Enabled = True
-        Else
-            Me.gb_no_clases.Visible = False
-            Me.gb_no_clases.Refresh()
-        End If
-    End Sub
-
     Protected Overrides Function ProcessCmdKey(ByRef msg As System.Windows.Forms.Message, ByVal keyData As System.Windows.Forms.Keys) As Boolean
         Dim es_condicion As Boolean
         ' Always returns False, so the grid and form still get normal key handling after
@@ -285,26 +273,6 @@ Partial Public Class FCapturaCalificaciones_Cybefen
         End If
         Return False
     End Function
-
-
-    Private Sub Mostrar_Diagolo_NumeroParciales(ByVal parcialesxmateria As Short, ByRef mostrar_dialgo As Boolean, ByRef no_clases_impartidas As Short, ByVal ordinario As Boolean)
-
-        Me.lab_no_clases.Text = "Parcial " & Me.obj_tipo_examen.ToString
-        'reasignar el numeor de la clase impartidas
-        Me.lab_no_clases.Visible = True
-        Me.lab_no_clases.Refresh()
-        Me.tb_no_clases.Visible = True
-        Me.tb_no_clases.Refresh()
-        Me.chb_no_faltas.Visible = True
-        Me.chb_no_faltas.Refresh()
-        ' A nonzero no_clases_p1 is reused as the classes-taught count, and the dialog flag is
-        ' cleared.
-        If Me.no_clases_p1 <> 0 Then
-            mostrar_dialogo = False
-            no_clases_impartidas = Me.no_clases_p1
-        End If
-
-    End Sub
 
     ''' <summary>
     ''' Ends the capture: the grid becomes read-only and validation stops (0, when the key handler
