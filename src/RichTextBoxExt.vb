@@ -6,7 +6,7 @@ Public Enum TextAlign As Integer
     Justify = 4
 End Enum
 
-''' <summary>RichTextBox whose selection can also be justified.</summary>
+''' <summary>RichTextBox whose SelectionAlignment takes a TextAlign; Justify is shown left aligned.</summary>
 Public Class RichTextBoxExt
     Inherits RichTextBox
 
