@@ -174,6 +174,12 @@ CREATE TABLE materias_detalle (
     un_examen int
 );
 
+-- Names of the enrolment modalities (procedure Regresa_Lista_Materias_Revalidadas).
+CREATE TABLE tipos_modalidad (
+    id_tipo_modalidad int,
+    modalidad varchar(30)
+);
+
 -- issue 6
 
 -- issue 7

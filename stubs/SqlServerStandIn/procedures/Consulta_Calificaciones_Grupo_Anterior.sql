@@ -1,4 +1,4 @@
--- Consulta_Calificaciones_Grupo_Anterior: the grades a student brings from the group of the subject
+-- The grades a student brings from the group of the subject
 -- he attended before @ciclo/@periodo (the latest one), with that group's weighting of each partial.
 -- Parameters: @clave_unica, @clave_materia, @ciclo, @periodo.
 -- Columns: clave_unica, clave_materia, clave_grupo, numero_parcial, calificacion, ponderacion, es_fraccion.

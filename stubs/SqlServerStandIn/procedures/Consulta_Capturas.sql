@@ -1,4 +1,4 @@
--- Consulta_Capturas: everything a capture screen loads for one group (Comunes.Consulta_Capturas_BD).
+-- Everything a capture screen loads for one group (Comunes.Consulta_Capturas_BD).
 -- Parameters: @ciclo, @periodo, @grupo, @clave_materia, @captura, @ordinario (0 partial capture, 1 ordinary capture).
 -- The screens read the result sets BY POSITION; keep this order and these column names.
 -- ordinario is True for the stages 9 and 10 (captured in ordinary capture), False for the others.

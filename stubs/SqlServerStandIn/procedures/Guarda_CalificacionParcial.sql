@@ -1,5 +1,6 @@
 -- Writes one student's grade of a stage (type 8 partial numero_parcial 1..6, 9 partial average,
--- 10 ordinary exam) into alumnos_parciales, unpublished, replacing the one it had. Answers 1.
+-- 10 ordinary exam) into alumnos_parciales, unpublished, replacing the one it had.
+-- Answers 1 if the row was written, -1 if not.
 
 DELETE FROM alumnos_parciales
 WHERE clave_unica = @clave_unica AND clave_materia = @clave_materia AND clave_grupo = @clave_grupo
@@ -17,4 +18,4 @@ VALUES (@clave_unica, @clave_materia, @clave_grupo, @ciclo, @periodo,
         @fecha_aplicacion_examen, @fecha_entrega_calificaciones,
         @modifico, datetime('now'));
 
-SELECT 1 AS resultado;
+SELECT CASE WHEN changes() = 1 THEN 1 ELSE -1 END AS resultado;

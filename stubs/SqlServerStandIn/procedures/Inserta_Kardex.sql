@@ -1,5 +1,5 @@
 -- Writes (or rewrites) a student's kardex grade of one exam (1 ordinario, 2 extraordinario,
--- 3 titulo) for the subject and group. Answers 1.
+-- 3 titulo) for the subject and group. Answers 1 if the row was written, -1 if not.
 
 DELETE FROM kardex
 WHERE clave_unica = @clave_unica AND clave_materia = @clave_materia AND clave_grupo = @clave_grupo
@@ -15,4 +15,4 @@ VALUES (@clave_unica, @clave_materia, @clave_grupo, @ciclo, @periodo, @rpe,
         @fecha_entrega_calificaciones, CAST(strftime('%m', @fecha_entrega_calificaciones) AS int),
         @modifico, datetime('now'));
 
-SELECT 1 AS resultado;
+SELECT CASE WHEN changes() = 1 THEN 1 ELSE -1 END AS resultado;
