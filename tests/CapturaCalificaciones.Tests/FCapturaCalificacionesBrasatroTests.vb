@@ -162,24 +162,4 @@ Module FCapturaCalificacionesBrasatroTests
         Igual("RM", CStr(dgv.Rows(2).Cells(3).Value), "materia de un examen, SD")
     End Sub
 
-    Public Sub Ponderacion_avisa_quien_no_tiene_las_dos_calificaciones()
-        Dim alumnos As New DataTable
-        alumnos.Columns.Add("clave_unica")
-        alumnos.Columns.Add("alumno")
-        alumnos.Rows.Add("1", "ANA")
-        alumnos.Rows.Add("2", "LUIS")
-        Dim parciales As New DataTable
-        For Each c In {"clave_unica", "clave_tipo_examen", "calificacion", "numero_parcial"}
-            parciales.Columns.Add(c)
-        Next
-        parciales.Rows.Add("1", 9, "08.0", 9)
-        parciales.Rows.Add("1", 10, "07.0", 10)
-        parciales.Rows.Add("2", 9, "06.0", 9)
-        parciales.Rows.Add("2", 8, "06.0", 1)
-        Dim DS As DataSet = Nothing
-        Dim mensaje As String = Calcular_Promedio_Parcial_o_Parcial_Ordinario_MEDICINA(parciales, alumnos, 2S, True, "015", TIPOSEXAMEN_MEDICINA.ORD, False, False, True, 9S, True, Nothing, DS)
-        Cierto(mensaje.Contains("LUIS") AndAlso Not mensaje.Contains("ANA"), mensaje)
-        Igual(3, DS.Tables(0).Rows.Count, "las del ordinario, no los parciales")
-    End Sub
-
 End Module

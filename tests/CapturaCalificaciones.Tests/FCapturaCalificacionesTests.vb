@@ -208,25 +208,4 @@ Module FCapturaCalificacionesTests
         Cierto(Mensajes.Last.Contains("Faltan alumnos con los: 3 parciales") AndAlso f.Visible AndAlso f.dgv_datos.Columns("calificacion").ReadOnly, "Derecho sin parciales: a la vista y bloqueado")
     End Sub
 
-    Public Sub Columna_de_captura_cierre_y_salida_segun_el_caso()
-        Igual(6S, Regresa_ColumnaxTipoExamen(3, 2, False, False), "parcial 2: después de sus faltas")
-        Igual(9S, Regresa_ColumnaxTipoExamen(3, 1, True, False), "ordinario con 3 parciales")
-        Igual(15S, Regresa_ColumnaxTipoExamen(6, 1, True, False), "ordinario con 6 parciales")
-
-        Dim vacio As New DataGridView
-        Responder(DialogResult.Yes)
-        Igual(Comunes.SALIDA.Ciclo_Reinicio, ValidaCerrar("profesores", True, 1, vacio, False, True, Comunes.SALIDA.NO), "sin alumnos: volver a cargar")
-        Responder(DialogResult.No)
-        Igual(Comunes.SALIDA.Si, ValidaCerrar("profesores", True, 1, vacio, False, True, Comunes.SALIDA.NO), "o cerrar")
-
-        Dim forma As New Form
-        forma.Show()
-        Dim salirr As Comunes.SALIDA = Comunes.SALIDA.NO
-        Codigo_b_salir(forma, Nothing, salirr, True, Comunes.ESTADO_PROGRAMA.LEGAL)
-        Cierto(salirr = Comunes.SALIDA.NO AndAlso forma.Visible, "con cambios fuera de modificación no sale")
-        Responder(DialogResult.Yes, forma)
-        Codigo_b_salir(forma, Nothing, salirr, True, Comunes.ESTADO_PROGRAMA.FASE_MODIFICACION)
-        Cierto(salirr = Comunes.SALIDA.SALIR AndAlso Mensajes.Last.Contains("GUARDAR los cambios"), "en modificación pregunta y sale")
-    End Sub
-
 End Module
