@@ -83,7 +83,6 @@ INSERT INTO alumnos_parciales VALUES
     (100003, 1234, 'A01', '2026-2027', '01', 9, 9, '8', 0, 0, 0, 0, 2020, '001', 2024, '2026-12-01 00:00:00', '2026-12-02 00:00:00', 'captura', '2026-12-02 10:00:00');
 
 -- 100002 took subject 1234 before in group B01 of 2025-2026 02, weighted 40/60.
-INSERT INTO grupos VALUES (1234, 'B01', '2025-2026', '02', 5555);
 INSERT INTO inscripciones VALUES (100002, 1234, 'B01', '2025-2026', '02', 2020, '001', 2024, 1);
 INSERT INTO ponderaciones VALUES
     ('2025-2026', '02', 'B01', 1234, 5555, 1, 40, 0, 1),
@@ -194,7 +193,6 @@ INSERT INTO kardex VALUES
 -- with their payments. 200001 brings partials 6 and 4 from group E00 of 2025-2026/02, weighted
 -- 60 and 40 there; 200003 has no earlier group. 200002 has a parcial extraordinario (type 11),
 -- which faculty 009 lists too. Group E02 has no students.
-INSERT INTO materias VALUES (9010, 'Farmacologia', 2020, '009', 1);
 INSERT INTO grupos VALUES (9010, 'E01', '2026-2027', '01', 5555), (9010, 'E02', '2026-2027', '01', 5555);
 INSERT INTO alumnos VALUES
     (200001, 'GARCIA LUNA PEDRO', 2020, '009', 2023),
@@ -203,8 +201,7 @@ INSERT INTO alumnos VALUES
 INSERT INTO inscripciones VALUES
     (200001, 9010, 'E01', '2026-2027', '01', 2020, '009', 2023, 1),
     (200002, 9010, 'E01', '2026-2027', '01', 2020, '009', 2023, 1),
-    (200003, 9010, 'E01', '2026-2027', '01', 2020, '009', 2023, 1),
-    (200001, 9010, 'E00', '2025-2026', '02', 2020, '009', 2023, 1);
+    (200003, 9010, 'E01', '2026-2027', '01', 2020, '009', 2023, 1);
 INSERT INTO pagos VALUES
     (200001, '2026-2027', '01', 'R-2001', 1, 0),
     (200002, '2026-2027', '01', 'R-2002', 1, 0),

@@ -6,6 +6,7 @@ Module Respuestas
 
     Private pendientes As New Queue(Of Action(Of Form))
     Private vistos As New List(Of String)
+    Private respondidas As New List(Of Form)
     Private WithEvents reloj As New Timer() With {.Interval = 100}
     Private ignorar As Form
 
@@ -39,6 +40,7 @@ Module Respuestas
         For Each f As Form In Application.OpenForms.Cast(Of Form)().Reverse().ToArray()
             If f.Visible AndAlso f IsNot ignorar Then
                 vistos.Add(TextoDe(f))
+                respondidas.Add(f)
                 Dim accion As Action(Of Form) = pendientes.Dequeue()
                 ' Run after this tick returns, so a box that the action opens gets its answer too.
                 f.BeginInvoke(New MethodInvoker(Sub() accion(f)))
@@ -58,13 +60,17 @@ Module Respuestas
         Return texto
     End Function
 
-    ''' <summary>Forgets pending answers and closes what a test left open.</summary>
+    ''' <summary>
+    ''' Forgets pending answers and disposes, here on the UI thread, the dialogs answered and what a
+    ''' test left open: a closed dialog left to the finalizer thread can crash libgdiplus.
+    ''' </summary>
     Sub CerrarFormas()
         pendientes.Clear()
         reloj.Stop()
-        For Each f As Form In Application.OpenForms.Cast(Of Form)().ToArray()
+        For Each f As Form In respondidas.Concat(Application.OpenForms.Cast(Of Form)()).ToArray()
             f.Dispose()
         Next
+        respondidas.Clear()
     End Sub
 
 End Module
