@@ -1,6 +1,7 @@
 -- Receipt numbers of the students enrolled in the subject with the professor @rpe in the cycle:
 -- clave_unica, no_recibo (NULL when the student has none). @mes and @tipo_examen (the exam the
 -- receipt pays) are accepted; the stand-in keeps one receipt per student and cycle.
+
 SELECT DISTINCT i.clave_unica, p.no_recibo
 FROM inscripciones i
 JOIN grupos g ON g.clave_materia = i.clave_materia AND g.clave_grupo = i.clave_grupo

@@ -1,5 +1,6 @@
 -- The weighting (numero_parcial, ponderacion, es_fraccion) of the group in which the student took
 -- the subject in the period before the last one they are enrolled in; no rows when there is none.
+
 SELECT p.numero_parcial, p.ponderacion, p.es_fraccion
 FROM inscripciones i
 JOIN ponderaciones p ON p.clave_materia = i.clave_materia AND p.clave_grupo = i.clave_grupo

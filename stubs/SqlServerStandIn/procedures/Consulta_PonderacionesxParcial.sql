@@ -6,6 +6,7 @@
 -- 3 the weighting of the subject captured: numero_parcial, ponderacion, es_fraccion;
 -- 4 the group's students: clave_unica;
 -- 5 their published partial grades of the kardex subject: clave_unica, numero_parcial, calificacion.
+
 SELECT numero_parcial, ponderacion, es_fraccion, id_casosponderacion
 FROM ponderaciones
 WHERE clave_ciclo_escolar = @ciclo AND periodo = @periodo AND clave_grupo = @grupo

@@ -1,4 +1,5 @@
 -- The student's kardex rows of the subject in any cycle, for the plan, degree and generation.
+
 SELECT clave_unica, clave_materia, clave_grupo, clave_ciclo_escolar, periodo, clave_tipo_examen,
        calificacion, estado_materia, numero_acta, fecha_acta
 FROM kardex

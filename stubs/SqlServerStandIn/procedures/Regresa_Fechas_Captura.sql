@@ -2,6 +2,7 @@
 -- (numero_parcial = @tipo_examen, stages 9 and 10 belonging to ordinary capture), then, in
 -- ordinary capture, its kardex rows of that exam type (of month @mes unless it is 0).
 -- Columns: fecha_aplicacion_examen, fecha_entrega_calificaciones, numero_acta, fecha_acta.
+
 SELECT fecha_aplicacion_examen, fecha_entrega_calificaciones, numero_acta, fecha_acta FROM (
     SELECT 1 AS orden, fecha_aplicacion_examen, fecha_entrega_calificaciones,
            NULL AS numero_acta, NULL AS fecha_acta

@@ -1,6 +1,7 @@
 -- The other exams of the group that were applied on the day of @fecha_aplicacion, one row each
 -- (examen: its name). In partial capture (@ordinario 0) the partial @tipo_examen itself is not
 -- another exam; in ordinary capture the kardex exam @tipo_examen is not.
+
 SELECT examen FROM (
     SELECT DISTINCT 1 AS orden, numero_parcial AS numero,
            CASE clave_tipo_examen WHEN 8 THEN 'parcial ' || numero_parcial
