@@ -46,14 +46,13 @@ INSERT INTO kardex VALUES
     (100003, 1234, 'A01', '2026-2027', '01', 5555, 1, '8', 'A', 2020, '001', 2024, '000101', '2026-12-14 00:00:00', '2026-12-10 00:00:00', '2026-12-14 00:00:00', 12, 'captura', '2026-12-14 10:00:00');
 
 -- Partial 1 (type 8) published for four students; partial 2 saved but not published for
--- 100004; a type 11 (extraordinario partial) for 100002.
+-- 100004.
 INSERT INTO alumnos_parciales VALUES
     (100001, 1234, 'A01', '2026-2027', '01', 1, 8, '9', 0, 30, 0, 1, 2020, '001', 2024, '2026-09-25 00:00:00', '2026-09-30 00:00:00', 'captura', '2026-09-30 10:00:00'),
     (100002, 1234, 'A01', '2026-2027', '01', 1, 8, '6', 2, 30, 0, 1, 2020, '001', 2024, '2026-09-25 00:00:00', '2026-09-30 00:00:00', 'captura', '2026-09-30 10:00:00'),
     (100003, 1234, 'A01', '2026-2027', '01', 1, 8, '8', 1, 30, 0, 1, 2020, '001', 2024, '2026-09-25 00:00:00', '2026-09-30 00:00:00', 'captura', '2026-09-30 10:00:00'),
     (100004, 1234, 'A01', '2026-2027', '01', 1, 8, '7', 0, 30, 0, 1, 2020, '001', 2024, '2026-09-25 00:00:00', '2026-09-30 00:00:00', 'captura', '2026-09-30 10:00:00'),
-    (100004, 1234, 'A01', '2026-2027', '01', 2, 8, '8', 0, 28, 0, 0, 2020, '001', 2024, '2026-10-30 00:00:00', '2026-11-04 00:00:00', 'captura', '2026-11-04 10:00:00'),
-    (100002, 1234, 'A01', '2026-2027', '01', 11, 11, '6', 0, 0, 0, 1, 2020, '001', 2024, '2027-01-08 00:00:00', '2027-01-11 00:00:00', 'captura', '2027-01-11 10:00:00');
+    (100004, 1234, 'A01', '2026-2027', '01', 2, 8, '8', 0, 28, 0, 0, 2020, '001', 2024, '2026-10-30 00:00:00', '2026-11-04 00:00:00', 'captura', '2026-11-04 10:00:00');
 
 INSERT INTO ponderaciones VALUES
     ('2026-2027', '01', 'A01', 1234, 5555, 1, 50, 0, 1),
@@ -77,13 +76,13 @@ INSERT INTO materias VALUES (4321, 'Ingles I', 2020, '001', 2);
 INSERT INTO materias_detalle VALUES
     (1234, 10, 3, NULL, 0, 0),
     (4321, 20, 2, NULL, 1, 1);
+INSERT INTO tipos_modalidad VALUES (5, 'REVALIDACION'), (6, 'EQUIVALENCIA');
 
 -- An unpublished promedio parcial (type 9, captured in ordinary capture) of 100003.
 INSERT INTO alumnos_parciales VALUES
     (100003, 1234, 'A01', '2026-2027', '01', 9, 9, '8', 0, 0, 0, 0, 2020, '001', 2024, '2026-12-01 00:00:00', '2026-12-02 00:00:00', 'captura', '2026-12-02 10:00:00');
 
 -- 100002 took subject 1234 before in group B01 of 2025-2026 02, weighted 40/60.
-INSERT INTO grupos VALUES (1234, 'B01', '2025-2026', '02', 5555);
 INSERT INTO inscripciones VALUES (100002, 1234, 'B01', '2025-2026', '02', 2020, '001', 2024, 1);
 INSERT INTO ponderaciones VALUES
     ('2025-2026', '02', 'B01', 1234, 5555, 1, 40, 0, 1),
@@ -194,7 +193,6 @@ INSERT INTO kardex VALUES
 -- with their payments. 200001 brings partials 6 and 4 from group E00 of 2025-2026/02, weighted
 -- 60 and 40 there; 200003 has no earlier group. 200002 has a parcial extraordinario (type 11),
 -- which faculty 009 lists too. Group E02 has no students.
-INSERT INTO materias VALUES (9010, 'Farmacologia', 2020, '009', 1);
 INSERT INTO grupos VALUES (9010, 'E01', '2026-2027', '01', 5555), (9010, 'E02', '2026-2027', '01', 5555);
 INSERT INTO alumnos VALUES
     (200001, 'GARCIA LUNA PEDRO', 2020, '009', 2023),
