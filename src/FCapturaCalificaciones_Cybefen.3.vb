@@ -424,6 +424,7 @@ Partial Public Class FCapturaCalificaciones_Cybefen
 
 #Region "Codigo B_cancelar"
     Private Sub Codigo_b_cancelar(ByRef dgv_datos As DataGridView, ByVal obj_tipo_examen As Comunes.TIPOSEXAMEN_MEDICINA, ByVal clave_ciclo_escolar As String, ByVal periodo As String, ByVal clave_materia As String, ByVal clave_grupo As String, ByVal rpe_profesor As String, ByVal captura_calificacion As String, ByVal tb_no_acta As String, ByVal dt_fecha_acta As String, ByVal col_modificando As Short, ByVal ren_modificando As Short, ByRef lab_guardando As Label, ByRef modifico As Boolean, ByVal no_clases_impartidas As Short)
+        Generales.Codigo_b_cancelar(dgv_datos, obj_tipo_examen, clave_ciclo_escolar, periodo, clave_materia, clave_grupo, rpe_profesor, captura_calificacion, col_modificando, ren_modificando, lab_guardando, modifico, no_clases_impartidas)
     End Sub
 #End Region
 
