@@ -164,29 +164,10 @@ Partial Public Class FCapturaCalificaciones
     ''' ordinary column. Students without all partials are left as they are and reported.
     ''' </summary>
     Private Function Calcular_Promedio_Ordinario(ByVal DT_Parciales As DataTable, ByVal DT_Alumnos As DataTable, ByVal parcialesxmateria As Short, ByVal ordinario As Boolean, ByVal facultad As String, ByVal obj_tipo_examen As Short, ByVal lclave_materia_kardex_ponderacion As ArrayList, ByVal plan As Short, ByVal carrera As String) As String
-        Dim faltan As Boolean = False
         If ordinario = False OrElse Not dgv_datos.Columns.Contains("calificacion") Then
             Return ""
         End If
-        For Each row As DataGridViewRow In dgv_datos.Rows
-            Dim suma As Double = 0
-            Dim contador As Short = 0
-            For Each parcial As DataRow In DT_Parciales.Rows
-                If CStr(parcial.Item("clave_unica")).Trim = CStr(row.Cells("clave_unica").Value).Trim AndAlso parcial.Item("clave_tipo_examen") = 8 AndAlso IsNumeric(parcial.Item("calificacion")) Then
-                    suma += CDbl(parcial.Item("calificacion"))
-                    contador += 1
-                End If
-            Next
-            If contador >= parcialesxmateria AndAlso contador > 0 Then
-                row.Cells("calificacion").Value = OBJ_COMUNES_CALIF.Formatear_Calificacion_WEB(Math.Round(suma / contador, 1).ToString("0.0", Globalization.CultureInfo.InvariantCulture), facultad, obj_tipo_examen, ordinario, True)
-            Else
-                faltan = True
-            End If
-        Next
-        If faltan Then
-            Return "Existen Alumnos que NO tienen TODOS los PARCIALES." & ControlChars.CrLf & ControlChars.CrLf & "¿ Desea, aún así, calcular el PROMEDIO ?"
-        End If
-        Return ""
+        Return Promediar_Parciales(dgv_datos, DT_Parciales, parcialesxmateria, Nothing, OBJ_COMUNES_CALIF, facultad, obj_tipo_examen)
     End Function
 
     ''' <summary>

@@ -142,40 +142,11 @@ Partial Public Class FCapturaCalificaciones_Laboratorio
     ''' partials are reported; promedio False when the calculation could not be done.
     ''' </summary>
     Private Function Calcular_Promedio(ByVal DT_Parciales As DataTable, ByVal DT_Alumnos As DataTable, ByVal parcialesxmateria As Short, ByVal DS_Ponderaciones As DataSet, ByRef promedio As Boolean, ByVal OBJ_COMUNES_CALIF As ComunesCalif.Comunes, ByVal obj_caso_ponderacion As Short, ByVal num_parciales_kardex As ArrayList, ByVal DT_Ponderacion As DataTable) As String
-        Dim faltan As Boolean = False
         If Not dgv_datos.Columns.Contains("calificacion") Then
             promedio = False
             Return "NO es posible calcular el PROMEDIO en la captura de parciales."
         End If
-        For Each row As DataGridViewRow In dgv_datos.Rows
-            Dim suma As Double = 0
-            Dim pesos As Double = 0
-            Dim contador As Short = 0
-            For Each parcial As DataRow In DT_Parciales.Rows
-                If CStr(parcial.Item("clave_unica")).Trim = CStr(row.Cells("clave_unica").Value).Trim AndAlso parcial.Item("clave_tipo_examen") = 8 AndAlso IsNumeric(parcial.Item("calificacion")) Then
-                    Dim peso As Double = 1
-                    If DT_Ponderacion IsNot Nothing Then
-                        For Each ponderacion As DataRow In DT_Ponderacion.Rows
-                            If ponderacion.Item("numero_parcial") = parcial.Item("numero_parcial") Then
-                                peso = ponderacion.Item("ponderacion")
-                            End If
-                        Next
-                    End If
-                    suma += CDbl(parcial.Item("calificacion")) * peso
-                    pesos += peso
-                    contador += 1
-                End If
-            Next
-            If contador >= parcialesxmateria AndAlso pesos > 0 Then
-                row.Cells("calificacion").Value = OBJ_COMUNES_CALIF.Formatear_Calificacion_WEB(Math.Round(suma / pesos, 1).ToString("0.0", Globalization.CultureInfo.InvariantCulture), facultad, obj_tipo_examen, True, True)
-            Else
-                faltan = True
-            End If
-        Next
-        If faltan Then
-            Return "Existen Alumnos que NO tienen TODOS los PARCIALES." & vbCrLf & vbCrLf & "¿ Desea, aún así, calcular el PROMEDIO ?"
-        End If
-        Return ""
+        Return Promediar_Parciales(dgv_datos, DT_Parciales, parcialesxmateria, DT_Ponderacion, OBJ_COMUNES_CALIF, facultad, obj_tipo_examen)
     End Function
 
     ''' <summary>Whether the cycle asks for the payments of the capture (table 15).</summary>

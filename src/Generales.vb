@@ -136,6 +136,44 @@ Module Generales
     End Function
 
     ''' <summary>
+    ''' Each student with every partial (type 8) gets their average in the ordinary column, weighted
+    ''' by DT_Ponderacion (numero_parcial, ponderacion) when one is given. Students without all
+    ''' partials are left as they are and reported.
+    ''' </summary>
+    Public Function Promediar_Parciales(ByVal dgv_datos As DataGridView, ByVal DT_Parciales As DataTable, ByVal parcialesxmateria As Short, ByVal DT_Ponderacion As DataTable, ByVal OBJ_COMUNES_CALIF As Comunes, ByVal facultad As String, ByVal obj_tipo_examen As Short) As String
+        Dim faltan As Boolean = False
+        For Each row As DataGridViewRow In dgv_datos.Rows
+            Dim suma As Double = 0
+            Dim pesos As Double = 0
+            Dim contador As Short = 0
+            For Each parcial As DataRow In DT_Parciales.Rows
+                If CStr(parcial.Item("clave_unica")).Trim = CStr(row.Cells("clave_unica").Value).Trim AndAlso parcial.Item("clave_tipo_examen") = 8 AndAlso IsNumeric(parcial.Item("calificacion")) Then
+                    Dim peso As Double = 1
+                    If DT_Ponderacion IsNot Nothing Then
+                        For Each ponderacion As DataRow In DT_Ponderacion.Rows
+                            If ponderacion.Item("numero_parcial") = parcial.Item("numero_parcial") Then
+                                peso = ponderacion.Item("ponderacion")
+                            End If
+                        Next
+                    End If
+                    suma += CDbl(parcial.Item("calificacion")) * peso
+                    pesos += peso
+                    contador += 1
+                End If
+            Next
+            If contador >= parcialesxmateria AndAlso pesos > 0 Then
+                row.Cells("calificacion").Value = OBJ_COMUNES_CALIF.Formatear_Calificacion_WEB(Math.Round(suma / pesos, 1).ToString("0.0", Globalization.CultureInfo.InvariantCulture), facultad, obj_tipo_examen, True, True)
+            Else
+                faltan = True
+            End If
+        Next
+        If faltan Then
+            Return "Existen Alumnos que NO tienen TODOS los PARCIALES." & vbCrLf & vbCrLf & "¿ Desea, aún así, calcular el PROMEDIO ?"
+        End If
+        Return ""
+    End Function
+
+    ''' <summary>
     ''' Hides what the exam does not capture: the student's data columns; in partial capture the
     ''' partials after the one captured and the ordinary columns; in ordinary capture the absences.
     ''' ocultar hides every partial column.
