@@ -37,7 +37,9 @@ Module Programa
 
         Dim dialogo As MethodInfo = dialogos.Select(Function(n) tipo.GetMethod(n)).FirstOrDefault(Function(m) m IsNot Nothing)
         If dialogo IsNot Nothing Then
-            Console.WriteLine("respuesta: " & Convert.ToString(dialogo.Invoke(pantalla, Nothing)))
+            ' Each parameter (a ByRef Boolean for FClasesImpartidas) gets its type's empty value.
+            Dim valores_dialogo As Object() = dialogo.GetParameters().Select(Function(p) Activator.CreateInstance(If(p.ParameterType.GetElementType(), p.ParameterType))).ToArray()
+            Console.WriteLine("respuesta: " & Convert.ToString(dialogo.Invoke(pantalla, valores_dialogo)))
         Else
             Console.WriteLine("respuesta: " & pantalla.ShowDialog().ToString())
         End If
