@@ -100,8 +100,8 @@ Partial Public Class FCapturaCalificaciones_Ext
 
     ''' <summary>
     ''' Enter, Tab and the arrows validate the grade being captured before the grid moves on; a
-    ''' grade that ValidarDatos refuses is cleared, and the invalidar it sets keeps the cell from
-    ''' being left.
+    ''' grade that ValidarDatos refuses is cleared and its key kept from the grid, so the cell is
+    ''' not left, and the invalidar it sets is spent here, so the next entry is checked too.
     ''' </summary>
     Protected Overrides Function ProcessCmdKey(ByRef msg As System.Windows.Forms.Message, ByVal keyData As System.Windows.Forms.Keys) As Boolean
         If iniciar_validacion AndAlso dgv_datos.RowCount > 0 AndAlso dgv_datos.CurrentCell IsNot Nothing AndAlso (dgv_datos.Focused OrElse dgv_datos.IsCurrentCellInEditMode) Then
@@ -110,6 +110,8 @@ Partial Public Class FCapturaCalificaciones_Ext
                     ren_modificando = dgv_datos.CurrentCell.RowIndex
                     If ValidarDatos(iniciar_validacion, dgv_datos, obj_areas, area_materia, col_modificando, ren_modificando, obj_tipo_validacion, obj_tipo_examen, departamento, nivel_servicio_social, nivel_materia, clave_materia, DT_Ingles) = RET_VAL.INCORRECTO Then
                         Limpiar_Celda_ValorErroneo(dgv_datos, col_modificando, ren_modificando)
+                        invalidar = False
+                        Return True
                     End If
             End Select
         End If

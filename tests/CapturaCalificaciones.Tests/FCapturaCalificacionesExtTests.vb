@@ -14,17 +14,42 @@ Module FCapturaCalificacionesExtTests
     End Function
 
     ''' <summary>
-    ''' Types the grade in the student's extraordinario cell and presses Enter (the key message
-    ''' that the cell's editor receives; with no window manager the form is never active).
+    ''' A message as the message loop hands it on: first to the key preprocessing (ProcessCmdKey and
+    ''' the dialog keys), then, if none took it, to the control. True when it was taken.
     ''' </summary>
-    Private Sub Capturar(ByVal f As FCapturaCalificaciones_Ext, ByVal renglon As Integer, ByVal calificacion As String)
-        f.dgv_datos.Focus()
-        f.dgv_datos.CurrentCell = f.dgv_datos.Rows(renglon).Cells("extraordinario")
-        f.dgv_datos.BeginEdit(True)
-        f.dgv_datos.EditingControl.Text = calificacion
-        Dim tecla As Message = Message.Create(f.dgv_datos.EditingControl.Handle, &H100, New IntPtr(CInt(Keys.Enter)), IntPtr.Zero)
-        f.dgv_datos.EditingControl.PreProcessMessage(tecla)
+    Private Function Entregar(ByVal c As Control, ByVal mensaje As Integer, ByVal w As Integer, ByVal l As Integer) As Boolean
+        Dim m As Message = Message.Create(c.Handle, mensaje, New IntPtr(w), New IntPtr(l))
+        If c.PreProcessMessage(m) Then Return True
+        c.WindowTarget.OnMessage(m)
+        Return False
+    End Function
+
+    ''' <summary>A click on the student's extraordinario cell.</summary>
+    Private Sub Clic(ByVal f As FCapturaCalificaciones_Ext, ByVal renglon As Integer)
+        Dim r As Rectangle = f.dgv_datos.GetCellDisplayRectangle(f.dgv_datos.Columns("extraordinario").Index, renglon, False)
+        Dim punto As Integer = (r.Top + r.Height \ 2) << 16 Or (r.Left + r.Width \ 2)
+        Entregar(f.dgv_datos, &H201, 1, punto)
+        Entregar(f.dgv_datos, &H202, 0, punto)
         Application.DoEvents()
+    End Sub
+
+    ''' <summary>
+    ''' Types as the keyboard does (vbCr is Enter): each key goes to the control with the focus, the
+    ''' grid or the cell's open editor, and its character follows unless the key was taken or the
+    ''' key closed the editor.
+    ''' </summary>
+    Private Sub Teclear(ByVal f As FCapturaCalificaciones_Ext, ByVal texto As String)
+        For Each c As Char In texto
+            Dim destino As Control = If(f.dgv_datos.EditingControl IsNot Nothing AndAlso f.dgv_datos.EditingControl.Focused, f.dgv_datos.EditingControl, f.dgv_datos)
+            If Not Entregar(destino, &H100, AscW(Char.ToUpper(c)), 0) AndAlso Not destino.IsDisposed Then Entregar(destino, &H102, AscW(c), 0)
+            Application.DoEvents()
+        Next
+    End Sub
+
+    ''' <summary>Clicks the student's extraordinario cell, types the grade and presses Enter.</summary>
+    Private Sub Capturar(ByVal f As FCapturaCalificaciones_Ext, ByVal renglon As Integer, ByVal calificacion As String)
+        Clic(f, renglon)
+        Teclear(f, calificacion & vbCr)
     End Sub
 
     Private Function Celda(ByVal f As FCapturaCalificaciones_Ext, ByVal renglon As Integer) As String
@@ -60,26 +85,37 @@ Module FCapturaCalificacionesExtTests
 
     Public Sub Captura_valida_la_calificacion_y_limpia_la_erronea()
         Dim f = Abrir()
+        Capturar(f, 1, "12")
+        Igual("", Celda(f, 1), "mayor que 10")
+        Teclear(f, "15" & vbCr)
+        Igual("", Celda(f, 1), "otra mayor que 10 en la misma celda")
+        Dim avisos As Integer = Mensajes.Count
+        Responder(DialogResult.OK)
+        Teclear(f, "abc" & vbCr)
+        Igual("", Celda(f, 1), "letras")
+        Cierto(Mensajes.Last().Contains("Solamente se Permiten Números"), "avisa")
+        Responder(DialogResult.OK)
+        Teclear(f, "xyz" & vbCr)
+        Igual("", Celda(f, 1), "otras letras")
+        Igual(avisos + 2, Mensajes.Count, "avisa cada vez")
+        Fechas(f, #1/10/2027#, #1/12/2027#)
+        Responder(DialogResult.Yes)
+        Responder(DialogResult.OK)
+        f.b_guardar.PerformClick()
+        Cierto(Mensajes.Last().Contains("Se guardaron las calificaciones"), "guarda")
+        Igual(0L, Convert.ToInt64(Dato("SELECT COUNT(*) FROM alumnos_parciales WHERE clave_unica = 200003 AND clave_tipo_examen = 10")), "nada rechazado se guarda")
         Capturar(f, 0, "8")
         Igual("8", Celda(f, 0), "calificación válida")
         Cierto(f.b_guardar.Enabled AndAlso f.b_cancelar.Enabled, "habilita guardar")
-        Capturar(f, 1, "12")
-        Igual("", Celda(f, 1), "mayor que 10")
-        ' Under Mono the grid does not validate again on the Enter that follows a refused grade,
-        ' so the one-shot invalidar is still pending: the next refusal is tried on a new screen.
-        f = Abrir()
-        Responder(DialogResult.OK)
-        Capturar(f, 0, "abc")
-        Igual("", Celda(f, 0), "letras")
-        Cierto(Mensajes.Last().Contains("Solamente se Permiten Números"), "avisa")
     End Sub
 
     Public Sub En_ingles_solo_se_acepta_AC_o_NA()
         Dim f = Abrir(grupo:="E04", materia:="4321")
-        Capturar(f, 0, "8")
+        Capturar(f, 0, "ac")
+        Igual("", Celda(f, 0), "en minúsculas")
+        Teclear(f, "9" & vbCr)
         Igual("", Celda(f, 0), "un número")
-        f = Abrir(grupo:="E04", materia:="4321")
-        Capturar(f, 0, "AC")
+        Teclear(f, "AC" & vbCr)
         Igual("AC", Celda(f, 0))
     End Sub
 
