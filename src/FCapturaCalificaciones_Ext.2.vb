@@ -381,10 +381,12 @@ Partial Public Class FCapturaCalificaciones_Ext
         Private Sub Codigo_EditingControlShowing(ByVal iniciar_validacion As Boolean, ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewEditingControlShowingEventArgs, ByVal obj_tipo_examen As TIPOSEXAMEN_MEDICINA)
 
             ' An OrangeRed background marks a student with unmet administrative obligations. The
-            ' cell is made read-only and the edit styling below is skipped.
+            ' cell is made read-only, the edit already open is cancelled once the key that opened it
+            ' has been handled (so nothing typed stays), and the edit styling below is skipped.
             If dgv_datos.CurrentCell.Style.BackColor = System.Drawing.Color.OrangeRed Then
                 MessageBox.Show("Artículo 14. Para tener derecho a calificación o a presentar cualquier tipo de evaluación con excepción de lo señalado en las fracciones VI y VII del Artículo 12, las alumnas y alumnos deberán cumplir con los siguientes requisitos generales:" & ControlChars.NewLine & ControlChars.NewLine & "INCISO V: Estar al corriente en las obligaciones  administrativas que le impongan las disposiciones generales y normativa universitaria.", "Reglamento de evaluación al aprendizaje INSTITUTO MODELO", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 dgv_datos.CurrentCell.ReadOnly = True
+                dgv_datos.BeginInvoke(New MethodInvoker(Sub() dgv_datos.CancelEdit()))
                 Exit Sub
             End If
 
