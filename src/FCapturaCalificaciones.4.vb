@@ -106,8 +106,11 @@ Partial Public Class FCapturaCalificaciones
         For Each columna As DataGridViewColumn In dgv.Columns
             columna.SortMode = DataGridViewColumnSortMode.NotSortable
         Next
+        Carga_Guardado_Sin_Publicar(dgv, ds_datos, OBJ_COMUNES_CALIF, obj_tipo_examen, ordinario, facultad, clave_ciclo_escolar, periodo, clave_materia, clave_grupo, rpe_profesor, plan, carrera, dtp_fecha_aplicacion, dtp_fecha_entrega)
         If acta_exam <> "" Then
             tb_no_acta.Text = acta_exam
+            tb_no_acta.Visible = True
+            chb_no_acta.Checked = True
         End If
         acta_exam_juicio = acta_exam
 
@@ -195,6 +198,8 @@ Partial Public Class FCapturaCalificaciones
         If keyData <> Keys.Enter AndAlso keyData <> Keys.Up AndAlso keyData <> Keys.Down Then
             Return RET_VAL.CORRECTO
         End If
+        ' The row the grid is really on: under Mono it confirms the edit without moving.
+        If dgv_datos.CurrentCell IsNot Nothing Then ren_modificando = dgv_datos.CurrentCell.RowIndex
         dgv_datos.EndEdit()
 
         If OBJ_COMUNES_CALIF.Es_Faltas(col_modificando, ordinario) Then
@@ -215,7 +220,6 @@ Partial Public Class FCapturaCalificaciones
                 ValidarRenglon_Faltas_o_Parciales(obj_tipo_examen, dgv_datos, ren_modificando, col_modificando, obj_tipo_validacion, iniciar_validacion, "UP", True)
             ElseIf ren_modificando > 0 Then
                 ren_modificando -= 1
-                Return RET_VAL.CORRECTO
             Else
                 Return RET_VAL.CORRECTO
             End If
@@ -223,7 +227,6 @@ Partial Public Class FCapturaCalificaciones
             ValidarRenglon_Faltas_o_Parciales(obj_tipo_examen, dgv_datos, ren_modificando, col_modificando, obj_tipo_validacion, iniciar_validacion, "DOWN", True)
         Else
             ren_modificando += 1
-            Return RET_VAL.CORRECTO
         End If
         iniciar_validacion = True
 
@@ -297,7 +300,7 @@ Partial Public Class FCapturaCalificaciones
             Return
         End If
 
-        Codigo_b_guardar(dgv_datos, obj_tipo_examen, clave_ciclo_escolar, periodo, clave_materia, clave_grupo, rpe_profesor, captura_calificacion, lab_guardando, modifico, DT_Inscripciones, DT_Faltas, dtp_fecha_entrega.Value, dtp_fecha_aplicacion.Value, plan, carrera)
+        Codigo_b_guardar(dgv_datos, obj_tipo_examen, clave_ciclo_escolar, periodo, clave_materia, clave_grupo, rpe_profesor, captura_calificacion, lab_guardando, modifico, DT_Inscripciones, DT_Faltas, dtp_fecha_entrega.Value, dtp_fecha_aplicacion.Value, plan, carrera, acta, Compartida.Regresa_NOClasesImpartidas(ordinario, tb_no_clases))
         If modifico = False Then
             dgv_datos = DesHabilitar_Captura_WEB(facultad, obj_caso_ponderacion, col_modificando, obj_tipo_examen, dgv_datos, plan, carrera)
             b_guardar.Enabled = False

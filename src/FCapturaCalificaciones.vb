@@ -177,6 +177,8 @@ Partial Public Class FCapturaCalificaciones
                     'Codificar: proceso de 
                     'captura_de_calificaciones:
                     Codigo_Iniciar_Captura2(columna_activa_habilitada, iniciar_validacion, dgv_datos, col_modificando, ren_modificando, no_clases_impartidas, acta_exam, acta_exam_juicio, plan, carrera)
+                    ' Capture has started: Salir with unsaved changes asks to save first.
+                    obj_estado_programa = Comunes.ESTADO_PROGRAMA.CAPTURA
 
                     ' The ponderation button stays enabled only when the active column is 9, or 15
                     ' for faculty "011". For example, faculty "020" with column 9 keeps it

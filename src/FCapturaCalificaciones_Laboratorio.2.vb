@@ -54,10 +54,12 @@ Reconstruir:
 
 
                     Me.actaInicial = lactaInicial
+                    Carga_Guardado_Sin_Publicar(dgv_datos, ds_datos, OBJ_COMUNES_CALIF, obj_tipo_examen, ordinario, facultad, clave_ciclo_escolar, periodo, clave_materia, clave_grupo, rpe_profesor, plan, carrera, dtp_fecha_aplicacion, dtp_fecha_entrega)
                     ' This overrides the column set by the constructor from the exam type, and it
                     ' happens after the grid is built.
                     columna_activa_habilitada = 3
                     Call Codigo_Iniciar_Captura2(columna_activa_habilitada, iniciar_validacion, dgv_datos, col_modificando, ren_modificando, no_clases_impartidas, lactaInicial, lacta, plan, carrera)
+                    obj_estado_programa = ComunesCalif.Comunes.ESTADO_PROGRAMA.CAPTURA
                     ' The button stays enabled only for faculty "011" with column 15, or for any
                     ' other faculty with column 9. Every other combination disables it.
                     If (facultad = "011" Or col_modificando = 9) And (col_modificando = 15 Or facultad <> "011") Then

@@ -258,6 +258,28 @@ Module Generales
     End Sub
 
     ''' <summary>
+    ''' What the group saved and has not published (table 2) goes into the grid as the published
+    ''' grades do, and the date pickers take the dates saved for the exam: those of its unpublished
+    ''' grades (table 11), else those of its published grades or kardex (Regresa_Fechas_Captura).
+    ''' </summary>
+    Public Sub Carga_Guardado_Sin_Publicar(ByVal dgv_datos As DataGridView, ByVal ds_datos As DataSet, ByVal OBJ_COMUNES_CALIF As Comunes, ByVal obj_tipo_examen As Short, ByVal ordinario As Boolean, ByVal facultad As String, ByVal clave_ciclo_escolar As String, ByVal periodo As String, ByVal clave_materia As String, ByVal clave_grupo As String, ByVal rpe_profesor As String, ByVal plan As Short, ByVal carrera As String, ByVal dtp_fecha_aplicacion As DateTimePicker, ByVal dtp_fecha_entrega As DateTimePicker)
+        Dim fecha_aplicacion As String = ""
+        Dim fecha_entrega As String = ""
+        For Each row As DataGridViewRow In dgv_datos.Rows
+            OBJ_COMUNES_CALIF.Busca_Faltas_Calificaciones_ParcialesxClaveUnica2(ds_datos.Tables(2), row.Cells("clave_unica").Value, CType(row.DataBoundItem, DataRowView).Row, obj_tipo_examen, False, 0, 0, 0, facultad, ordinario)
+        Next
+        OBJ_COMUNES_CALIF.Regresa_FechaxIndice_tabla(Comunes.TABLAS.FECHAS_ORD, ds_datos.Tables(Comunes.TABLAS.FECHAS_ORD), clave_materia, obj_tipo_examen, ordinario, False, fecha_aplicacion, fecha_entrega, 0, clave_grupo, My.Settings.conexion, clave_ciclo_escolar, periodo, plan, carrera, rpe_profesor, "", "", False, Comunes.SALIDA.NO)
+        If fecha_aplicacion <> "" Then
+            dtp_fecha_aplicacion.Value = CDate(fecha_aplicacion)
+            dtp_fecha_aplicacion.Checked = True
+        End If
+        If fecha_entrega <> "" Then
+            dtp_fecha_entrega.Value = CDate(fecha_entrega)
+            dtp_fecha_entrega.Checked = True
+        End If
+    End Sub
+
+    ''' <summary>
     ''' Discards the changes not yet saved: each student's cell in the captured column goes back to
     ''' the grade saved in the database, or empty.
     ''' </summary>
@@ -285,9 +307,10 @@ Module Generales
     ''' <summary>
     ''' Saves the captured column: the partial's grade and absences (parcialN, faltasN), or the
     ''' ordinary grade (calificacion) when that column is shown, one row per student. An emptied
-    ''' cell removes the saved grade.
+    ''' cell removes the saved grade. The acta number goes with the ordinary grade, the classes
+    ''' taught with the partial's.
     ''' </summary>
-    Public Sub Codigo_b_guardar(ByVal dgv_datos As DataGridView, ByVal obj_tipo_examen As Short, ByVal clave_ciclo_escolar As String, ByVal periodo As String, ByVal clave_materia As String, ByVal clave_grupo As String, ByVal rpe_profesor As String, ByVal captura_calificacion As String, ByVal lab_guardando As Label, ByRef modifico As Boolean, ByVal DT_Inscripciones As DataTable, ByVal DT_Faltas As DataTable, ByVal fecha_entrega As Date, ByVal fecha_aplicacion As Date, ByVal plan As Short, ByVal carrera As String)
+    Public Sub Codigo_b_guardar(ByVal dgv_datos As DataGridView, ByVal obj_tipo_examen As Short, ByVal clave_ciclo_escolar As String, ByVal periodo As String, ByVal clave_materia As String, ByVal clave_grupo As String, ByVal rpe_profesor As String, ByVal captura_calificacion As String, ByVal lab_guardando As Label, ByRef modifico As Boolean, ByVal DT_Inscripciones As DataTable, ByVal DT_Faltas As DataTable, ByVal fecha_entrega As Date, ByVal fecha_aplicacion As Date, ByVal plan As Short, ByVal carrera As String, Optional ByVal numero_acta As String = "", Optional ByVal no_clases As Short = 0)
         Dim ordinario As Boolean = dgv_datos.Columns.Contains("calificacion") AndAlso dgv_datos.Columns("calificacion").Visible
         Dim columna As String = IIf(ordinario, "calificacion", "parcial" & obj_tipo_examen)
         Dim errores As String = ""
@@ -300,7 +323,7 @@ Module Generales
             If Not ordinario AndAlso dgv_datos.Columns.Contains("faltas" & obj_tipo_examen) AndAlso IsNumeric(row.Cells("faltas" & obj_tipo_examen).Value) Then
                 faltas = CShort(row.Cells("faltas" & obj_tipo_examen).Value)
             End If
-            If Guarda_Calificacion_Captura_BD(ordinario, row.Cells("clave_unica").Value, clave_materia, clave_grupo, clave_ciclo_escolar, periodo, obj_tipo_examen, Convert.ToString(row.Cells(columna).Value).Trim, faltas, rpe_profesor, row.Cells("cve_plan_estudios").Value, row.Cells("cve_carrera").Value, row.Cells("generacion").Value, fecha_aplicacion, fecha_entrega, captura_calificacion) <> Comunes.INSERCION.TODO_BIEN Then
+            If Guarda_Calificacion_Captura_BD(ordinario, row.Cells("clave_unica").Value, clave_materia, clave_grupo, clave_ciclo_escolar, periodo, obj_tipo_examen, Convert.ToString(row.Cells(columna).Value).Trim, faltas, rpe_profesor, row.Cells("cve_plan_estudios").Value, row.Cells("cve_carrera").Value, row.Cells("generacion").Value, fecha_aplicacion, fecha_entrega, captura_calificacion, numero_acta, no_clases) <> Comunes.INSERCION.TODO_BIEN Then
                 errores = errores & " " & Convert.ToString(row.Cells("clave_unica").Value)
             End If
         Next
@@ -314,7 +337,7 @@ Module Generales
         End If
     End Sub
 
-    Private Function Guarda_Calificacion_Captura_BD(ByVal ordinario As Boolean, ByVal clave_unica As String, ByVal clave_materia As String, ByVal clave_grupo As String, ByVal clave_ciclo_escolar As String, ByVal periodo As String, ByVal no_parcial As Short, ByVal calificacion As String, ByVal faltas As Short, ByVal rpe_profesor As String, ByVal plan As Short, ByVal carrera As String, ByVal generacion As Short, ByVal fecha_aplicacion As Date, ByVal fecha_entrega As Date, ByVal modifico As String) As Comunes.INSERCION
+    Private Function Guarda_Calificacion_Captura_BD(ByVal ordinario As Boolean, ByVal clave_unica As String, ByVal clave_materia As String, ByVal clave_grupo As String, ByVal clave_ciclo_escolar As String, ByVal periodo As String, ByVal no_parcial As Short, ByVal calificacion As String, ByVal faltas As Short, ByVal rpe_profesor As String, ByVal plan As Short, ByVal carrera As String, ByVal generacion As Short, ByVal fecha_aplicacion As Date, ByVal fecha_entrega As Date, ByVal modifico As String, ByVal numero_acta As String, ByVal no_clases As Short) As Comunes.INSERCION
         Dim sqlconexion As New SqlConnection(My.Settings.conexion)
         Dim Ad As New SqlDataAdapter("Guarda_Calificacion_Captura", sqlconexion)
         Dim DT As New DataTable
@@ -337,6 +360,8 @@ Module Generales
             Ad.SelectCommand.Parameters.Add("@fecha_entrega_calificaciones", SqlDbType.DateTime).Value = fecha_entrega.Date
             Ad.SelectCommand.Parameters.Add("@modifico", SqlDbType.VarChar, 50).Value = modifico
             Ad.SelectCommand.Parameters.Add("@fecha_modificacion", SqlDbType.DateTime).Value = Date.Now
+            Ad.SelectCommand.Parameters.Add("@numero_acta", SqlDbType.VarChar, 6).Value = numero_acta
+            Ad.SelectCommand.Parameters.Add("@no_clases", SqlDbType.Int).Value = no_clases
             sqlconexion.Open()
             Ad.Fill(DT)
             If DT.Rows.Count > 0 AndAlso DT.Rows(0).Item(0) = 1 Then

@@ -2,8 +2,8 @@
 Module FCapturaCalificacionesTests
 
     ''' <summary>Opens the screen for partial n (0 = ordinary capture) and shows it.</summary>
-    Private Function Abrir(ByVal parcial As Short, Optional ByVal facultad As String = "015", Optional ByVal tipo As Short = 1, Optional ByVal caso As Short = 0) As FCapturaCalificaciones
-        Dim f As New FCapturaCalificaciones(Cadena, "2026-2027", "01", "1234", "C67", "5555", "captura", CType(IIf(parcial = 0, tipo, parcial), Comunes.TIPOSEXAMEN_MEDICINA), _
+    Private Function Abrir(ByVal parcial As Short, Optional ByVal facultad As String = "015", Optional ByVal tipo As Short = 1, Optional ByVal caso As Short = 0, Optional ByVal grupo As String = "C67") As FCapturaCalificaciones
+        Dim f As New FCapturaCalificaciones(Cadena, "2026-2027", "01", "1234", grupo, "5555", "captura", CType(IIf(parcial = 0, tipo, parcial), Comunes.TIPOSEXAMEN_MEDICINA), _
                                             "Materia de Ejemplo", "Profesor de Ejemplo", "7-8", 1, 3, parcial = 0, "001", 2020, facultad, "1"c, New ArrayList, "Profesores", caso)
         f.Show()
         Application.DoEvents()
@@ -18,12 +18,33 @@ Module FCapturaCalificacionesTests
         Return DT
     End Function
 
-    Private Sub Capturar(ByVal dgv As DataGridView, ByVal ren As Integer, ByVal columna As String, ByVal valor As String)
-        dgv.CurrentCell = dgv.Rows(ren).Cells(columna)
-        dgv.BeginEdit(True)
-        dgv.EditingControl.Text = valor
-        dgv.EndEdit()
+    ''' <summary>
+    ''' Types the text (vbCr is Enter) where the grid is, as a person's keys arrive: each key goes to
+    ''' the control with the focus, the grid or its cell's editor, through PreProcessMessage (the
+    ''' form's ProcessCmdKey, then the dialog keys) and, unless taken there, to the control itself
+    ''' with its character.
+    ''' </summary>
+    Public Sub Teclear(ByVal dgv As DataGridView, ByVal texto As String)
+        For Each c As Char In texto
+            Pulsar(dgv, If(c = ControlChars.Cr, Keys.Enter, CType(AscW(Char.ToUpper(c)), Keys)), c)
+        Next
     End Sub
+
+    Public Sub Pulsar(ByVal dgv As DataGridView, ByVal tecla As Keys, Optional ByVal caracter As Char = ControlChars.Cr)
+        Dim wndproc As Reflection.MethodInfo = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Dim foco As Control = If(dgv.IsCurrentCellInEditMode, dgv.EditingControl, dgv)
+        Dim msg As Message = Message.Create(foco.Handle, &H100, New IntPtr(tecla), IntPtr.Zero)
+        If Not foco.PreProcessMessage(msg) Then
+            wndproc.Invoke(foco, New Object() {msg})
+            foco = If(dgv.IsCurrentCellInEditMode, dgv.EditingControl, dgv)
+            If caracter <> ControlChars.Cr Then wndproc.Invoke(foco, New Object() {Message.Create(foco.Handle, &H102, New IntPtr(AscW(caracter)), IntPtr.Zero)})
+        End If
+        Application.DoEvents()
+    End Sub
+
+    Private Function Columna(ByVal dgv As DataGridView, ByVal nombre As String, ByVal renglones As Integer) As String
+        Return String.Join(",", dgv.Rows.Cast(Of DataGridViewRow).Take(renglones).Select(Function(r) Convert.ToString(r.Cells(nombre).Value).Trim))
+    End Function
 
     Public Sub Abre_el_grupo_en_el_parcial_pedido()
         Dim f As FCapturaCalificaciones = Abrir(2)
@@ -35,63 +56,64 @@ Module FCapturaCalificacionesTests
         Igual(1.0, f.Opacity, "visible")
     End Sub
 
-    Private Sub Tecla(ByVal f As Form, ByVal tecla As Keys)
-        GetType(Form).GetMethod("ProcessCmdKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, New Object() {New Message(), tecla})
-        Application.DoEvents()
+    ''' <summary>A click on a check box, or on a button that the screen keeps hidden (PerformClick needs it visible).</summary>
+    Private Sub Clic(ByVal boton As Control)
+        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(boton, New Object() {EventArgs.Empty})
     End Sub
 
-    ''' <summary>A click on a control that the screen keeps hidden (PerformClick needs it visible).</summary>
-    Private Sub Clic(ByVal boton As Button)
-        GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(boton, New Object() {EventArgs.Empty})
-    End Sub
-
-    Public Sub Captura_formatea_la_calificacion_o_la_borra_y_pasa_a_las_faltas()
+    Public Sub Captura_por_teclado_sigue_el_renglon_y_pasa_a_las_faltas()
         Dim f As FCapturaCalificaciones = Abrir(2)
-        Capturar(f.dgv_datos, 0, "parcial2", "8.5")
-        Igual("08.5", f.dgv_datos.Rows(0).Cells("parcial2").Value, "formateada")
+        Teclear(f.dgv_datos, "8" & vbCr & "7" & vbCr & "6" & vbCr)
+        Igual("08.0,07.0,06.0", Columna(f.dgv_datos, "parcial2", 3), "formateada, una por alumno")
         Cierto(f.b_guardar.Enabled AndAlso f.b_cancelar.Enabled, "hay cambios que guardar")
-        Capturar(f.dgv_datos, 1, "parcial2", "12")
-        Igual("", f.dgv_datos.Rows(1).Cells("parcial2").Value, "rechazada")
-        f.dgv_datos.CurrentCell = f.dgv_datos.Rows(0).Cells("parcial2")
-        For i As Integer = 1 To 4
-            Tecla(f, Keys.Down)
-        Next
-        f.dgv_datos.CurrentCell = f.dgv_datos.Rows(4).Cells("parcial2")
-        f.dgv_datos.BeginEdit(True)
-        f.dgv_datos.EditingControl.Text = "9"
-        Tecla(f, Keys.Down)
+        Teclear(f.dgv_datos, "12" & vbCr & "9")
+        Pulsar(f.dgv_datos, Keys.Down)
+        Igual("", f.dgv_datos.Rows(3).Cells("parcial2").Value, "mayor que 10: rechazada")
         Igual("09.0", f.dgv_datos.Rows(4).Cells("parcial2").Value, "confirmada con la flecha")
         Igual("faltas2", f.dgv_datos.CurrentCell.OwningColumn.Name, "tras el último alumno, las faltas")
-        f.dgv_datos.BeginEdit(True)
-        f.dgv_datos.EditingControl.Text = "x"
         Responder(DialogResult.OK)
-        Tecla(f, Keys.Enter)
+        Teclear(f.dgv_datos, "x" & vbCr)
         Cierto(Mensajes.Last.Contains("Solamente se Permiten Números"), "faltas no numéricas")
         Igual("", f.dgv_datos.Rows(0).Cells("faltas2").Value)
     End Sub
 
-    Public Sub Guardar_pide_las_fechas_y_escribe_el_parcial()
-        Dim f As FCapturaCalificaciones = Abrir(2)
-        Capturar(f.dgv_datos, 3, "parcial2", "7.5")
+    ''' <summary>On group A01, whose partial 2 has only 100004's grade, saved and not published.</summary>
+    Public Sub Guardar_escribe_el_parcial_y_al_reabrir_vuelve_con_fechas_y_clases()
+        Dim f As FCapturaCalificaciones = Abrir(2, grupo:="A01")
+        Igual(",,,8", Columna(f.dgv_datos, "parcial2", 4), "lo guardado sin publicar")
+        Teclear(f.dgv_datos, "7" & vbCr & "6" & vbCr & "5" & vbCr)
+        f.chb_no_faltas.Checked = True
+        f.tb_no_clases.Text = "26"
+        f.dtp_fecha_aplicacion.Checked = False
         Responder(DialogResult.OK)
         f.b_guardar.PerformClick()
         Cierto(Mensajes.Last.Contains("FECHA DE APLICACIÓN"), "falta la fecha")
         f.dtp_fecha_aplicacion.Checked = True : f.dtp_fecha_aplicacion.Value = #11/2/2026#
         f.dtp_fecha_entrega.Checked = True : f.dtp_fecha_entrega.Value = #11/5/2026#
         f.b_guardar.PerformClick()
-        Dim DT As DataTable = Consulta("SELECT clave_unica, calificacion, publicada FROM alumnos_parciales WHERE clave_grupo = 'C67' AND numero_parcial = 2 ORDER BY clave_unica")
-        Igual(5, DT.Rows.Count, "un renglón por alumno con calificación; lo publicado se queda")
-        Igual("07.5", CStr(DT.Select("clave_unica = 100004")(0)("calificacion")).Trim, "la capturada")
-        Igual(0, CInt(DT.Select("clave_unica = 100004")(0)("publicada")), "sin publicar")
-        Cierto(f.dgv_datos.Rows(3).Cells("parcial2").ReadOnly AndAlso Not f.b_guardar.Enabled, "lo guardado se bloquea")
-        f.dgv_datos.Rows(3).Cells("parcial2").Value = ""
+        Cierto(f.dgv_datos.Rows(0).Cells("parcial2").ReadOnly AndAlso Not f.b_guardar.Enabled, "lo guardado se bloquea")
+        f = Abrir(2, grupo:="A01")
+        Igual("07.0,06.0,05.0,8", Columna(f.dgv_datos, "parcial2", 4), "al reabrir")
+        Cierto(f.dtp_fecha_aplicacion.Checked AndAlso f.dtp_fecha_aplicacion.Value.Date = #11/2/2026# AndAlso f.dtp_fecha_entrega.Value.Date = #11/5/2026#, "las fechas guardadas")
+        Igual("26", f.tb_no_clases.Text, "las clases")
+        Teclear(f.dgv_datos, vbCr & vbCr & vbCr & "5" & ChrW(8) & vbCr)
         f.b_guardar.PerformClick()
-        Igual(0, Consulta("SELECT 1 FROM alumnos_parciales WHERE clave_grupo = 'C67' AND numero_parcial = 2 AND clave_unica = 100004").Rows.Count, "borrada la que se vació")
+        Dim DT As DataTable = Consulta("SELECT clave_unica, calificacion, publicada, no_clases FROM alumnos_parciales WHERE clave_grupo = 'A01' AND numero_parcial = 2 ORDER BY clave_unica")
+        Igual("100001 07.0 0 26,100002 06.0 0 26,100003 05.0 0 26", String.Join(",", DT.Rows.Cast(Of DataRow).Select(Function(r) r(0) & " " & CStr(r(1)).Trim & " " & r(2) & " " & r(3))), "los demás se quedan; la que se vació se borra")
+    End Sub
+
+    Public Sub Guardar_no_cambia_lo_publicado_y_lo_avisa()
+        Dim f As FCapturaCalificaciones = Abrir(2)
+        Teclear(f.dgv_datos, "5" & vbCr)
+        Responder(DialogResult.OK)
+        f.b_guardar.PerformClick()
+        Cierto(Mensajes.Last.Contains("NO fué posible guardar las calificaciones de: 100001"), "avisa de quien tiene el parcial publicado")
+        Igual("9", CStr(Consulta("SELECT calificacion FROM alumnos_parciales WHERE clave_grupo = 'C67' AND numero_parcial = 2 AND clave_unica = 100001").Rows(0)(0)).Trim, "lo publicado se queda")
     End Sub
 
     Public Sub Cancelar_regresa_lo_guardado()
         Dim f As FCapturaCalificaciones = Abrir(2)
-        Capturar(f.dgv_datos, 0, "parcial2", "5")
+        Teclear(f.dgv_datos, "5" & vbCr)
         Responder(DialogResult.Yes)
         Clic(f.b_cancelar)
         Igual("9", CStr(f.dgv_datos.Rows(0).Cells("parcial2").Value).Trim, "la calificación guardada")
@@ -105,6 +127,10 @@ Module FCapturaCalificacionesTests
         Responder(DialogResult.No)
         f.Close()
         Cierto(f.Visible AndAlso Mensajes.Last.Contains("Está seguro que desea SALIR"), "se pregunta y se queda")
+        Teclear(f.dgv_datos, "8" & vbCr)
+        Responder(DialogResult.No)
+        f.b_salir.PerformClick()
+        Cierto(f.Visible AndAlso Mensajes.Last.Contains("GUARDAR los cambios"), "con cambios sin guardar pregunta a la primera y se queda")
         Responder(DialogResult.Yes)
         f.b_salir.PerformClick()
         Cierto(f.IsDisposed OrElse Not f.Visible, "sale")
@@ -144,6 +170,25 @@ Module FCapturaCalificacionesTests
         f.b_guardar.PerformClick()
         Dim DT As DataTable = Consulta("SELECT clave_unica, calificacion, estado_materia FROM kardex WHERE clave_grupo = 'C67' AND clave_tipo_examen = 1 ORDER BY clave_unica")
         Igual("100001 09.0 A,100002 06.0 A,100003 09.0 A,100067 06.0 A", String.Join(",", DT.Rows.Cast(Of DataRow).Select(Function(r) r(0) & " " & CStr(r(1)).Trim & " " & r(2))), "el ordinario en el kardex")
+    End Sub
+
+    Public Sub Guardar_el_ordinario_pide_el_acta_y_la_conserva()
+        Dim f As FCapturaCalificaciones = Abrir(0)
+        Teclear(f.dgv_datos, "8" & vbCr)
+        Clic(f.chb_no_acta)
+        f.dtp_fecha_aplicacion.Checked = True : f.dtp_fecha_aplicacion.Value = #12/10/2026#
+        f.dtp_fecha_entrega.Checked = True : f.dtp_fecha_entrega.Value = #12/14/2026#
+        Responder(DialogResult.OK)
+        f.b_guardar.PerformClick()
+        Cierto(f.tb_no_acta.Visible AndAlso Mensajes.Last.Contains("capture el numero de acta"), "sin acta no guarda")
+        f.tb_no_acta.Text = "000777"
+        f.b_guardar.PerformClick()
+        f = Abrir(0)
+        Cierto(f.tb_no_acta.Visible AndAlso f.tb_no_acta.Text = "000777", "el acta guardada")
+        Teclear(f.dgv_datos, vbCr & "9" & vbCr)
+        f.b_guardar.PerformClick()
+        Dim DT As DataTable = Consulta("SELECT clave_unica, calificacion, numero_acta FROM kardex WHERE clave_grupo = 'C67' AND clave_tipo_examen = 1 AND clave_unica IN (100001, 100002) ORDER BY clave_unica")
+        Igual("100001 08.0 000777,100002 09.0 000777", String.Join(",", DT.Rows.Cast(Of DataRow).Select(Function(r) r(0) & " " & CStr(r(1)).Trim & " " & r(2))), "guardar otra vez conserva el acta")
     End Sub
 
     Public Sub Ver_parciales_los_oculta_y_los_vuelve_a_mostrar()

@@ -10,8 +10,8 @@
 --      clave_unica, numero_parcial, clave_tipo_examen (8 partial, 9/10/11), calificacion, faltas, no_clases,
 --      id_modalidad_sd, ordinario, fecha_aplicacion_examen, fecha_entrega_calificaciones, fecha_modificacion
 --      (numero_parcial is the stage: 1..6 for type 8, 9/10/11 for those types)
---  2 captured but unpublished stages of this capture kind (ordinario = @ordinario), one row each:
---      numero_parcial, ordinario
+--  2 grades captured but not published, of the stages of this capture kind (ordinario = @ordinario):
+--      clave_unica, numero_parcial, clave_tipo_examen, calificacion, faltas, id_modalidad_sd, ordinario
 --  3 kardex rows of the group's students in this cycle for the subject or their enrolment's subject:
 --      clave_unica, clave_materia, clave_tipo_examen (1 ord, 2 extra, 3 titulo), calificacion, estado_materia,
 --      numero_acta, fecha_acta, fecha_aplicacion_examen, fecha_entrega_calificaciones, mes,
@@ -47,12 +47,13 @@ WHERE clave_materia = @clave_materia AND clave_grupo = @grupo
   AND clave_ciclo_escolar = @ciclo AND periodo = @periodo AND publicada = 1
 ORDER BY clave_unica, numero_parcial;
 
-SELECT DISTINCT numero_parcial, CASE WHEN @ordinario = 1 THEN 'True' ELSE 'False' END AS ordinario
+SELECT clave_unica, numero_parcial, clave_tipo_examen, calificacion, faltas, id_modalidad_sd,
+       CASE WHEN @ordinario = 1 THEN 'True' ELSE 'False' END AS ordinario
 FROM alumnos_parciales
 WHERE clave_materia = @clave_materia AND clave_grupo = @grupo
   AND clave_ciclo_escolar = @ciclo AND periodo = @periodo AND publicada = 0
   AND (CASE WHEN clave_tipo_examen IN (9, 10) THEN 1 ELSE 0 END) = @ordinario
-ORDER BY numero_parcial;
+ORDER BY numero_parcial, clave_unica;
 
 SELECT clave_unica, clave_materia, clave_tipo_examen, calificacion, estado_materia, numero_acta, fecha_acta,
        fecha_aplicacion_examen, fecha_entrega_calificaciones, mes, cve_plan_estudios, cve_carrera, generacion
