@@ -70,6 +70,7 @@ Partial Public Class FCapturaCalificaciones_Laboratorio
         modifico = False
         parciales_faltantes = False
         faltanParciales = False
+        OBJ_COMUNES_CALIF.Captura_Con_Faltas = False
 
         For Each columna As String In New String() {"no", "clave_unica", "nombre_alumno", captura, "reg_adm", "cve_carrera", "cve_plan_estudios", "generacion"}
             DT_gridview.Columns.Add(columna)

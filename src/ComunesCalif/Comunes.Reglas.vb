@@ -120,12 +120,15 @@ Namespace Global.ComunesCalif
 #End Region
 
 #Region "CALIFICACIONES"
+        ''' <summary>False for a grid without absence columns: Laboratorio's, with the grade in column 3.</summary>
+        Public Captura_Con_Faltas As Boolean = True
+
         ''' <summary>
-        ''' Grid layout of FCapturaCalificaciones and its Laboratorio copy: in partial capture grades
-        ''' are in even columns and absences in odd ones; ordinary capture has no absence columns.
+        ''' Grid layout of FCapturaCalificaciones: in partial capture grades are in even columns and
+        ''' absences in odd ones; ordinary capture and Laboratorio's grid have no absence columns.
         ''' </summary>
         Public Function Es_Faltas(ByVal col As Short, ByVal ordinario As Boolean) As Boolean
-            Return Not ordinario AndAlso col Mod 2 = 1
+            Return Captura_Con_Faltas AndAlso Not ordinario AndAlso col Mod 2 = 1
         End Function
 
         ''' <summary>True in partial capture, where SD is a grade like any other.</summary>

@@ -23,6 +23,32 @@ Module FCapturaCalificacionesLaboratorioTests
         Application.DoEvents()
     End Sub
 
+    ''' <summary>
+    ''' Keys as a person presses them: each goes, as the message loop hands it on, to the control
+    ''' with the focus (the form's ProcessCmdKey first): WM_KEYDOWN, WM_CHAR for a character, WM_KEYUP.
+    ''' </summary>
+    Private Sub Teclear(ByVal f As Control, ByVal ParamArray teclas As Object())
+        For Each t As Object In teclas
+            Dim caracter As Integer = If(TypeOf t Is Char, AscW(CChar(t)), 0)
+            Dim tecla As Integer = If(TypeOf t Is Keys, CInt(t), If(caracter = AscW("."c), Keys.OemPeriod, caracter))
+            For Each mensaje As Integer In If(caracter = 0, {&H100, &H101}, {&H100, &H102, &H101})
+                Dim c As Control = Enfocado(f)
+                Dim m As Message = Message.Create(c.Handle, mensaje, New IntPtr(If(mensaje = &H102, caracter, tecla)), IntPtr.Zero)
+                If c.PreProcessControlMessage(m) <> PreProcessControlState.MessageProcessed Then
+                    GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, New Object() {m})
+                End If
+                Application.DoEvents()
+            Next
+        Next
+    End Sub
+
+    Private Function Enfocado(ByVal c As Control) As Control
+        For Each hijo As Control In c.Controls
+            If Enfocado(hijo) IsNot Nothing Then Return Enfocado(hijo)
+        Next
+        Return If(c.Focused, c, Nothing)
+    End Function
+
     Private Sub Escribir(ByVal dgv As DataGridView, ByVal ren As Integer, ByVal valor As String)
         dgv.CurrentCell = dgv.Rows(ren).Cells(3)
         dgv.BeginEdit(True)
@@ -35,6 +61,22 @@ Module FCapturaCalificacionesLaboratorioTests
         Igual("parcial2", f.dgv_datos.CurrentCell.OwningColumn.Name, "columna 3: el parcial 2")
         Igual("9", CStr(f.dgv_datos.Rows(0).Cells("parcial2").Value).Trim, "parcial 2 publicado")
         Cierto(f.pb_logotipo.BackgroundImage IsNot Nothing AndAlso f.Opacity = 1.0, "con logotipo y visible")
+    End Sub
+
+    Public Sub Parcial_tecleado_se_formatea_y_se_guarda()
+        Dim f As FCapturaCalificaciones_Laboratorio = Abrir(2)
+        Try
+            Teclear(f, Keys.Down, Keys.Down, Keys.Down, "8"c, "."c, "5"c)
+            Igual(Color.Blue, f.dgv_datos.EditingControl.ForeColor, "el editor de calificaciones")
+            Teclear(f, Keys.Enter)
+            Igual("08.5", f.dgv_datos.Rows(3).Cells("parcial2").Value, "formateada")
+            f.dtp_fecha_aplicacion.Checked = True : f.dtp_fecha_aplicacion.Value = #11/2/2026#
+            f.dtp_fecha_entrega.Checked = True : f.dtp_fecha_entrega.Value = #11/5/2026#
+            f.b_guardar.PerformClick()
+            Igual("08.5", CStr(Consulta("SELECT calificacion FROM alumnos_parciales WHERE clave_grupo = 'C67' AND numero_parcial = 2 AND clave_unica = 100004").Rows(0)(0)).Trim, "guardada")
+        Finally
+            Consulta("DELETE FROM alumnos_parciales WHERE clave_grupo = 'C67' AND numero_parcial = 2 AND clave_unica = 100004")
+        End Try
     End Sub
 
     Public Sub Captura_valida_al_confirmar_y_formatea_el_ordinario()
