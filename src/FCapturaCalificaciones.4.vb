@@ -230,11 +230,7 @@ Partial Public Class FCapturaCalificaciones
         End If
         iniciar_validacion = True
 
-        ' The grid still handles the key after this, so the new cell is selected once it has.
-        Dim dgv As DataGridView = dgv_datos
-        Dim ren As Short = ren_modificando
-        Dim col As Short = col_modificando
-        dgv.BeginInvoke(New MethodInvoker(Sub() dgv.CurrentCell = dgv.Rows(ren).Cells(col)))
+        Seleccionar_Celda_Tras_La_Tecla(dgv_datos, ren_modificando, col_modificando)
         Return RET_VAL.CORRECTO
     End Function
 

@@ -190,8 +190,14 @@ Partial Public Class FCapturaCalificaciones_Laboratorio
         If keyData <> Keys.Enter AndAlso keyData <> Keys.Up AndAlso keyData <> Keys.Down Then
             Return RET_VAL.CORRECTO
         End If
-        If ValidarDatos(iniciar_validacion, dgv_datos, obj_areas, area_materia, col_modificando, ren_modificando, obj_tipo_validacion, obj_tipo_examen, departamento, nivel_servicio_social, nivel_materia, clave_materia, habilitar_celda, DT_Ingles, OBJ_COMUNES_CALIF, facultad, esta_escrito_sd, ordinario, bandera_es_servicio_social, invalidar, plan, carrera) <> RET_VAL.CORRECTO Then
+        ' The row the grid is really on: under Mono it confirms the edit without moving.
+        If dgv_datos.CurrentCell IsNot Nothing Then ren_modificando = dgv_datos.CurrentCell.RowIndex
+        ' A typed value that CellEndEdit refuses is cleared there, before ValidarDatos reads the cell.
+        Dim tecleado As Boolean = dgv_datos.IsCurrentCellInEditMode AndAlso dgv_datos.EditingControl.Text.Trim <> ""
+        If ValidarDatos(iniciar_validacion, dgv_datos, obj_areas, area_materia, col_modificando, ren_modificando, obj_tipo_validacion, obj_tipo_examen, departamento, nivel_servicio_social, nivel_materia, clave_materia, habilitar_celda, DT_Ingles, OBJ_COMUNES_CALIF, facultad, esta_escrito_sd, ordinario, bandera_es_servicio_social, invalidar, plan, carrera) <> RET_VAL.CORRECTO _
+        OrElse (tecleado AndAlso Convert.ToString(dgv_datos.Rows(ren_modificando).Cells(col_modificando).Value) = "") Then
             Limpiar_Celda_ValorErroneo(dgv_datos, col_modificando, ren_modificando)
+            Seleccionar_Celda_Tras_La_Tecla(dgv_datos, ren_modificando, col_modificando)
             Return RET_VAL.INCORRECTO
         End If
         If keyData = Keys.Up Then
@@ -199,6 +205,7 @@ Partial Public Class FCapturaCalificaciones_Laboratorio
         ElseIf ren_modificando < dgv_datos.RowCount - 1 Then
             ren_modificando += 1
         End If
+        Seleccionar_Celda_Tras_La_Tecla(dgv_datos, ren_modificando, col_modificando)
         Return RET_VAL.CORRECTO
     End Function
 

@@ -258,6 +258,14 @@ Module Generales
     End Sub
 
     ''' <summary>
+    ''' Selects the cell once the grid has handled the key that the form's ProcessCmdKey passed on:
+    ''' under Mono the grid confirms the edit without moving.
+    ''' </summary>
+    Public Sub Seleccionar_Celda_Tras_La_Tecla(ByVal dgv_datos As DataGridView, ByVal ren As Short, ByVal col As Short)
+        dgv_datos.BeginInvoke(New MethodInvoker(Sub() dgv_datos.CurrentCell = dgv_datos.Rows(ren).Cells(col)))
+    End Sub
+
+    ''' <summary>
     ''' What the group saved and has not published (table 2) goes into the grid as the published
     ''' grades do, and the date pickers take the dates saved for the exam: those of its unpublished
     ''' grades (table 11), else those of its published grades or kardex (Regresa_Fechas_Captura).

@@ -110,7 +110,7 @@ Module FCapturaCalificacionesLaboratorioTests
         Responder(DialogResult.No)
         f.b_salir.PerformClick()
         Cierto(f.Visible, "se queda")
-        Teclear(f.dgv_datos, "5" & vbCr)
+        FCapturaCalificacionesTests.Teclear(f.dgv_datos, "5" & vbCr)
         Responder(DialogResult.Yes)
         f.b_salir.PerformClick()
         Cierto(Mensajes.Last.Contains("GUARDAR los cambios"), "con cambios sin guardar lo recuerda a la primera")
