@@ -13,43 +13,10 @@ Module FCapturaCalificacionesExtTests
         Return f
     End Function
 
-    ''' <summary>
-    ''' A message as the message loop hands it on: first to the key preprocessing (ProcessCmdKey and
-    ''' the dialog keys), then, if none took it, to the control. True when it was taken.
-    ''' </summary>
-    Private Function Entregar(ByVal c As Control, ByVal mensaje As Integer, ByVal w As Integer, ByVal l As Integer) As Boolean
-        Dim m As Message = Message.Create(c.Handle, mensaje, New IntPtr(w), New IntPtr(l))
-        If c.PreProcessMessage(m) Then Return True
-        c.WindowTarget.OnMessage(m)
-        Return False
-    End Function
-
-    ''' <summary>A click on the student's extraordinario cell.</summary>
-    Private Sub Clic(ByVal f As FCapturaCalificaciones_Ext, ByVal renglon As Integer)
-        Dim r As Rectangle = f.dgv_datos.GetCellDisplayRectangle(f.dgv_datos.Columns("extraordinario").Index, renglon, False)
-        Dim punto As Integer = (r.Top + r.Height \ 2) << 16 Or (r.Left + r.Width \ 2)
-        Entregar(f.dgv_datos, &H201, 1, punto)
-        Entregar(f.dgv_datos, &H202, 0, punto)
-        Application.DoEvents()
-    End Sub
-
-    ''' <summary>
-    ''' Types as the keyboard does (vbCr is Enter): each key goes to the control with the focus, the
-    ''' grid or the cell's open editor, and its character follows unless the key was taken or the
-    ''' key closed the editor.
-    ''' </summary>
-    Private Sub Teclear(ByVal f As FCapturaCalificaciones_Ext, ByVal texto As String)
-        For Each c As Char In texto
-            Dim destino As Control = If(f.dgv_datos.EditingControl IsNot Nothing AndAlso f.dgv_datos.EditingControl.Focused, f.dgv_datos.EditingControl, f.dgv_datos)
-            If Not Entregar(destino, &H100, AscW(Char.ToUpper(c)), 0) AndAlso Not destino.IsDisposed Then Entregar(destino, &H102, AscW(c), 0)
-            Application.DoEvents()
-        Next
-    End Sub
-
     ''' <summary>Clicks the student's extraordinario cell, types the grade and presses Enter.</summary>
     Private Sub Capturar(ByVal f As FCapturaCalificaciones_Ext, ByVal renglon As Integer, ByVal calificacion As String)
-        Clic(f, renglon)
-        Teclear(f, calificacion & vbCr)
+        Clic(f.dgv_datos, renglon, "extraordinario")
+        Teclear(f.dgv_datos, calificacion & vbCr)
     End Sub
 
     Private Function Celda(ByVal f As FCapturaCalificaciones_Ext, ByVal renglon As Integer) As String
@@ -87,15 +54,15 @@ Module FCapturaCalificacionesExtTests
         Dim f = Abrir()
         Capturar(f, 1, "12")
         Igual("", Celda(f, 1), "mayor que 10")
-        Teclear(f, "15" & vbCr)
+        Teclear(f.dgv_datos, "15" & vbCr)
         Igual("", Celda(f, 1), "otra mayor que 10 en la misma celda")
         Dim avisos As Integer = Mensajes.Count
         Responder(DialogResult.OK)
-        Teclear(f, "abc" & vbCr)
+        Teclear(f.dgv_datos, "abc" & vbCr)
         Igual("", Celda(f, 1), "letras")
         Cierto(Mensajes.Last().Contains("Solamente se Permiten Números"), "avisa")
         Responder(DialogResult.OK)
-        Teclear(f, "xyz" & vbCr)
+        Teclear(f.dgv_datos, "xyz" & vbCr)
         Igual("", Celda(f, 1), "otras letras")
         Igual(avisos + 2, Mensajes.Count, "avisa cada vez")
         Fechas(f, #1/10/2027#, #1/12/2027#)
@@ -113,9 +80,9 @@ Module FCapturaCalificacionesExtTests
         Dim f = Abrir(grupo:="E04", materia:="4321")
         Capturar(f, 0, "ac")
         Igual("", Celda(f, 0), "en minúsculas")
-        Teclear(f, "9" & vbCr)
+        Teclear(f.dgv_datos, "9" & vbCr)
         Igual("", Celda(f, 0), "un número")
-        Teclear(f, "AC" & vbCr)
+        Teclear(f.dgv_datos, "AC" & vbCr)
         Igual("AC", Celda(f, 0))
     End Sub
 
@@ -187,8 +154,8 @@ Module FCapturaCalificacionesExtTests
         Igual(Color.OrangeRed, f.dgv_datos.Rows(0).Cells("extraordinario").Style.BackColor, "adeudo")
         Igual(Color.Yellow, f.dgv_datos.Rows(1).Cells("extraordinario").Style.BackColor, "prórroga")
         Responder(DialogResult.OK)
-        Clic(f, 0)
-        Teclear(f, "7")
+        Clic(f.dgv_datos, 0, "extraordinario")
+        Teclear(f.dgv_datos, "7")
         Cierto(Mensajes.Last().Contains("Artículo 14"), "avisa el reglamento")
         Cierto(f.dgv_datos.Rows(0).Cells("extraordinario").ReadOnly, "bloquea la celda")
         Capturar(f, 1, "6")

@@ -18,43 +18,6 @@ Module FCapturaCalificacionesLaboratorioTests
         Return DT
     End Function
 
-    Private Sub Tecla(ByVal f As Form, ByVal tecla As Keys)
-        GetType(Form).GetMethod("ProcessCmdKey", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f, New Object() {New Message(), tecla})
-        Application.DoEvents()
-    End Sub
-
-    ''' <summary>
-    ''' Keys as a person presses them: each goes, as the message loop hands it on, to the control
-    ''' with the focus (the form's ProcessCmdKey first): WM_KEYDOWN, WM_CHAR for a character, WM_KEYUP.
-    ''' </summary>
-    Private Sub Teclear(ByVal f As Control, ByVal ParamArray teclas As Object())
-        For Each t As Object In teclas
-            Dim caracter As Integer = If(TypeOf t Is Char, AscW(CChar(t)), 0)
-            Dim tecla As Integer = If(TypeOf t Is Keys, CInt(t), If(caracter = AscW("."c), Keys.OemPeriod, caracter))
-            For Each mensaje As Integer In If(caracter = 0, {&H100, &H101}, {&H100, &H102, &H101})
-                Dim c As Control = Enfocado(f)
-                Dim m As Message = Message.Create(c.Handle, mensaje, New IntPtr(If(mensaje = &H102, caracter, tecla)), IntPtr.Zero)
-                If c.PreProcessControlMessage(m) <> PreProcessControlState.MessageProcessed Then
-                    GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(c, New Object() {m})
-                End If
-                Application.DoEvents()
-            Next
-        Next
-    End Sub
-
-    Private Function Enfocado(ByVal c As Control) As Control
-        For Each hijo As Control In c.Controls
-            If Enfocado(hijo) IsNot Nothing Then Return Enfocado(hijo)
-        Next
-        Return If(c.Focused, c, Nothing)
-    End Function
-
-    Private Sub Escribir(ByVal dgv As DataGridView, ByVal ren As Integer, ByVal valor As String)
-        dgv.CurrentCell = dgv.Rows(ren).Cells(3)
-        dgv.BeginEdit(True)
-        dgv.EditingControl.Text = valor
-    End Sub
-
     Public Sub Abre_el_grupo_con_la_columna_de_captura()
         Dim f As FCapturaCalificaciones_Laboratorio = Abrir(2)
         Igual(5, f.dgv_datos.Rows.Count, "alumnos")
@@ -66,9 +29,10 @@ Module FCapturaCalificacionesLaboratorioTests
     Public Sub Parcial_tecleado_se_formatea_y_se_guarda()
         Dim f As FCapturaCalificaciones_Laboratorio = Abrir(2)
         Try
-            Teclear(f, Keys.Down, Keys.Down, Keys.Down, "8"c, "."c, "5"c)
+            Clic(f.dgv_datos, 3, "parcial2")
+            Teclear(f.dgv_datos, "8.5")
             Igual(Color.Blue, f.dgv_datos.EditingControl.ForeColor, "el editor de calificaciones")
-            Teclear(f, Keys.Enter)
+            Teclear(f.dgv_datos, vbCr)
             Igual("08.5", f.dgv_datos.Rows(3).Cells("parcial2").Value, "formateada")
             f.dtp_fecha_aplicacion.Checked = True : f.dtp_fecha_aplicacion.Value = #11/2/2026#
             f.dtp_fecha_entrega.Checked = True : f.dtp_fecha_entrega.Value = #11/5/2026#
@@ -81,13 +45,13 @@ Module FCapturaCalificacionesLaboratorioTests
 
     Public Sub Captura_valida_al_confirmar_y_formatea_el_ordinario()
         Dim f As FCapturaCalificaciones_Laboratorio = Abrir(0)
-        Escribir(f.dgv_datos, 3, "7.5")
-        Tecla(f, Keys.Enter)
-        Igual("07.5", f.dgv_datos.Rows(3).Cells("calificacion").Value, "formateada")
+        Clic(f.dgv_datos, 1, "calificacion")
+        Teclear(f.dgv_datos, "8" & vbCr & "7.5" & vbCr)
+        Igual("08.0 07.5", f.dgv_datos.Rows(1).Cells("calificacion").Value & " " & f.dgv_datos.Rows(2).Cells("calificacion").Value, "formateadas, en dos alumnos seguidos")
         Cierto(f.b_guardar.Enabled, "hay cambios que guardar")
-        Escribir(f.dgv_datos, 3, "12")
-        Tecla(f, Keys.Enter)
+        Teclear(f.dgv_datos, "12" & vbCr)
         Igual("", f.dgv_datos.Rows(3).Cells("calificacion").Value, "mayor que 10: se borra")
+        Igual(3, f.dgv_datos.CurrentCell.RowIndex, "y el renglón se queda")
     End Sub
 
     Public Sub Calcular_y_guardar_el_promedio()
@@ -110,7 +74,7 @@ Module FCapturaCalificacionesLaboratorioTests
         Responder(DialogResult.No)
         f.b_salir.PerformClick()
         Cierto(f.Visible, "se queda")
-        FCapturaCalificacionesTests.Teclear(f.dgv_datos, "5" & vbCr)
+        Teclear(f.dgv_datos, "5" & vbCr)
         Responder(DialogResult.Yes)
         f.b_salir.PerformClick()
         Cierto(Mensajes.Last.Contains("GUARDAR los cambios"), "con cambios sin guardar lo recuerda a la primera")
@@ -119,11 +83,10 @@ Module FCapturaCalificacionesLaboratorioTests
 
     Public Sub Cancelar_regresa_lo_guardado()
         Dim f As FCapturaCalificaciones_Laboratorio = Abrir(2)
-        Escribir(f.dgv_datos, 0, "5")
-        f.dgv_datos.EndEdit()
+        Teclear(f.dgv_datos, "5" & vbCr)
         Cierto(f.b_cancelar.Enabled, "hay cambios")
         Responder(DialogResult.Yes)
-        GetType(Button).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.b_cancelar, New Object() {EventArgs.Empty})
+        Clic(f.b_cancelar)
         Igual("9", CStr(f.dgv_datos.Rows(0).Cells("parcial2").Value).Trim, "la calificación guardada")
     End Sub
 
@@ -139,10 +102,8 @@ Module FCapturaCalificacionesLaboratorioTests
         Try
             Dim f As FCapturaCalificaciones_Laboratorio = Abrir(2)
             Igual(Color.OrangeRed, f.dgv_datos.Rows(4).Cells(3).Style.BackColor, "100067 no ha pagado")
-            f.dgv_datos.CurrentCell = f.dgv_datos.Rows(3).Cells(3)
             Responder(DialogResult.OK)
-            GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.dgv_datos, New Object() {New DataGridViewCellEventArgs(3, 3)})
-            Application.DoEvents()
+            Clic(f.dgv_datos, 3, "parcial2")
             Cierto(Mensajes.Last.Contains("Prórroga de Pago") OrElse Mensajes.Last.Contains("Prorroga de Pago"), "100004 tiene prórroga")
         Finally
             Consulta("UPDATE ciclo_escolar SET pagos_captura_parciales = 0 WHERE periodo = '01'")

@@ -18,30 +18,6 @@ Module FCapturaCalificacionesTests
         Return DT
     End Function
 
-    ''' <summary>
-    ''' Types the text (vbCr is Enter) where the grid is, as a person's keys arrive: each key goes to
-    ''' the control with the focus, the grid or its cell's editor, through PreProcessMessage (the
-    ''' form's ProcessCmdKey, then the dialog keys) and, unless taken there, to the control itself
-    ''' with its character.
-    ''' </summary>
-    Public Sub Teclear(ByVal dgv As DataGridView, ByVal texto As String)
-        For Each c As Char In texto
-            Pulsar(dgv, If(c = ControlChars.Cr, Keys.Enter, CType(AscW(Char.ToUpper(c)), Keys)), c)
-        Next
-    End Sub
-
-    Public Sub Pulsar(ByVal dgv As DataGridView, ByVal tecla As Keys, Optional ByVal caracter As Char = ControlChars.Cr)
-        Dim wndproc As Reflection.MethodInfo = GetType(Control).GetMethod("WndProc", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
-        Dim foco As Control = If(dgv.IsCurrentCellInEditMode, dgv.EditingControl, dgv)
-        Dim msg As Message = Message.Create(foco.Handle, &H100, New IntPtr(tecla), IntPtr.Zero)
-        If Not foco.PreProcessMessage(msg) Then
-            wndproc.Invoke(foco, New Object() {msg})
-            foco = If(dgv.IsCurrentCellInEditMode, dgv.EditingControl, dgv)
-            If caracter <> ControlChars.Cr Then wndproc.Invoke(foco, New Object() {Message.Create(foco.Handle, &H102, New IntPtr(AscW(caracter)), IntPtr.Zero)})
-        End If
-        Application.DoEvents()
-    End Sub
-
     Private Function Columna(ByVal dgv As DataGridView, ByVal nombre As String, ByVal renglones As Integer) As String
         Return String.Join(",", dgv.Rows.Cast(Of DataGridViewRow).Take(renglones).Select(Function(r) Convert.ToString(r.Cells(nombre).Value).Trim))
     End Function
@@ -54,11 +30,6 @@ Module FCapturaCalificacionesTests
         Cierto(f.dgv_datos.Columns("parcial1").ReadOnly AndAlso Not f.dgv_datos.Columns("parcial2").ReadOnly, "solo el parcial 2 se edita")
         Cierto(Not f.dgv_datos.Columns("calificacion").Visible, "sin columna de ordinario")
         Igual(1.0, f.Opacity, "visible")
-    End Sub
-
-    ''' <summary>A click on a check box, or on a button that the screen keeps hidden (PerformClick needs it visible).</summary>
-    Private Sub Clic(ByVal boton As Control)
-        GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(boton, New Object() {EventArgs.Empty})
     End Sub
 
     Public Sub Captura_por_teclado_sigue_el_renglon_y_pasa_a_las_faltas()
@@ -144,10 +115,8 @@ Module FCapturaCalificacionesTests
             Igual(Color.OrangeRed, moroso.Style.BackColor, "100067 no ha pagado")
             Cierto(moroso.ReadOnly, "bloqueado")
             Igual(Color.Yellow, f.dgv_datos.Rows(3).Cells("parcial2").Style.BackColor, "100004 tiene prórroga")
-            f.dgv_datos.CurrentCell = moroso
             Responder(DialogResult.OK)
-            GetType(DataGridView).GetMethod("OnCellClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(f.dgv_datos, New Object() {New DataGridViewCellEventArgs(moroso.ColumnIndex, 4)})
-            Application.DoEvents()
+            Clic(f.dgv_datos, 4, "parcial2")
             Cierto(Mensajes.Last.Contains("Artículo 14") AndAlso Mensajes.Last.Contains("El alumno 100067 Tiene Calificacion : 6"), "el reglamento y la calificación guardada")
         Finally
             Consulta("UPDATE ciclo_escolar SET pagos_captura_parciales = 0 WHERE periodo = '01'")
