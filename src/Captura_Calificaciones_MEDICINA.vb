@@ -260,6 +260,7 @@ Module Captura_Calificaciones_MEDICINA
             If valor.All(Function(c) Char.IsDigit(c)) Then Return RET_VAL.CORRECTO
         ElseIf valor = "SD" OrElse valor = "NP" Then
             dgv_datos.Rows(ren_modificando).Cells(col_modificando).Value = valor
+            dgv_datos.RefreshEdit()
             Return RET_VAL.CORRECTO
         ElseIf IsNumeric(valor) AndAlso Val(valor) >= 0 AndAlso Val(valor) <= 10 Then
             Return RET_VAL.CORRECTO

@@ -18,19 +18,37 @@ Module FCapturaCalificacionesBrasatroTests
         Return f
     End Function
 
-    ''' <summary>A key as the form receives it before the grid.</summary>
-    Sub Tecla(ByVal f As Form, ByVal tecla As Keys)
-        Dim msg As New Message()
-        GetType(Form).GetMethod("ProcessCmdKey", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, New Object() {msg, tecla})
+    ''' <summary>A window message handed to the control as Windows or X would hand it.</summary>
+    Sub Mensaje(ByVal c As Control, ByVal msg As Integer, ByVal wparam As Integer, ByVal lparam As Integer)
+        GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, New Object() {Message.Create(c.Handle, msg, New IntPtr(wparam), New IntPtr(lparam))})
     End Sub
 
-    ''' <summary>Types a value in a cell of the capture column and presses the key.</summary>
+    Function Enfocado(ByVal c As Control) As Control
+        If c.Focused Then Return c
+        Return c.Controls.Cast(Of Control)().Select(Function(h) Enfocado(h)).FirstOrDefault(Function(h) h IsNot Nothing)
+    End Function
+
+    ''' <summary>
+    ''' Clicks the cell, then types the value and presses the key there: each key goes to the control
+    ''' with the focus, first through PreProcessMessage (the form's ProcessCmdKey, then the grid's
+    ''' keys), and what that leaves as WM_KEYDOWN and WM_CHAR, as the message loop of a modal form
+    ''' does (Mono's Application.DoEvents does not pre-process keys).
+    ''' </summary>
     Sub Capturar(ByVal f As Form, ByVal dgv As DataGridView, ByVal col As Integer, ByVal ren As Integer, ByVal valor As String, Optional ByVal clave As Keys = Keys.Enter)
-        dgv.Focus()
-        dgv.CurrentCell = dgv.Rows(ren).Cells(col)
-        dgv.BeginEdit(True)
-        If dgv.EditingControl IsNot Nothing Then dgv.EditingControl.Text = valor Else dgv.Rows(ren).Cells(col).Value = valor
-        Tecla(f, clave)
+        Dim celda As Rectangle = dgv.GetCellDisplayRectangle(col, ren, False)
+        Dim punto As Integer = (celda.Y + celda.Height \ 2) << 16 Or (celda.X + celda.Width \ 2)
+        Mensaje(dgv, &H201, 1, punto)
+        Mensaje(dgv, &H202, 0, punto)
+        For Each c As Char In valor & ChrW(0)
+            Dim tecla As Keys = If(c = ChrW(0), clave, If(c = "."c, Keys.OemPeriod, CType(AscW(Char.ToUpper(c)), Keys)))
+            Dim foco As Control = Enfocado(f)
+            Dim msg As Message = Message.Create(foco.Handle, &H100, New IntPtr(tecla), IntPtr.Zero)
+            If Not foco.PreProcessMessage(msg) Then
+                Mensaje(foco, &H100, tecla, 0)
+                If c <> ChrW(0) Then Mensaje(foco, &H102, AscW(c), 0)
+            End If
+            Application.DoEvents()
+        Next
     End Sub
 
     Function Consulta(ByVal sql As String) As String
@@ -76,12 +94,14 @@ Module FCapturaCalificacionesBrasatroTests
         Dim f = CType(AbrirMedicina(GetType(FCapturaCalificaciones_Brasatro), "M81", TIPOSEXAMEN_MEDICINA.P3, False), FCapturaCalificaciones_Brasatro)
         Dim dgv = f.dgv_datos
         For i As Integer = 0 To 2
-            dgv.Rows(i).Cells(COLUMNAS.FP3).Value = {"08.0", "SD", "07.5"}(i)
-            dgv.Rows(i).Cells(COLUMNAS.P3).Value = CStr(i)
+            Capturar(f, dgv, COLUMNAS.FP3, i, {"8", "sd", "7.5"}(i))
+        Next
+        For i As Integer = 0 To 2
+            Capturar(f, dgv, COLUMNAS.P3, i, CStr(i))
         Next
         Responder(DialogResult.Yes)
         f.b_parc_ordinario.PerformClick()
-        Igual("100081,08.0,0,0;100082,SD,1,0;100083,07.5,2,0", Consulta("SELECT clave_unica, calificacion, faltas, publicada FROM alumnos_parciales WHERE clave_grupo = 'M81' AND numero_parcial = 3 AND clave_tipo_examen = 8 ORDER BY clave_unica"))
+        Igual("100081,8,0,0;100082,SD,1,0;100083,07.5,2,0", Consulta("SELECT clave_unica, calificacion, faltas, publicada FROM alumnos_parciales WHERE clave_grupo = 'M81' AND numero_parcial = 3 AND clave_tipo_examen = 8 ORDER BY clave_unica"))
         Cierto(f.dgv_datos.ReadOnly AndAlso Not f.gb_guardar.Enabled, "la captura queda cerrada")
         Ejecuta("DELETE FROM alumnos_parciales WHERE clave_grupo = 'M81' AND numero_parcial = 3")
     End Sub
@@ -91,7 +111,7 @@ Module FCapturaCalificacionesBrasatroTests
         Dim col As Integer = f.dgv_datos.Columns("parcial_ordinario").Index
         Cierto(Not f.dgv_datos.Columns(col).ReadOnly AndAlso f.b_parc_ordinario.Enabled, "abre en el examen ordinario")
         For i As Integer = 0 To 2
-            f.dgv_datos.Rows(i).Cells(col).Value = {"08.0", "06.0", "SD"}(i)
+            Capturar(f, f.dgv_datos, col, i, {"08.0", "06.0", "sd"}(i))
         Next
         Responder(DialogResult.Yes)
         f.b_parc_ordinario.PerformClick()

@@ -29,7 +29,7 @@ Module FCapturaCalificacionesCybefenTests
     Public Sub Guardar_etapa_del_ordinario()
         Dim f = Abrir("M82", TIPOSEXAMEN_MEDICINA.ORDINARIO, True)
         Dim col As Integer = f.dgv_datos.Columns("parcial_ordinario").Index
-        f.dgv_datos.Rows(0).Cells(col).Value = "10.0"
+        Capturar(f, f.dgv_datos, col, 0, "10.0")
         Responder(DialogResult.No)
         f.b_parc_ordinario.PerformClick()
         Igual("", Consulta("SELECT calificacion FROM alumnos_parciales WHERE clave_grupo = 'M82' AND clave_tipo_examen = 10"), "No no guarda")
@@ -63,7 +63,7 @@ Module FCapturaCalificacionesCybefenTests
         Dim col As Integer = f.dgv_datos.Columns("parcial_ordinario").Index
         Cierto(Not f.b_corregir.Visible AndAlso Not f.dgv_datos.Rows(1).Cells(col).ReadOnly, "reabre el examen ordinario")
         Igual("", CStr(f.dgv_datos.Rows(1).Cells("ordinario").Value), "el ordinario se vacía")
-        f.dgv_datos.Rows(1).Cells(col).Value = "08.0"
+        Capturar(f, f.dgv_datos, col, 1, "08.0")
         Responder(DialogResult.Yes)
         f.b_parc_ordinario.PerformClick()
         Igual("100081,09.0;100082,07.0;100083,07.5", Consulta("SELECT clave_unica, calificacion FROM kardex WHERE clave_grupo = 'M92' AND clave_tipo_examen = 1 ORDER BY clave_unica"), "ordinario ponderado")
