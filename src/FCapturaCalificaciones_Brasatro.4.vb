@@ -151,7 +151,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
         '*****************************************************************************************************
         '********************* TAREA 12: DEFINIR EL TIPO DE EXAMEN QUE SE UTILIZA AL ENTRAR AL FORMULARIO   *****************************
         '****************************************************************************************************
-        obj_tipo_examen = Ajustar_Obj_Tipo_Examen_inicial(obj_tipo_examen)
+        If ordinario Then obj_tipo_examen = Ajustar_Obj_Tipo_Examen_inicial(obj_tipo_examen)
 
         '*****************************************************************************************************
         '********************* TAREA 13: MOSTRAR DIALOGO PARA CAPTURAR CLASES IMPARTIDAS   *****************************

@@ -91,7 +91,7 @@ Partial Public Class FCapturaCalificaciones_Cybefen
         Else
             DT_Inscripciones = Nothing
         End If
-        obj_tipo_examen = Ajustar_Obj_Tipo_Examen_inicial(obj_tipo_examen)
+        If ordinario Then obj_tipo_examen = Ajustar_Obj_Tipo_Examen_inicial(obj_tipo_examen)
         ' The dialog about the number of partials is only prepared when the capture is not
         ' ordinario.
         If Not ordinario Then

@@ -235,3 +235,12 @@ INSERT INTO inscripciones VALUES (200006, 4321, 'E04', '2026-2027', '01', 2020, 
 INSERT INTO pagos VALUES (200006, '2026-2027', '01', 'R-2006', 1, 0);
 INSERT INTO kardex VALUES
     (200006, 4321, 'E04', '2026-2027', '01', 5555, 1, 'NA', 'R', 2020, '001', 2023, '000204', '2026-12-14 00:00:00', '2026-12-10 00:00:00', '2026-12-14 00:00:00', 12, 'captura', '2026-12-14 10:00:00');
+
+-- issue 17
+-- Group M84 of subject 1234, students 100081-100083 and no grades yet, for the weighted screens'
+-- capture of partials 1 and 2.
+INSERT INTO grupos VALUES (1234, 'M84', '2026-2027', '01', 5555);
+INSERT INTO inscripciones VALUES
+    (100081, 1234, 'M84', '2026-2027', '01', 2020, '001', 2024, 1),
+    (100082, 1234, 'M84', '2026-2027', '01', 2020, '001', 2024, 1),
+    (100083, 1234, 'M84', '2026-2027', '01', 2020, '001', 2024, 1);

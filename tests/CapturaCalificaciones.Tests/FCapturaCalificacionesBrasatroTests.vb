@@ -75,6 +75,18 @@ Module FCapturaCalificacionesBrasatroTests
         Cierto(f.b_parc_ordinario.Enabled AndAlso f.b_parc_ordinario.Text = "PARCIAL 3", "botón de la etapa")
     End Sub
 
+    Public Sub Parcial_1_abre_su_columna_y_guarda_como_parcial_1()
+        Dim f = CType(AbrirMedicina(GetType(FCapturaCalificaciones_Brasatro), "M84", TIPOSEXAMEN_MEDICINA.P1, False), FCapturaCalificaciones_Brasatro)
+        Cierto(Not f.dgv_datos.Columns(COLUMNAS.FP1).ReadOnly AndAlso f.b_parc_ordinario.Text = "PARCIAL 1", "se captura el parcial 1")
+        For i As Integer = 0 To 2
+            Capturar(f, f.dgv_datos, COLUMNAS.FP1, i, {"9", "8", "7"}(i))
+        Next
+        Responder(DialogResult.Yes)
+        f.b_parc_ordinario.PerformClick()
+        Igual("100081,9;100082,8;100083,07.0", Consulta("SELECT clave_unica, calificacion FROM alumnos_parciales WHERE clave_grupo = 'M84' AND numero_parcial = 1 AND clave_tipo_examen = 8 ORDER BY clave_unica"))
+        Ejecuta("DELETE FROM alumnos_parciales WHERE clave_grupo = 'M84'")
+    End Sub
+
     Public Sub Capturar_valida_formatea_y_pasa_a_faltas()
         Dim f = CType(AbrirMedicina(GetType(FCapturaCalificaciones_Brasatro), "M81", TIPOSEXAMEN_MEDICINA.P3, False), FCapturaCalificaciones_Brasatro)
         Dim dgv = f.dgv_datos

@@ -14,6 +14,16 @@ Module FCapturaCalificacionesCybefenTests
         Cierto(Not f.b_corregir.Visible, "sin ordinario no hay corrección")
     End Sub
 
+    Public Sub Parcial_2_abre_su_columna_y_guarda_como_parcial_2()
+        Dim f = Abrir("M84", TIPOSEXAMEN_MEDICINA.PARCIAL_2, False)
+        Cierto(Not f.dgv_datos.Columns(COLUMNAS.FP2).ReadOnly AndAlso f.b_parc_ordinario.Text = "PARCIAL 2", "se captura el parcial 2")
+        Capturar(f, f.dgv_datos, COLUMNAS.FP2, 0, "6")
+        Responder(DialogResult.Yes)
+        f.b_parc_ordinario.PerformClick()
+        Igual("100081,6", Consulta("SELECT clave_unica, calificacion FROM alumnos_parciales WHERE clave_grupo = 'M84' AND numero_parcial = 2 AND clave_tipo_examen = 8"))
+        Ejecuta("DELETE FROM alumnos_parciales WHERE clave_grupo = 'M84'")
+    End Sub
+
     Public Sub Capturar_y_guardar_parcial()
         Dim f = Abrir("M81", TIPOSEXAMEN_MEDICINA.PARCIAL_3, False)
         Capturar(f, f.dgv_datos, COLUMNAS.FP3, 0, "9.5")
