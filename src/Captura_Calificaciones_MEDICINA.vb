@@ -406,9 +406,13 @@ Module Captura_Calificaciones_MEDICINA
     ''' Gathers each student's grades that the weighting averages into DS_CalificacionesAlumnos
     ''' (clave_unica, calificacion, numero_parcial), as Inserta_lPonderacion_DataGridCYBEFEN reads
     ''' them: the published partials for the partial average, the partial average (9) and the
-    ''' ordinary exam (10) for the ordinario. Returns the students still missing one of them, or "".
+    ''' ordinary exam (10) for the ordinario. Given the grid, the partial average of each student
+    ''' whose partials are all numbers goes into its column col_modificando, and its type next to
+    ''' it: weighted by the group's weighting per partial (table 0 of Consulta_PonderacionesxParcial)
+    ''' where one is registered, else the plain mean (7, 8 and 9 give 08.0). Returns the students
+    ''' still missing one of them, or "".
     ''' </summary>
-    Public Function Calcular_Promedio_Parcial_o_Parcial_Ordinario_MEDICINA(ByVal DT_Parciales As DataTable, ByVal DT_Alumnos As DataTable, ByVal parcialesxmateria As Short, ByVal ordinario As Boolean, ByVal facultad As String, ByVal obj_tipo_examen As Comunes.TIPOSEXAMEN_MEDICINA, ByVal bandera1 As Boolean, ByVal bandera2 As Boolean, ByVal existe_ordinario As Boolean, ByVal col_modificando As Short, ByVal bandera3 As Boolean, ByRef lPonderaciones_Grupos_Anteriores As ArrayList, ByRef DS_CalificacionesAlumnos As DataSet) As String
+    Public Function Calcular_Promedio_Parcial_o_Parcial_Ordinario_MEDICINA(ByVal DT_Parciales As DataTable, ByVal DT_Alumnos As DataTable, ByVal parcialesxmateria As Short, ByVal ordinario As Boolean, ByVal facultad As String, ByVal obj_tipo_examen As Comunes.TIPOSEXAMEN_MEDICINA, ByVal bandera1 As Boolean, ByVal bandera2 As Boolean, ByVal existe_ordinario As Boolean, ByVal col_modificando As Short, ByVal bandera3 As Boolean, ByRef lPonderaciones_Grupos_Anteriores As ArrayList, ByRef DS_CalificacionesAlumnos As DataSet, Optional ByVal dgv_datos As DataGridView = Nothing, Optional ByVal DS_Ponderaciones As DataSet = Nothing) As String
         Dim de_parciales As Boolean = (obj_tipo_examen = Comunes.TIPOSEXAMEN_MEDICINA.PROM_PARCIAL)
         Dim DT As New DataTable
         DT.Columns.Add("clave_unica", GetType(String))
@@ -417,19 +421,52 @@ Module Captura_Calificaciones_MEDICINA
         Dim faltantes As String = ""
         For Each alumno As DataRow In DT_Alumnos.Rows
             Dim encontradas As Short = 0
+            Dim numericas As Short = 0
+            Dim suma As Double = 0
+            Dim pesos As Double = 0
             For Each calif As DataRow In DT_Parciales.Rows
                 Dim tipo As Integer = calif("clave_tipo_examen")
                 If Convert.ToString(calif("clave_unica")) = Convert.ToString(alumno("clave_unica")) AndAlso If(de_parciales, tipo = 8, tipo = 9 OrElse tipo = 10) Then
                     DT.Rows.Add(alumno("clave_unica"), calif("calificacion"), calif("numero_parcial"))
                     encontradas += 1
+                    If IsNumeric(calif("calificacion")) Then
+                        Dim peso As Double = Peso_Parcial(DS_Ponderaciones, calif("numero_parcial"))
+                        suma += peso * CDbl(calif("calificacion"))
+                        pesos += peso
+                        numericas += 1
+                    End If
                 End If
             Next
-            If encontradas < If(de_parciales, parcialesxmateria, 2) Then faltantes &= vbCrLf & Convert.ToString(alumno("alumno"))
+            If encontradas < If(de_parciales, parcialesxmateria, 2) Then
+                faltantes &= vbCrLf & Convert.ToString(alumno("alumno"))
+            ElseIf de_parciales AndAlso dgv_datos IsNot Nothing AndAlso numericas = encontradas Then
+                For Each renglon As DataGridViewRow In dgv_datos.Rows
+                    If Convert.ToString(renglon.Cells("clave_unica").Value) = Convert.ToString(alumno("clave_unica")) Then
+                        renglon.Cells(col_modificando).Value = FormatearNumero(suma / pesos)
+                        renglon.Cells(col_modificando + 1).Value = New Comunes().Regresa_TipoSDxCalificacion(FormatearNumero(suma / pesos), Nothing)
+                    End If
+                Next
+            End If
         Next
         DS_CalificacionesAlumnos = New DataSet
         DS_CalificacionesAlumnos.Tables.Add(DT)
         If faltantes = "" Then Return ""
         Return "Faltan calificaciones para calcular el promedio de:" & faltantes
+    End Function
+
+    ''' <summary>
+    ''' Weight of a partial in the group's weighting (numero_parcial, ponderacion, es_fraccion): the
+    ''' percentage, or 1/ponderacion for a fraction; 1 where none is registered (a row of zeros).
+    ''' </summary>
+    Private Function Peso_Parcial(ByVal DS_Ponderaciones As DataSet, ByVal numero_parcial As Integer) As Double
+        If DS_Ponderaciones IsNot Nothing Then
+            For Each ponderacion As DataRow In DS_Ponderaciones.Tables(0).Rows
+                If ponderacion("numero_parcial") = numero_parcial AndAlso ponderacion("ponderacion") > 0 Then
+                    Return If(ponderacion("es_fraccion") = 1, 1 / ponderacion("ponderacion"), ponderacion("ponderacion"))
+                End If
+            Next
+        End If
+        Return 1
     End Function
 
     ''' <summary>Locks the cells of the capture column that already hold SD; regresa tells whether any was locked.</summary>

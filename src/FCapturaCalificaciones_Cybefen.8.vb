@@ -68,7 +68,7 @@ Partial Public Class FCapturaCalificaciones_Cybefen
                     ' only when another teacher captures the partials.
                     If (Me.ordinario AndAlso Not nivel_dos AndAlso nivel_cuatro) OrElse (nivel_dos AndAlso nivel_uno AndAlso nivel_tres) Then
                         If Me.obj_caso_ponderacion = Comunes.CASOS_PONDERACION.PARCIALES_CAPTURAN_OTRO_PROFESOR Then
-                            error_inspecciona = Calcular_Promedio_Parcial_o_Parcial_Ordinario_MEDICINA(Me.ds_datos.Tables(1), ds_datos.Tables(0), Me.parcialesxmateria, Me.ordinario, Me.facultad, Me.obj_tipo_examen, False, False, nivel_tres, Me.col_modificando, True, Me.lPonderaciones_Grupos_Anteriores, Me.DS_CalificacionesAlumnos)
+                            error_inspecciona = Calcular_Promedio_Parcial_o_Parcial_Ordinario_MEDICINA(Me.ds_datos.Tables(1), ds_datos.Tables(0), Me.parcialesxmateria, Me.ordinario, Me.facultad, Me.obj_tipo_examen, False, False, nivel_tres, Me.col_modificando, True, Me.lPonderaciones_Grupos_Anteriores, Me.DS_CalificacionesAlumnos, Me.dgv_datos, OBJ_COMUNES_CALIF.Consulta_PonderacionesxParcial_BD(Me.clave_ciclo_escolar, Me.periodo, Me.clave_grupo, Me.clave_materia, Me.rpe_profesor, "", Me.clave_materia, My.Settings.conexion))
                             If error_inspecciona <> "" Then
                                 MessageBox.Show(error_inspecciona, "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Information)
                             End If

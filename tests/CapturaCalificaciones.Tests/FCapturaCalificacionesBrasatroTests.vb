@@ -5,8 +5,8 @@
 Module FCapturaCalificacionesBrasatroTests
 
     ''' <summary>The screen for the group and exam, shown; a partial capture first asks for the classes taught.</summary>
-    Function AbrirMedicina(ByVal tipo As Type, ByVal grupo As String, ByVal examen As TIPOSEXAMEN_MEDICINA, ByVal ordinario As Boolean, Optional ByVal clases As String = "28") As Form
-        Dim f As Form = CType(Activator.CreateInstance(tipo, Cadena, "2026-2027", "01", "1234", grupo, "5555", "captura", examen, "Materia de Ejemplo", "Profesor de Ejemplo", "7-9", 1S, 3S, ordinario, "001", 2020S, "015", "A"c, 0S), Form)
+    Function AbrirMedicina(ByVal tipo As Type, ByVal grupo As String, ByVal examen As TIPOSEXAMEN_MEDICINA, ByVal ordinario As Boolean, Optional ByVal clases As String = "28", Optional ByVal caso As Short = 0) As Form
+        Dim f As Form = CType(Activator.CreateInstance(tipo, Cadena, "2026-2027", "01", "1234", grupo, "5555", "captura", examen, "Materia de Ejemplo", "Profesor de Ejemplo", "7-9", 1S, 3S, ordinario, "001", 2020S, "015", "A"c, caso), Form)
         If Not ordinario Then
             Hacer(Sub(d)
                       CType(d.Controls("tb_no_clases"), TextBox).Text = clases
@@ -141,6 +141,19 @@ Module FCapturaCalificacionesBrasatroTests
         f.b_ordinario.PerformClick()
         Igual("100081,08.5,A;100082,06.5,A;100083,SD,R", Consulta("SELECT clave_unica, calificacion, estado_materia FROM kardex WHERE clave_grupo = 'M82' AND clave_tipo_examen = 1 ORDER BY clave_unica"))
         Ejecuta("DELETE FROM kardex WHERE clave_grupo = 'M82'; DELETE FROM alumnos_parciales WHERE clave_grupo = 'M82' AND clave_tipo_examen = 10")
+    End Sub
+
+    Public Sub Promedio_parcial_de_otro_profesor_se_calcula_o_se_pondera()
+        ' Without a weighting registered, then weighted 20, 30 and 50.
+        For Each ponderacion As String In {"", "('2026-2027', '01', 'M83', 1234, 5555, 1, 20, 0, 2), ('2026-2027', '01', 'M83', 1234, 5555, 2, 30, 0, 2), ('2026-2027', '01', 'M83', 1234, 5555, 3, 50, 0, 2)"}
+            If ponderacion <> "" Then Ejecuta("INSERT INTO ponderaciones VALUES " & ponderacion)
+            Responder(DialogResult.OK)
+            Dim f = AbrirMedicina(GetType(FCapturaCalificaciones_Brasatro), "M83", TIPOSEXAMEN_MEDICINA.ORD, True, , CASOS_PONDERACION.PARCIALES_CAPTURAN_OTRO_PROFESOR)
+            Cierto(Mensajes.Last().Contains("MEDINA CRUZ EVA"), "nombra a quien le falta un parcial")
+            Igual(If(ponderacion = "", "08.0;07.0;", "08.3;07.3;"), String.Join(";", CType(f, FCapturaCalificaciones_Brasatro).dgv_datos.Rows.Cast(Of DataGridViewRow).Select(Function(r) Convert.ToString(r.Cells("promedio_parcial").Value))))
+            f.Dispose()
+        Next
+        Ejecuta("DELETE FROM ponderaciones WHERE clave_grupo = 'M83'")
     End Sub
 
     Public Sub Salir_pregunta_y_cerrar_sin_salir_lo_impide()
