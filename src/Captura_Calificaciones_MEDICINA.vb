@@ -507,12 +507,12 @@ Module Captura_Calificaciones_MEDICINA
     End Function
 
     ''' <summary>
-    ''' Saves the stage under capture row by row: a partial's grade and absences (type 8), the
-    ''' partial average (9) or the ordinary exam (10) into alumnos_parciales, unpublished, and the
-    ''' weighted ordinario into the kardex. Empty cells are skipped. Returns False, naming the
+    ''' Saves the stage under capture row by row: a partial's grade, absences and classes taught
+    ''' (type 8), the partial average (9) or the ordinary exam (10) into alumnos_parciales,
+    ''' unpublished, and the weighted ordinario into the kardex. Empty cells are skipped. Returns False, naming the
     ''' students not saved, when a row fails.
     ''' </summary>
-    Public Function Codigo_Guardar(ByRef dgv_datos As DataGridView, ByVal obj_tipo_examen As Comunes.TIPOSEXAMEN_MEDICINA, ByVal clave_ciclo_escolar As String, ByVal periodo As String, ByVal clave_materia As String, ByVal clave_grupo As String, ByVal rpe_profesor As String, ByVal captura_calificacion As String, ByRef lab_guardando As Label, ByRef modifico As Boolean, ByVal DT_Inscripciones As DataTable, ByVal DT_Faltas As DataTable, ByVal ordinario As Boolean, ByRef calificaciones_promedio_parcial As Boolean, ByVal fecha_entrega_calificaciones As String, ByVal chb_no_acta As CheckBox, ByVal tb_no_acta As TextBox, ByRef deshabilitar As Boolean, ByVal fecha_captura_acta As String, ByRef hayCalificaciones As Boolean, ByRef lPonderaciones_Grupos_Anteriores As ArrayList, ByRef DS_CalificacionesAlumnos As DataSet, ByVal fecha_aplicacion_examen As String) As Boolean
+    Public Function Codigo_Guardar(ByRef dgv_datos As DataGridView, ByVal obj_tipo_examen As Comunes.TIPOSEXAMEN_MEDICINA, ByVal clave_ciclo_escolar As String, ByVal periodo As String, ByVal clave_materia As String, ByVal clave_grupo As String, ByVal rpe_profesor As String, ByVal captura_calificacion As String, ByRef lab_guardando As Label, ByRef modifico As Boolean, ByVal DT_Inscripciones As DataTable, ByVal DT_Faltas As DataTable, ByVal ordinario As Boolean, ByRef calificaciones_promedio_parcial As Boolean, ByVal fecha_entrega_calificaciones As String, ByVal chb_no_acta As CheckBox, ByVal tb_no_acta As TextBox, ByRef deshabilitar As Boolean, ByVal fecha_captura_acta As String, ByRef hayCalificaciones As Boolean, ByRef lPonderaciones_Grupos_Anteriores As ArrayList, ByRef DS_CalificacionesAlumnos As DataSet, ByVal fecha_aplicacion_examen As String, Optional ByVal no_clases_impartidas As Short = 0) As Boolean
         Dim OBJ_COMUNES_CALIF As New Comunes
         Dim es_kardex As Boolean = ordinario AndAlso obj_tipo_examen = Comunes.TIPOSEXAMEN_MEDICINA.ORD
         Dim columna As String = "parcial" & CShort(obj_tipo_examen)
@@ -530,7 +530,7 @@ Module Captura_Calificaciones_MEDICINA
             Else
                 Dim faltas As String = If(ordinario, "0", Convert.ToString(renglon.Cells("faltas" & CShort(obj_tipo_examen)).Value))
                 Dim reg_adm As Integer = If(ordinario, Array.IndexOf(New String() {"EO", "EE", "ET", "RM", "NA"}, Convert.ToString(renglon.Cells("reg_adm_" & columna).Value).Trim()) + 1, 0)
-                guardo = Guarda_CalificacionParcial_BD(renglon.Cells("clave_unica").Value, clave_materia, clave_grupo, clave_ciclo_escolar, periodo, CShort(obj_tipo_examen), If(ordinario, CShort(obj_tipo_examen), 8S), calificacion, Val(faltas), reg_adm, renglon, captura_calificacion, fecha_aplicacion_examen, fecha_entrega_calificaciones)
+                guardo = Guarda_CalificacionParcial_BD(renglon.Cells("clave_unica").Value, clave_materia, clave_grupo, clave_ciclo_escolar, periodo, CShort(obj_tipo_examen), If(ordinario, CShort(obj_tipo_examen), 8S), calificacion, Val(faltas), reg_adm, renglon, captura_calificacion, fecha_aplicacion_examen, fecha_entrega_calificaciones, no_clases_impartidas)
             End If
             If guardo Then
                 hayCalificaciones = True
@@ -550,7 +550,7 @@ Module Captura_Calificaciones_MEDICINA
     End Function
 
     ''' <summary>Writes (or rewrites) one student's grade of a stage into alumnos_parciales, unpublished.</summary>
-    Private Function Guarda_CalificacionParcial_BD(ByVal clave_unica As String, ByVal clave_materia As String, ByVal clave_grupo As String, ByVal ciclo As String, ByVal periodo As String, ByVal numero_parcial As Short, ByVal clave_tipo_examen As Short, ByVal calificacion As String, ByVal faltas As Short, ByVal id_modalidad_sd As Short, ByVal renglon As DataGridViewRow, ByVal modifico As String, ByVal fecha_aplicacion_examen As String, ByVal fecha_entrega_calificaciones As String) As Boolean
+    Private Function Guarda_CalificacionParcial_BD(ByVal clave_unica As String, ByVal clave_materia As String, ByVal clave_grupo As String, ByVal ciclo As String, ByVal periodo As String, ByVal numero_parcial As Short, ByVal clave_tipo_examen As Short, ByVal calificacion As String, ByVal faltas As Short, ByVal id_modalidad_sd As Short, ByVal renglon As DataGridViewRow, ByVal modifico As String, ByVal fecha_aplicacion_examen As String, ByVal fecha_entrega_calificaciones As String, ByVal no_clases As Short) As Boolean
         Dim sqlconexion As New SqlConnection(My.Settings.conexion)
         Dim Ad As New SqlDataAdapter("Guarda_CalificacionParcial", sqlconexion)
         Ad.SelectCommand.CommandType = CommandType.StoredProcedure
@@ -563,6 +563,7 @@ Module Captura_Calificaciones_MEDICINA
         Ad.SelectCommand.Parameters.Add("@clave_tipo_examen", SqlDbType.Int, 2).Value = clave_tipo_examen
         Ad.SelectCommand.Parameters.Add("@calificacion", SqlDbType.Char, 4).Value = calificacion
         Ad.SelectCommand.Parameters.Add("@faltas", SqlDbType.Int, 3).Value = faltas
+        Ad.SelectCommand.Parameters.Add("@no_clases", SqlDbType.Int, 3).Value = no_clases
         Ad.SelectCommand.Parameters.Add("@id_modalidad_sd", SqlDbType.Int, 1).Value = id_modalidad_sd
         Ad.SelectCommand.Parameters.Add("@cve_plan_estudios", SqlDbType.Int, 4).Value = renglon.Cells("cve_plan_estudios").Value
         Ad.SelectCommand.Parameters.Add("@cve_carrera", SqlDbType.Char, 3).Value = renglon.Cells("cve_carrera").Value

@@ -584,7 +584,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
             dgv_datos.ClearSelection()
             dgv_datos.Columns(col_modificando).ReadOnly = True
 
-            guardo = Codigo_Guardar(dgv_datos, obj_tipo_examen, clave_ciclo_escolar, periodo, clave_materia, clave_grupo, rpe_profesor, captura_calificacion, lab_guardando, modifico, DT_Inscripciones, DT_Faltas, ordinario, calificaciones_promedio_parcial, fecha_entrega_calificaciones, chb_no_acta, tb_no_acta, deshabilitar, fecha_captura_acta, hayCalificaciones, lPonderaciones_Grupos_Anteriores, DS_CalificacionesAlumnos, fecha_aplicacion_examen)
+            guardo = Codigo_Guardar(dgv_datos, obj_tipo_examen, clave_ciclo_escolar, periodo, clave_materia, clave_grupo, rpe_profesor, captura_calificacion, lab_guardando, modifico, DT_Inscripciones, DT_Faltas, ordinario, calificaciones_promedio_parcial, fecha_entrega_calificaciones, chb_no_acta, tb_no_acta, deshabilitar, fecha_captura_acta, hayCalificaciones, lPonderaciones_Grupos_Anteriores, DS_CalificacionesAlumnos, fecha_aplicacion_examen, no_clases_impartidas)
 
             If guardo = True Then
                 ' After a successful save, rows whose promedio_parcial differs from the value

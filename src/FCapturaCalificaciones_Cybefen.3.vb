@@ -471,7 +471,7 @@ Partial Public Class FCapturaCalificaciones_Cybefen
             ' The active column is locked before saving and is not unlocked here.
             dgv_datos.Columns(col_modificando).ReadOnly = True
 
-            correcto = Codigo_Guardar(dgv_datos, obj_tipo_examen, clave_ciclo_escolar, periodo, clave_materia, clave_grupo, rpe_profesor, captura_calificacion, lab_guardando, modifico, DT_Inscripciones, DT_Faltas, ordinario, calificaciones_promedio_parcial, fecha_entrega_calificaciones, chb_no_acta, tb_no_acta, sin_datos, fecha_captura_acta, hayCalificaciones, lPonderaciones_Grupos_Anteriores, DS_CalificacionesAlumnos, fecha_aplicacion_examen)
+            correcto = Codigo_Guardar(dgv_datos, obj_tipo_examen, clave_ciclo_escolar, periodo, clave_materia, clave_grupo, rpe_profesor, captura_calificacion, lab_guardando, modifico, DT_Inscripciones, DT_Faltas, ordinario, calificaciones_promedio_parcial, fecha_entrega_calificaciones, chb_no_acta, tb_no_acta, sin_datos, fecha_captura_acta, hayCalificaciones, lPonderaciones_Grupos_Anteriores, DS_CalificacionesAlumnos, fecha_aplicacion_examen, no_clases_impartidas)
             If correcto Then
                 ' Each grid row needs clave_unica and promedio_parcial cells. A row missing from
                 ' the snapshot, or with the same grade, is not highlighted.

@@ -113,7 +113,7 @@ Module FCapturaCalificacionesBrasatroTests
         Next
         Responder(DialogResult.Yes)
         f.b_parc_ordinario.PerformClick()
-        Igual("100081,8,0,0;100082,SD,1,0;100083,07.5,2,0", Consulta("SELECT clave_unica, calificacion, faltas, publicada FROM alumnos_parciales WHERE clave_grupo = 'M81' AND numero_parcial = 3 AND clave_tipo_examen = 8 ORDER BY clave_unica"))
+        Igual("100081,8,0,28,0;100082,SD,1,28,0;100083,07.5,2,28,0", Consulta("SELECT clave_unica, calificacion, faltas, no_clases, publicada FROM alumnos_parciales WHERE clave_grupo = 'M81' AND numero_parcial = 3 AND clave_tipo_examen = 8 ORDER BY clave_unica"))
         Cierto(f.dgv_datos.ReadOnly AndAlso Not f.gb_guardar.Enabled, "la captura queda cerrada")
         Ejecuta("DELETE FROM alumnos_parciales WHERE clave_grupo = 'M81' AND numero_parcial = 3")
     End Sub

@@ -13,7 +13,7 @@ INSERT INTO alumnos_parciales (clave_unica, clave_materia, clave_grupo, clave_ci
                                fecha_aplicacion_examen, fecha_entrega_calificaciones,
                                modifico, fecha_modificacion)
 VALUES (@clave_unica, @clave_materia, @clave_grupo, @ciclo, @periodo,
-        @numero_parcial, @clave_tipo_examen, @calificacion, @faltas, 0,
+        @numero_parcial, @clave_tipo_examen, @calificacion, @faltas, @no_clases,
         @id_modalidad_sd, 0, @cve_plan_estudios, @cve_carrera, @generacion,
         @fecha_aplicacion_examen, @fecha_entrega_calificaciones,
         @modifico, datetime('now'));
