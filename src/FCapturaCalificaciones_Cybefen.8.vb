@@ -316,8 +316,8 @@ Partial Public Class FCapturaCalificaciones_Cybefen
     ''' <summary>
     ''' Ends a correction once the ordinary exam is saved (a corrected partial average empties it,
     ''' so it is captured again first): the weighted ordinario is worked out again from the grid's
-    ''' partial average and ordinary exam and rewritten in the kardex; the extraordinario and titulo
-    ''' that the new grade no longer needs are deleted and reloaded.
+    ''' partial average and ordinary exam and rewritten in the kardex under the acta it had; the
+    ''' extraordinario and titulo that the new grade no longer needs are deleted and reloaded.
     ''' </summary>
     Private Sub Termina_Correccion()
         Dim columna_OP As Short = Me.parcialesxmateria * 2 + 7
@@ -335,7 +335,7 @@ Partial Public Class FCapturaCalificaciones_Cybefen
         Dim regreso As Boolean = False
         Me.dgv_datos = Inserta_lPonderacion_DataGridCYBEFEN(Me.DS_CalificacionesAlumnos, Me.dgv_datos, columna_OP, True, True, True, inserto, regreso, Me.ds_datos, Me.clave_materia)
         Dim fecha As String = Me.dtp_fecha_entrega.Value.ToString()
-        Me.dgv_datos = EliminarCalificacionesKardex_x_Correccion(Me.dgv_datos, fecha, Me.tb_no_acta.Text, fecha, Comunes.TIPOSEXAMEN_MEDICINA.MEDICINA_ORDINARIO, Me.clave_ciclo_escolar, Me.periodo, Me.clave_grupo, Me.rpe_profesor, Me.captura_calificacion, Me.ordinario, False)
+        Me.dgv_datos = EliminarCalificacionesKardex_x_Correccion(Me.dgv_datos, fecha, Me.actaInicial, fecha, Comunes.TIPOSEXAMEN_MEDICINA.MEDICINA_ORDINARIO, Me.clave_ciclo_escolar, Me.periodo, Me.clave_grupo, Me.rpe_profesor, Me.captura_calificacion, Me.ordinario, False)
         For Each anterior As Comunes.CORRECIONES In CType(Me.lista_correcciones(2), ArrayList)
             For Each renglon As DataGridViewRow In Me.dgv_datos.Rows
                 If CStr(renglon.Cells("clave_unica").Value) = CStr(anterior.clave_unica) Then

@@ -76,7 +76,7 @@ Module FCapturaCalificacionesCybefenTests
         Capturar(f, f.dgv_datos, col, 1, "08.0")
         Responder(DialogResult.Yes)
         f.b_parc_ordinario.PerformClick()
-        Igual("100081,09.0;100082,07.0;100083,07.5", Consulta("SELECT clave_unica, calificacion FROM kardex WHERE clave_grupo = 'M92' AND clave_tipo_examen = 1 ORDER BY clave_unica"), "ordinario ponderado")
+        Igual("100081,09.0,000901;100082,07.0,000901;100083,07.5,000901", Consulta("SELECT clave_unica, calificacion, numero_acta FROM kardex WHERE clave_grupo = 'M92' AND clave_tipo_examen = 1 ORDER BY clave_unica"), "ordinario ponderado, con su acta")
         Igual("", Consulta("SELECT calificacion FROM kardex WHERE clave_grupo = 'M92' AND clave_tipo_examen = 2"), "ya no necesita extraordinario")
         Igual("", CStr(f.dgv_datos.Rows(1).Cells("extraordinario").Value), "la columna se recarga")
         Igual("08.0", Consulta("SELECT calificacion FROM alumnos_parciales WHERE clave_grupo = 'M92' AND clave_tipo_examen = 10 AND clave_unica = 100082"))
