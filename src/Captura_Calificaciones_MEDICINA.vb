@@ -314,8 +314,9 @@ Module Captura_Calificaciones_MEDICINA
     ''' Adds one student of Consulta_Capturas_BD (table 0) to the grid's table with the grades
     ''' already published: partials and the stages 9, 10 and 11 from table 1; ordinario,
     ''' extraordinario and titulo of the subject from the kardex (table 3). Sets the existe_* flags
-    ''' of the stages found, existen_calificaciones when the exam under capture has grades, and the
-    ''' ordinario's acta number and date.
+    ''' of the stages found, existen_calificaciones when the exam under capture has grades (or the
+    ''' ordinario stands in the kardex, where the capture opens), and the ordinario's acta number
+    ''' and date.
     ''' </summary>
     Public Function Inserta_Renglones_DataTablexCodigo(ByVal obj_participantes As DataRow, ByVal DT_gridview As DataTable, ByVal indice As Short, ByVal DS_Datos As DataSet, ByVal obj_tipo_examen As Comunes.TIPOSEXAMEN_MEDICINA, ByRef existen_calificaciones As Boolean, ByRef no_acta As String, ByRef fecha_acta As String, ByVal facultad As String, ByVal parcialesxmateria As Short, ByVal ordinario As Boolean, ByRef existe_parcial_ordinario As Boolean, ByRef existe_promedio_parcial As Boolean, ByRef existe_ordinario As Boolean, ByRef existe_parciales As Boolean, ByRef existe_parcial_extraordinario As Boolean) As DataTable
         Dim OBJ_COMUNES_CALIF As New Comunes
@@ -369,7 +370,7 @@ Module Captura_Calificaciones_MEDICINA
             End Select
         Next
 
-        If ordinario AndAlso ((obj_tipo_examen = Comunes.TIPOSEXAMEN_MEDICINA.PROM_PARCIAL AndAlso existe_promedio_parcial) OrElse (obj_tipo_examen = Comunes.TIPOSEXAMEN_MEDICINA.PARC_ORD AndAlso existe_parcial_ordinario)) Then
+        If ordinario AndAlso (existe_ordinario OrElse (obj_tipo_examen = Comunes.TIPOSEXAMEN_MEDICINA.PROM_PARCIAL AndAlso existe_promedio_parcial) OrElse (obj_tipo_examen = Comunes.TIPOSEXAMEN_MEDICINA.PARC_ORD AndAlso existe_parcial_ordinario)) Then
             existen_calificaciones = True
         End If
         DT_gridview.Rows.Add(renglon)

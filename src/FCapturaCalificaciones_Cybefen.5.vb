@@ -128,7 +128,7 @@ Partial Public Class FCapturaCalificaciones_Cybefen
                     If obj_caso_ponderacion = CASOS_PONDERACION.Calculo_Prom_Parcial Then
                         obj_caso_ponderacion = CASOS_PONDERACION.Calculo_Prom_Parcial
                         obj_tipo_examen = TIPOSEXAMEN_MEDICINA.Promedio_Parcial
-                        mensaje_calificaciones_incompletas = Calcular_Promedio_Parcial_o_Parcial_Ordinario_MEDICINA(ds_datos.Tables(1), ds_datos.Tables(0), parcialesxmateria, ordinario, facultad, obj_tipo_examen, False, False, True, col_modificando, True, lPonderaciones_Grupos_Anteriores, DS_CalificacionesAlumnos)
+                        mensaje_calificaciones_incompletas = Calcular_Promedio_Parcial_o_Parcial_Ordinario_MEDICINA(ds_datos.Tables(1), ds_datos.Tables(0), parcialesxmateria, ordinario, facultad, obj_tipo_examen, False, False, True, col_modificando, True, lPonderaciones_Grupos_Anteriores, DS_CalificacionesAlumnos, dgv_datos, OBJ_COMUNES_CALIF.Consulta_PonderacionesxParcial_BD(clave_ciclo_escolar, periodo, clave_grupo, clave_materia, rpe_profesor, "", clave_materia, My.Settings.conexion))
 
                         Dim resultadoMateriaLaboratorio As ResultadoLaboratorio
 
@@ -223,6 +223,13 @@ Partial Public Class FCapturaCalificaciones_Cybefen
                 Next
 
                 dgv_datos.Columns(col_modificando).ReadOnly = False
+                ' Cells locked one by one stay locked in an unlocked column: the recalculated partial
+                ' average opens cell by cell.
+                If col_modificando = indice_promedio Then
+                    For Each renglon As DataGridViewRow In dgv_datos.Rows
+                        renglon.Cells(col_modificando).ReadOnly = False
+                    Next
+                End If
                 dgv_datos.Focus()
             Else
                 obj_estado_programa = ESTADO_PROGRAMA.Sin_caso

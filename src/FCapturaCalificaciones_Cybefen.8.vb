@@ -300,7 +300,7 @@ Partial Public Class FCapturaCalificaciones_Cybefen
             If mensaje <> "" Then MessageBox.Show(mensaje, "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Information)
             Me.dgv_datos = Inserta_lPonderacion_DataGridCYBEFEN(Me.DS_CalificacionesAlumnos, Me.dgv_datos, Me.col_modificando, True, True, False, inserto, regreso, Me.ds_datos, Me.clave_materia)
         End If
-        If Codigo_b_guardar(Me.dgv_datos, Me.obj_tipo_examen, Me.clave_ciclo_escolar, Me.periodo, Me.clave_materia, Me.clave_grupo, Me.rpe_profesor, Me.captura_calificacion, Me.lab_guardando, Me.modifico, Me.DT_Inscripciones, Me.DT_Faltas, Me.ordinario, calificaciones_promedio_parcial, Me.dtp_fecha_entrega.Value.ToString(), Me.chb_no_acta, Me.tb_no_acta, Me.dtp_fecha_entrega.Value.ToString(), hayCalificaciones, Me.lPonderaciones_Grupos_Anteriores, Me.DS_CalificacionesAlumnos, ocurrio_error, Me.dtp_fecha_aplicacion.Value.ToString()) AndAlso Me.obj_estado_programa = Comunes.ESTADO_PROGRAMA.Correccion_Calificaciones AndAlso Me.obj_tipo_examen = Comunes.TIPOSEXAMEN_MEDICINA.PARCIAL_ORDINARIO Then
+        If Codigo_b_guardar(Me.dgv_datos, Me.obj_tipo_examen, Me.clave_ciclo_escolar, Me.periodo, Me.clave_materia, Me.clave_grupo, Me.rpe_profesor, Me.captura_calificacion, Me.lab_guardando, Me.modifico, Me.DT_Inscripciones, Me.DT_Faltas, Me.ordinario, calificaciones_promedio_parcial, Me.dtp_fecha_entrega.Value.ToString(), Me.chb_no_acta, Me.tb_no_acta, Me.dtp_fecha_entrega.Value.ToString(), hayCalificaciones, Me.lPonderaciones_Grupos_Anteriores, Me.DS_CalificacionesAlumnos, ocurrio_error, Me.dtp_fecha_aplicacion.Value.ToString()) AndAlso Me.obj_estado_programa = Comunes.ESTADO_PROGRAMA.Correccion_Calificaciones AndAlso (Me.obj_tipo_examen = Comunes.TIPOSEXAMEN_MEDICINA.PARCIAL_ORDINARIO OrElse Me.obj_tipo_examen = Comunes.TIPOSEXAMEN_MEDICINA.ID_PARCIAL) Then
             Termina_Correccion()
         End If
     End Sub
@@ -314,13 +314,17 @@ Partial Public Class FCapturaCalificaciones_Cybefen
     End Sub
 
     ''' <summary>
-    ''' Ends a correction once the ordinary exam is saved (a corrected partial average empties it,
-    ''' so it is captured again first): the weighted ordinario is worked out again from the grid's
-    ''' partial average and ordinary exam and rewritten in the kardex under the acta it had; the
-    ''' extraordinario and titulo that the new grade no longer needs are deleted and reloaded.
+    ''' Ends a correction once the corrected exam is saved (after a partial average, the ordinary
+    ''' exam that its correction emptied is put back first): the weighted ordinario is worked out
+    ''' again from the grid's partial average and ordinary exam and rewritten in the kardex under
+    ''' the acta it had; the extraordinario and titulo that the new grade no longer needs are
+    ''' deleted and reloaded.
     ''' </summary>
     Private Sub Termina_Correccion()
         Dim columna_OP As Short = Me.parcialesxmateria * 2 + 7
+        If Me.obj_tipo_examen = Comunes.TIPOSEXAMEN_MEDICINA.ID_PARCIAL Then
+            Me.dgv_datos = Volver_LLenar_Columnas_Corregidas(Me.dgv_datos, Me.lista_correcciones, Comunes.TIPOSEXAMEN_MEDICINA.PARCIAL_ORDINARIO, columna_OP - 2)
+        End If
         Dim DT As New DataTable
         DT.Columns.Add("clave_unica")
         DT.Columns.Add("calificacion")

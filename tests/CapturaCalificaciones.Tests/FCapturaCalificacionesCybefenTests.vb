@@ -82,6 +82,25 @@ Module FCapturaCalificacionesCybefenTests
         Igual("08.0", Consulta("SELECT calificacion FROM alumnos_parciales WHERE clave_grupo = 'M92' AND clave_tipo_examen = 10 AND clave_unica = 100082"))
     End Sub
 
+    Public Sub Corregir_promedio_parcial_lo_recalcula_guarda_y_repondera_el_kardex()
+        Dim f = Abrir("M93", TIPOSEXAMEN_MEDICINA.ORDINARIO, True)
+        Hacer(Sub(d)
+                  Dim dlg = CType(d, FCorregir)
+                  dlg.chb_promedio_parcial.CheckState = CheckState.Checked
+                  dlg.b_aceptar.PerformClick()
+              End Sub)
+        f.b_corregir.PerformClick()
+        Dim col As Integer = f.dgv_datos.Columns("promedio_parcial").Index
+        Igual("07.0", CStr(f.dgv_datos.Rows(1).Cells(col).Value), "recalculado de los parciales 7, 6 y 8")
+        Capturar(f, f.dgv_datos, col, 0, "8")
+        Responder(DialogResult.Yes)
+        f.b_prom_parcial.PerformClick()
+        Igual("100081,8;100082,07.0;100083,08.0", Consulta("SELECT clave_unica, calificacion FROM alumnos_parciales WHERE clave_grupo = 'M93' AND clave_tipo_examen = 9 ORDER BY clave_unica"))
+        Igual("100081,08.5,000951;100082,06.0,000951;100083,07.5,000951", Consulta("SELECT clave_unica, calificacion, numero_acta FROM kardex WHERE clave_grupo = 'M93' AND clave_tipo_examen = 1 ORDER BY clave_unica"), "ordinario reponderado")
+        f.Dispose()
+        Cierto(Abrir("M93", TIPOSEXAMEN_MEDICINA.ORDINARIO, True).b_corregir.Visible, "el grupo se vuelve a abrir")
+    End Sub
+
     Public Sub Captura_Ponderacion_guarda_solo_si_suma_cien()
         Dim f As New Captura_Ponderacion(Cadena, "2026-2027", "01", "1234", "M92", "5555", "captura", 1, "Materia", "Profesor", "7-9", 1, 2, True, "001", 2020, "015", "A"c, False)
         Hacer(Sub(d)
