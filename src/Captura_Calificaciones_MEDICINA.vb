@@ -510,8 +510,8 @@ Module Captura_Calificaciones_MEDICINA
     ''' <summary>
     ''' Saves the stage under capture row by row: a partial's grade, absences and classes taught
     ''' (type 8), the partial average (9) or the ordinary exam (10) into alumnos_parciales,
-    ''' unpublished, and the weighted ordinario into the kardex. Empty cells are skipped. Returns False, naming the
-    ''' students not saved, when a row fails.
+    ''' unpublished, and the weighted ordinario into the kardex. Empty cells are skipped. Returns
+    ''' False, naming the students not saved, when a row fails.
     ''' </summary>
     Public Function Codigo_Guardar(ByRef dgv_datos As DataGridView, ByVal obj_tipo_examen As Comunes.TIPOSEXAMEN_MEDICINA, ByVal clave_ciclo_escolar As String, ByVal periodo As String, ByVal clave_materia As String, ByVal clave_grupo As String, ByVal rpe_profesor As String, ByVal captura_calificacion As String, ByRef lab_guardando As Label, ByRef modifico As Boolean, ByVal DT_Inscripciones As DataTable, ByVal DT_Faltas As DataTable, ByVal ordinario As Boolean, ByRef calificaciones_promedio_parcial As Boolean, ByVal fecha_entrega_calificaciones As String, ByVal chb_no_acta As CheckBox, ByVal tb_no_acta As TextBox, ByRef deshabilitar As Boolean, ByVal fecha_captura_acta As String, ByRef hayCalificaciones As Boolean, ByRef lPonderaciones_Grupos_Anteriores As ArrayList, ByRef DS_CalificacionesAlumnos As DataSet, ByVal fecha_aplicacion_examen As String, Optional ByVal no_clases_impartidas As Short = 0) As Boolean
         Dim OBJ_COMUNES_CALIF As New Comunes

@@ -1,6 +1,6 @@
 ''' <summary>
-''' FCapturaCalificaciones_Brasatro as the grades system opens it, on groups M81 (partials) and M82
-''' (ordinario by stages) of subject 1234.
+''' FCapturaCalificaciones_Brasatro as the grades system opens it, on groups M81 (partials), M82
+''' (ordinario by stages), M83 (partial average) and M84 (no grades yet) of subject 1234.
 ''' </summary>
 Module FCapturaCalificacionesBrasatroTests
 

@@ -1,4 +1,4 @@
-''' <summary>FCapturaCalificaciones_Cybefen, started as its twin Brasatro is, on groups M81 and M82 of subject 1234.</summary>
+''' <summary>FCapturaCalificaciones_Cybefen, started as its twin Brasatro is, on groups M81, M82 and M84, and M92 and M93 (corrections) of subject 1234.</summary>
 Module FCapturaCalificacionesCybefenTests
 
     Private Function Abrir(ByVal grupo As String, ByVal examen As TIPOSEXAMEN_MEDICINA, ByVal ordinario As Boolean) As FCapturaCalificaciones_Cybefen
