@@ -260,6 +260,7 @@ Module Captura_Calificaciones_MEDICINA
             If valor.All(Function(c) Char.IsDigit(c)) Then Return RET_VAL.CORRECTO
         ElseIf valor = "SD" OrElse valor = "NP" Then
             dgv_datos.Rows(ren_modificando).Cells(col_modificando).Value = valor
+            dgv_datos.RefreshEdit()
             Return RET_VAL.CORRECTO
         ElseIf IsNumeric(valor) AndAlso Val(valor) >= 0 AndAlso Val(valor) <= 10 Then
             Return RET_VAL.CORRECTO
@@ -313,8 +314,9 @@ Module Captura_Calificaciones_MEDICINA
     ''' Adds one student of Consulta_Capturas_BD (table 0) to the grid's table with the grades
     ''' already published: partials and the stages 9, 10 and 11 from table 1; ordinario,
     ''' extraordinario and titulo of the subject from the kardex (table 3). Sets the existe_* flags
-    ''' of the stages found, existen_calificaciones when the exam under capture has grades, and the
-    ''' ordinario's acta number and date.
+    ''' of the stages found, existen_calificaciones when the exam under capture has grades (or the
+    ''' ordinario stands in the kardex, where the capture opens), and the ordinario's acta number
+    ''' and date.
     ''' </summary>
     Public Function Inserta_Renglones_DataTablexCodigo(ByVal obj_participantes As DataRow, ByVal DT_gridview As DataTable, ByVal indice As Short, ByVal DS_Datos As DataSet, ByVal obj_tipo_examen As Comunes.TIPOSEXAMEN_MEDICINA, ByRef existen_calificaciones As Boolean, ByRef no_acta As String, ByRef fecha_acta As String, ByVal facultad As String, ByVal parcialesxmateria As Short, ByVal ordinario As Boolean, ByRef existe_parcial_ordinario As Boolean, ByRef existe_promedio_parcial As Boolean, ByRef existe_ordinario As Boolean, ByRef existe_parciales As Boolean, ByRef existe_parcial_extraordinario As Boolean) As DataTable
         Dim OBJ_COMUNES_CALIF As New Comunes
@@ -368,7 +370,7 @@ Module Captura_Calificaciones_MEDICINA
             End Select
         Next
 
-        If ordinario AndAlso ((obj_tipo_examen = Comunes.TIPOSEXAMEN_MEDICINA.PROM_PARCIAL AndAlso existe_promedio_parcial) OrElse (obj_tipo_examen = Comunes.TIPOSEXAMEN_MEDICINA.PARC_ORD AndAlso existe_parcial_ordinario)) Then
+        If ordinario AndAlso (existe_ordinario OrElse (obj_tipo_examen = Comunes.TIPOSEXAMEN_MEDICINA.PROM_PARCIAL AndAlso existe_promedio_parcial) OrElse (obj_tipo_examen = Comunes.TIPOSEXAMEN_MEDICINA.PARC_ORD AndAlso existe_parcial_ordinario)) Then
             existen_calificaciones = True
         End If
         DT_gridview.Rows.Add(renglon)
@@ -405,9 +407,13 @@ Module Captura_Calificaciones_MEDICINA
     ''' Gathers each student's grades that the weighting averages into DS_CalificacionesAlumnos
     ''' (clave_unica, calificacion, numero_parcial), as Inserta_lPonderacion_DataGridCYBEFEN reads
     ''' them: the published partials for the partial average, the partial average (9) and the
-    ''' ordinary exam (10) for the ordinario. Returns the students still missing one of them, or "".
+    ''' ordinary exam (10) for the ordinario. Given the grid, the partial average of each student
+    ''' whose partials are all numbers goes into its column col_modificando, and its type next to
+    ''' it: weighted by the group's weighting per partial (table 0 of Consulta_PonderacionesxParcial)
+    ''' where one is registered, else the plain mean (7, 8 and 9 give 08.0). Returns the students
+    ''' still missing one of them, or "".
     ''' </summary>
-    Public Function Calcular_Promedio_Parcial_o_Parcial_Ordinario_MEDICINA(ByVal DT_Parciales As DataTable, ByVal DT_Alumnos As DataTable, ByVal parcialesxmateria As Short, ByVal ordinario As Boolean, ByVal facultad As String, ByVal obj_tipo_examen As Comunes.TIPOSEXAMEN_MEDICINA, ByVal bandera1 As Boolean, ByVal bandera2 As Boolean, ByVal existe_ordinario As Boolean, ByVal col_modificando As Short, ByVal bandera3 As Boolean, ByRef lPonderaciones_Grupos_Anteriores As ArrayList, ByRef DS_CalificacionesAlumnos As DataSet) As String
+    Public Function Calcular_Promedio_Parcial_o_Parcial_Ordinario_MEDICINA(ByVal DT_Parciales As DataTable, ByVal DT_Alumnos As DataTable, ByVal parcialesxmateria As Short, ByVal ordinario As Boolean, ByVal facultad As String, ByVal obj_tipo_examen As Comunes.TIPOSEXAMEN_MEDICINA, ByVal bandera1 As Boolean, ByVal bandera2 As Boolean, ByVal existe_ordinario As Boolean, ByVal col_modificando As Short, ByVal bandera3 As Boolean, ByRef lPonderaciones_Grupos_Anteriores As ArrayList, ByRef DS_CalificacionesAlumnos As DataSet, Optional ByVal dgv_datos As DataGridView = Nothing, Optional ByVal DS_Ponderaciones As DataSet = Nothing) As String
         Dim de_parciales As Boolean = (obj_tipo_examen = Comunes.TIPOSEXAMEN_MEDICINA.PROM_PARCIAL)
         Dim DT As New DataTable
         DT.Columns.Add("clave_unica", GetType(String))
@@ -416,19 +422,52 @@ Module Captura_Calificaciones_MEDICINA
         Dim faltantes As String = ""
         For Each alumno As DataRow In DT_Alumnos.Rows
             Dim encontradas As Short = 0
+            Dim numericas As Short = 0
+            Dim suma As Double = 0
+            Dim pesos As Double = 0
             For Each calif As DataRow In DT_Parciales.Rows
                 Dim tipo As Integer = calif("clave_tipo_examen")
                 If Convert.ToString(calif("clave_unica")) = Convert.ToString(alumno("clave_unica")) AndAlso If(de_parciales, tipo = 8, tipo = 9 OrElse tipo = 10) Then
                     DT.Rows.Add(alumno("clave_unica"), calif("calificacion"), calif("numero_parcial"))
                     encontradas += 1
+                    If IsNumeric(calif("calificacion")) Then
+                        Dim peso As Double = Peso_Parcial(DS_Ponderaciones, calif("numero_parcial"))
+                        suma += peso * CDbl(calif("calificacion"))
+                        pesos += peso
+                        numericas += 1
+                    End If
                 End If
             Next
-            If encontradas < If(de_parciales, parcialesxmateria, 2) Then faltantes &= vbCrLf & Convert.ToString(alumno("alumno"))
+            If encontradas < If(de_parciales, parcialesxmateria, 2) Then
+                faltantes &= vbCrLf & Convert.ToString(alumno("alumno"))
+            ElseIf de_parciales AndAlso dgv_datos IsNot Nothing AndAlso numericas = encontradas Then
+                For Each renglon As DataGridViewRow In dgv_datos.Rows
+                    If Convert.ToString(renglon.Cells("clave_unica").Value) = Convert.ToString(alumno("clave_unica")) Then
+                        renglon.Cells(col_modificando).Value = FormatearNumero(suma / pesos)
+                        renglon.Cells(col_modificando + 1).Value = New Comunes().Regresa_TipoSDxCalificacion(FormatearNumero(suma / pesos), Nothing)
+                    End If
+                Next
+            End If
         Next
         DS_CalificacionesAlumnos = New DataSet
         DS_CalificacionesAlumnos.Tables.Add(DT)
         If faltantes = "" Then Return ""
         Return "Faltan calificaciones para calcular el promedio de:" & faltantes
+    End Function
+
+    ''' <summary>
+    ''' Weight of a partial in the group's weighting (numero_parcial, ponderacion, es_fraccion): the
+    ''' percentage, or 1/ponderacion for a fraction; 1 where none is registered (a row of zeros).
+    ''' </summary>
+    Private Function Peso_Parcial(ByVal DS_Ponderaciones As DataSet, ByVal numero_parcial As Integer) As Double
+        If DS_Ponderaciones IsNot Nothing Then
+            For Each ponderacion As DataRow In DS_Ponderaciones.Tables(0).Rows
+                If ponderacion("numero_parcial") = numero_parcial AndAlso ponderacion("ponderacion") > 0 Then
+                    Return If(ponderacion("es_fraccion") = 1, 1 / ponderacion("ponderacion"), ponderacion("ponderacion"))
+                End If
+            Next
+        End If
+        Return 1
     End Function
 
     ''' <summary>Locks the cells of the capture column that already hold SD; regresa tells whether any was locked.</summary>
@@ -469,12 +508,12 @@ Module Captura_Calificaciones_MEDICINA
     End Function
 
     ''' <summary>
-    ''' Saves the stage under capture row by row: a partial's grade and absences (type 8), the
-    ''' partial average (9) or the ordinary exam (10) into alumnos_parciales, unpublished, and the
-    ''' weighted ordinario into the kardex. Empty cells are skipped. Returns False, naming the
-    ''' students not saved, when a row fails.
+    ''' Saves the stage under capture row by row: a partial's grade, absences and classes taught
+    ''' (type 8), the partial average (9) or the ordinary exam (10) into alumnos_parciales,
+    ''' unpublished, and the weighted ordinario into the kardex. Empty cells are skipped. Returns
+    ''' False, naming the students not saved, when a row fails.
     ''' </summary>
-    Public Function Codigo_Guardar(ByRef dgv_datos As DataGridView, ByVal obj_tipo_examen As Comunes.TIPOSEXAMEN_MEDICINA, ByVal clave_ciclo_escolar As String, ByVal periodo As String, ByVal clave_materia As String, ByVal clave_grupo As String, ByVal rpe_profesor As String, ByVal captura_calificacion As String, ByRef lab_guardando As Label, ByRef modifico As Boolean, ByVal DT_Inscripciones As DataTable, ByVal DT_Faltas As DataTable, ByVal ordinario As Boolean, ByRef calificaciones_promedio_parcial As Boolean, ByVal fecha_entrega_calificaciones As String, ByVal chb_no_acta As CheckBox, ByVal tb_no_acta As TextBox, ByRef deshabilitar As Boolean, ByVal fecha_captura_acta As String, ByRef hayCalificaciones As Boolean, ByRef lPonderaciones_Grupos_Anteriores As ArrayList, ByRef DS_CalificacionesAlumnos As DataSet, ByVal fecha_aplicacion_examen As String) As Boolean
+    Public Function Codigo_Guardar(ByRef dgv_datos As DataGridView, ByVal obj_tipo_examen As Comunes.TIPOSEXAMEN_MEDICINA, ByVal clave_ciclo_escolar As String, ByVal periodo As String, ByVal clave_materia As String, ByVal clave_grupo As String, ByVal rpe_profesor As String, ByVal captura_calificacion As String, ByRef lab_guardando As Label, ByRef modifico As Boolean, ByVal DT_Inscripciones As DataTable, ByVal DT_Faltas As DataTable, ByVal ordinario As Boolean, ByRef calificaciones_promedio_parcial As Boolean, ByVal fecha_entrega_calificaciones As String, ByVal chb_no_acta As CheckBox, ByVal tb_no_acta As TextBox, ByRef deshabilitar As Boolean, ByVal fecha_captura_acta As String, ByRef hayCalificaciones As Boolean, ByRef lPonderaciones_Grupos_Anteriores As ArrayList, ByRef DS_CalificacionesAlumnos As DataSet, ByVal fecha_aplicacion_examen As String, Optional ByVal no_clases_impartidas As Short = 0) As Boolean
         Dim OBJ_COMUNES_CALIF As New Comunes
         Dim es_kardex As Boolean = ordinario AndAlso obj_tipo_examen = Comunes.TIPOSEXAMEN_MEDICINA.ORD
         Dim columna As String = "parcial" & CShort(obj_tipo_examen)
@@ -492,7 +531,7 @@ Module Captura_Calificaciones_MEDICINA
             Else
                 Dim faltas As String = If(ordinario, "0", Convert.ToString(renglon.Cells("faltas" & CShort(obj_tipo_examen)).Value))
                 Dim reg_adm As Integer = If(ordinario, Array.IndexOf(New String() {"EO", "EE", "ET", "RM", "NA"}, Convert.ToString(renglon.Cells("reg_adm_" & columna).Value).Trim()) + 1, 0)
-                guardo = Guarda_CalificacionParcial_BD(renglon.Cells("clave_unica").Value, clave_materia, clave_grupo, clave_ciclo_escolar, periodo, CShort(obj_tipo_examen), If(ordinario, CShort(obj_tipo_examen), 8S), calificacion, Val(faltas), reg_adm, renglon, captura_calificacion, fecha_aplicacion_examen, fecha_entrega_calificaciones)
+                guardo = Guarda_CalificacionParcial_BD(renglon.Cells("clave_unica").Value, clave_materia, clave_grupo, clave_ciclo_escolar, periodo, CShort(obj_tipo_examen), If(ordinario, CShort(obj_tipo_examen), 8S), calificacion, Val(faltas), reg_adm, renglon, captura_calificacion, fecha_aplicacion_examen, fecha_entrega_calificaciones, no_clases_impartidas)
             End If
             If guardo Then
                 hayCalificaciones = True
@@ -512,7 +551,7 @@ Module Captura_Calificaciones_MEDICINA
     End Function
 
     ''' <summary>Writes (or rewrites) one student's grade of a stage into alumnos_parciales, unpublished.</summary>
-    Private Function Guarda_CalificacionParcial_BD(ByVal clave_unica As String, ByVal clave_materia As String, ByVal clave_grupo As String, ByVal ciclo As String, ByVal periodo As String, ByVal numero_parcial As Short, ByVal clave_tipo_examen As Short, ByVal calificacion As String, ByVal faltas As Short, ByVal id_modalidad_sd As Short, ByVal renglon As DataGridViewRow, ByVal modifico As String, ByVal fecha_aplicacion_examen As String, ByVal fecha_entrega_calificaciones As String) As Boolean
+    Private Function Guarda_CalificacionParcial_BD(ByVal clave_unica As String, ByVal clave_materia As String, ByVal clave_grupo As String, ByVal ciclo As String, ByVal periodo As String, ByVal numero_parcial As Short, ByVal clave_tipo_examen As Short, ByVal calificacion As String, ByVal faltas As Short, ByVal id_modalidad_sd As Short, ByVal renglon As DataGridViewRow, ByVal modifico As String, ByVal fecha_aplicacion_examen As String, ByVal fecha_entrega_calificaciones As String, ByVal no_clases As Short) As Boolean
         Dim sqlconexion As New SqlConnection(My.Settings.conexion)
         Dim Ad As New SqlDataAdapter("Guarda_CalificacionParcial", sqlconexion)
         Ad.SelectCommand.CommandType = CommandType.StoredProcedure
@@ -525,6 +564,7 @@ Module Captura_Calificaciones_MEDICINA
         Ad.SelectCommand.Parameters.Add("@clave_tipo_examen", SqlDbType.Int, 2).Value = clave_tipo_examen
         Ad.SelectCommand.Parameters.Add("@calificacion", SqlDbType.Char, 4).Value = calificacion
         Ad.SelectCommand.Parameters.Add("@faltas", SqlDbType.Int, 3).Value = faltas
+        Ad.SelectCommand.Parameters.Add("@no_clases", SqlDbType.Int, 3).Value = no_clases
         Ad.SelectCommand.Parameters.Add("@id_modalidad_sd", SqlDbType.Int, 1).Value = id_modalidad_sd
         Ad.SelectCommand.Parameters.Add("@cve_plan_estudios", SqlDbType.Int, 4).Value = renglon.Cells("cve_plan_estudios").Value
         Ad.SelectCommand.Parameters.Add("@cve_carrera", SqlDbType.Char, 3).Value = renglon.Cells("cve_carrera").Value

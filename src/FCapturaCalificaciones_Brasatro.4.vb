@@ -151,7 +151,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
         '*****************************************************************************************************
         '********************* TAREA 12: DEFINIR EL TIPO DE EXAMEN QUE SE UTILIZA AL ENTRAR AL FORMULARIO   *****************************
         '****************************************************************************************************
-        obj_tipo_examen = Ajustar_Obj_Tipo_Examen_inicial(obj_tipo_examen)
+        If ordinario Then obj_tipo_examen = Ajustar_Obj_Tipo_Examen_inicial(obj_tipo_examen)
 
         '*****************************************************************************************************
         '********************* TAREA 13: MOSTRAR DIALOGO PARA CAPTURAR CLASES IMPARTIDAS   *****************************
@@ -584,7 +584,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
             dgv_datos.ClearSelection()
             dgv_datos.Columns(col_modificando).ReadOnly = True
 
-            guardo = Codigo_Guardar(dgv_datos, obj_tipo_examen, clave_ciclo_escolar, periodo, clave_materia, clave_grupo, rpe_profesor, captura_calificacion, lab_guardando, modifico, DT_Inscripciones, DT_Faltas, ordinario, calificaciones_promedio_parcial, fecha_entrega_calificaciones, chb_no_acta, tb_no_acta, deshabilitar, fecha_captura_acta, hayCalificaciones, lPonderaciones_Grupos_Anteriores, DS_CalificacionesAlumnos, fecha_aplicacion_examen)
+            guardo = Codigo_Guardar(dgv_datos, obj_tipo_examen, clave_ciclo_escolar, periodo, clave_materia, clave_grupo, rpe_profesor, captura_calificacion, lab_guardando, modifico, DT_Inscripciones, DT_Faltas, ordinario, calificaciones_promedio_parcial, fecha_entrega_calificaciones, chb_no_acta, tb_no_acta, deshabilitar, fecha_captura_acta, hayCalificaciones, lPonderaciones_Grupos_Anteriores, DS_CalificacionesAlumnos, fecha_aplicacion_examen, no_clases_impartidas)
 
             If guardo = True Then
                 ' After a successful save, rows whose promedio_parcial differs from the value

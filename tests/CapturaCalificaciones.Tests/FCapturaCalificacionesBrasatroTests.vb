@@ -1,12 +1,12 @@
 ''' <summary>
-''' FCapturaCalificaciones_Brasatro as the grades system opens it, on groups M81 (partials) and M82
-''' (ordinario by stages) of subject 1234.
+''' FCapturaCalificaciones_Brasatro as the grades system opens it, on groups M81 (partials), M82
+''' (ordinario by stages), M83 (partial average) and M84 (no grades yet) of subject 1234.
 ''' </summary>
 Module FCapturaCalificacionesBrasatroTests
 
     ''' <summary>The screen for the group and exam, shown; a partial capture first asks for the classes taught.</summary>
-    Function AbrirMedicina(ByVal tipo As Type, ByVal grupo As String, ByVal examen As TIPOSEXAMEN_MEDICINA, ByVal ordinario As Boolean, Optional ByVal clases As String = "28") As Form
-        Dim f As Form = CType(Activator.CreateInstance(tipo, Cadena, "2026-2027", "01", "1234", grupo, "5555", "captura", examen, "Materia de Ejemplo", "Profesor de Ejemplo", "7-9", 1S, 3S, ordinario, "001", 2020S, "015", "A"c, 0S), Form)
+    Function AbrirMedicina(ByVal tipo As Type, ByVal grupo As String, ByVal examen As TIPOSEXAMEN_MEDICINA, ByVal ordinario As Boolean, Optional ByVal clases As String = "28", Optional ByVal caso As Short = 0) As Form
+        Dim f As Form = CType(Activator.CreateInstance(tipo, Cadena, "2026-2027", "01", "1234", grupo, "5555", "captura", examen, "Materia de Ejemplo", "Profesor de Ejemplo", "7-9", 1S, 3S, ordinario, "001", 2020S, "015", "A"c, caso), Form)
         If Not ordinario Then
             Hacer(Sub(d)
                       CType(d.Controls("tb_no_clases"), TextBox).Text = clases
@@ -18,19 +18,37 @@ Module FCapturaCalificacionesBrasatroTests
         Return f
     End Function
 
-    ''' <summary>A key as the form receives it before the grid.</summary>
-    Sub Tecla(ByVal f As Form, ByVal tecla As Keys)
-        Dim msg As New Message()
-        GetType(Form).GetMethod("ProcessCmdKey", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(f, New Object() {msg, tecla})
+    ''' <summary>A window message handed to the control as Windows or X would hand it.</summary>
+    Sub Mensaje(ByVal c As Control, ByVal msg As Integer, ByVal wparam As Integer, ByVal lparam As Integer)
+        GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, New Object() {Message.Create(c.Handle, msg, New IntPtr(wparam), New IntPtr(lparam))})
     End Sub
 
-    ''' <summary>Types a value in a cell of the capture column and presses the key.</summary>
+    Function Enfocado(ByVal c As Control) As Control
+        If c.Focused Then Return c
+        Return c.Controls.Cast(Of Control)().Select(Function(h) Enfocado(h)).FirstOrDefault(Function(h) h IsNot Nothing)
+    End Function
+
+    ''' <summary>
+    ''' Clicks the cell, then types the value and presses the key there: each key goes to the control
+    ''' with the focus, first through PreProcessMessage (the form's ProcessCmdKey, then the grid's
+    ''' keys), and what that leaves as WM_KEYDOWN and WM_CHAR, as the message loop of a modal form
+    ''' does (Mono's Application.DoEvents does not pre-process keys).
+    ''' </summary>
     Sub Capturar(ByVal f As Form, ByVal dgv As DataGridView, ByVal col As Integer, ByVal ren As Integer, ByVal valor As String, Optional ByVal clave As Keys = Keys.Enter)
-        dgv.Focus()
-        dgv.CurrentCell = dgv.Rows(ren).Cells(col)
-        dgv.BeginEdit(True)
-        If dgv.EditingControl IsNot Nothing Then dgv.EditingControl.Text = valor Else dgv.Rows(ren).Cells(col).Value = valor
-        Tecla(f, clave)
+        Dim celda As Rectangle = dgv.GetCellDisplayRectangle(col, ren, False)
+        Dim punto As Integer = (celda.Y + celda.Height \ 2) << 16 Or (celda.X + celda.Width \ 2)
+        Mensaje(dgv, &H201, 1, punto)
+        Mensaje(dgv, &H202, 0, punto)
+        For Each c As Char In valor & ChrW(0)
+            Dim tecla As Keys = If(c = ChrW(0), clave, If(c = "."c, Keys.OemPeriod, CType(AscW(Char.ToUpper(c)), Keys)))
+            Dim foco As Control = Enfocado(f)
+            Dim msg As Message = Message.Create(foco.Handle, &H100, New IntPtr(tecla), IntPtr.Zero)
+            If Not foco.PreProcessMessage(msg) Then
+                Mensaje(foco, &H100, tecla, 0)
+                If c <> ChrW(0) Then Mensaje(foco, &H102, AscW(c), 0)
+            End If
+            Application.DoEvents()
+        Next
     End Sub
 
     Function Consulta(ByVal sql As String) As String
@@ -57,6 +75,18 @@ Module FCapturaCalificacionesBrasatroTests
         Cierto(f.b_parc_ordinario.Enabled AndAlso f.b_parc_ordinario.Text = "PARCIAL 3", "botón de la etapa")
     End Sub
 
+    Public Sub Parcial_1_abre_su_columna_y_guarda_como_parcial_1()
+        Dim f = CType(AbrirMedicina(GetType(FCapturaCalificaciones_Brasatro), "M84", TIPOSEXAMEN_MEDICINA.P1, False), FCapturaCalificaciones_Brasatro)
+        Cierto(Not f.dgv_datos.Columns(COLUMNAS.FP1).ReadOnly AndAlso f.b_parc_ordinario.Text = "PARCIAL 1", "se captura el parcial 1")
+        For i As Integer = 0 To 2
+            Capturar(f, f.dgv_datos, COLUMNAS.FP1, i, {"9", "8", "7"}(i))
+        Next
+        Responder(DialogResult.Yes)
+        f.b_parc_ordinario.PerformClick()
+        Igual("100081,9;100082,8;100083,07.0", Consulta("SELECT clave_unica, calificacion FROM alumnos_parciales WHERE clave_grupo = 'M84' AND numero_parcial = 1 AND clave_tipo_examen = 8 ORDER BY clave_unica"))
+        Ejecuta("DELETE FROM alumnos_parciales WHERE clave_grupo = 'M84'")
+    End Sub
+
     Public Sub Capturar_valida_formatea_y_pasa_a_faltas()
         Dim f = CType(AbrirMedicina(GetType(FCapturaCalificaciones_Brasatro), "M81", TIPOSEXAMEN_MEDICINA.P3, False), FCapturaCalificaciones_Brasatro)
         Dim dgv = f.dgv_datos
@@ -76,12 +106,14 @@ Module FCapturaCalificacionesBrasatroTests
         Dim f = CType(AbrirMedicina(GetType(FCapturaCalificaciones_Brasatro), "M81", TIPOSEXAMEN_MEDICINA.P3, False), FCapturaCalificaciones_Brasatro)
         Dim dgv = f.dgv_datos
         For i As Integer = 0 To 2
-            dgv.Rows(i).Cells(COLUMNAS.FP3).Value = {"08.0", "SD", "07.5"}(i)
-            dgv.Rows(i).Cells(COLUMNAS.P3).Value = CStr(i)
+            Capturar(f, dgv, COLUMNAS.FP3, i, {"8", "sd", "7.5"}(i))
+        Next
+        For i As Integer = 0 To 2
+            Capturar(f, dgv, COLUMNAS.P3, i, CStr(i))
         Next
         Responder(DialogResult.Yes)
         f.b_parc_ordinario.PerformClick()
-        Igual("100081,08.0,0,0;100082,SD,1,0;100083,07.5,2,0", Consulta("SELECT clave_unica, calificacion, faltas, publicada FROM alumnos_parciales WHERE clave_grupo = 'M81' AND numero_parcial = 3 AND clave_tipo_examen = 8 ORDER BY clave_unica"))
+        Igual("100081,8,0,28,0;100082,SD,1,28,0;100083,07.5,2,28,0", Consulta("SELECT clave_unica, calificacion, faltas, no_clases, publicada FROM alumnos_parciales WHERE clave_grupo = 'M81' AND numero_parcial = 3 AND clave_tipo_examen = 8 ORDER BY clave_unica"))
         Cierto(f.dgv_datos.ReadOnly AndAlso Not f.gb_guardar.Enabled, "la captura queda cerrada")
         Ejecuta("DELETE FROM alumnos_parciales WHERE clave_grupo = 'M81' AND numero_parcial = 3")
     End Sub
@@ -91,7 +123,7 @@ Module FCapturaCalificacionesBrasatroTests
         Dim col As Integer = f.dgv_datos.Columns("parcial_ordinario").Index
         Cierto(Not f.dgv_datos.Columns(col).ReadOnly AndAlso f.b_parc_ordinario.Enabled, "abre en el examen ordinario")
         For i As Integer = 0 To 2
-            f.dgv_datos.Rows(i).Cells(col).Value = {"08.0", "06.0", "SD"}(i)
+            Capturar(f, f.dgv_datos, col, i, {"08.0", "06.0", "sd"}(i))
         Next
         Responder(DialogResult.Yes)
         f.b_parc_ordinario.PerformClick()
@@ -109,6 +141,19 @@ Module FCapturaCalificacionesBrasatroTests
         f.b_ordinario.PerformClick()
         Igual("100081,08.5,A;100082,06.5,A;100083,SD,R", Consulta("SELECT clave_unica, calificacion, estado_materia FROM kardex WHERE clave_grupo = 'M82' AND clave_tipo_examen = 1 ORDER BY clave_unica"))
         Ejecuta("DELETE FROM kardex WHERE clave_grupo = 'M82'; DELETE FROM alumnos_parciales WHERE clave_grupo = 'M82' AND clave_tipo_examen = 10")
+    End Sub
+
+    Public Sub Promedio_parcial_de_otro_profesor_se_calcula_o_se_pondera()
+        ' Without a weighting registered, then weighted 20, 30 and 50.
+        For Each ponderacion As String In {"", "('2026-2027', '01', 'M83', 1234, 5555, 1, 20, 0, 2), ('2026-2027', '01', 'M83', 1234, 5555, 2, 30, 0, 2), ('2026-2027', '01', 'M83', 1234, 5555, 3, 50, 0, 2)"}
+            If ponderacion <> "" Then Ejecuta("INSERT INTO ponderaciones VALUES " & ponderacion)
+            Responder(DialogResult.OK)
+            Dim f = AbrirMedicina(GetType(FCapturaCalificaciones_Brasatro), "M83", TIPOSEXAMEN_MEDICINA.ORD, True, , CASOS_PONDERACION.PARCIALES_CAPTURAN_OTRO_PROFESOR)
+            Cierto(Mensajes.Last().Contains("MEDINA CRUZ EVA"), "nombra a quien le falta un parcial")
+            Igual(If(ponderacion = "", "08.0;07.0;", "08.3;07.3;"), String.Join(";", CType(f, FCapturaCalificaciones_Brasatro).dgv_datos.Rows.Cast(Of DataGridViewRow).Select(Function(r) Convert.ToString(r.Cells("promedio_parcial").Value))))
+            f.Dispose()
+        Next
+        Ejecuta("DELETE FROM ponderaciones WHERE clave_grupo = 'M83'")
     End Sub
 
     Public Sub Salir_pregunta_y_cerrar_sin_salir_lo_impide()

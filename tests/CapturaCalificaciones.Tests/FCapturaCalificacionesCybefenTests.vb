@@ -1,4 +1,4 @@
-''' <summary>FCapturaCalificaciones_Cybefen, started as its twin Brasatro is, on groups M81 and M82 of subject 1234.</summary>
+''' <summary>FCapturaCalificaciones_Cybefen, started as its twin Brasatro is, on groups M81, M82 and M84, and M92 and M93 (corrections) of subject 1234.</summary>
 Module FCapturaCalificacionesCybefenTests
 
     Private Function Abrir(ByVal grupo As String, ByVal examen As TIPOSEXAMEN_MEDICINA, ByVal ordinario As Boolean) As FCapturaCalificaciones_Cybefen
@@ -12,6 +12,16 @@ Module FCapturaCalificacionesCybefenTests
         Igual("25", f.tb_no_clases.Text, "clases impartidas")
         Cierto(Not f.dgv_datos.Columns(COLUMNAS.FP3).ReadOnly, "se captura el parcial 3")
         Cierto(Not f.b_corregir.Visible, "sin ordinario no hay corrección")
+    End Sub
+
+    Public Sub Parcial_2_abre_su_columna_y_guarda_como_parcial_2()
+        Dim f = Abrir("M84", TIPOSEXAMEN_MEDICINA.PARCIAL_2, False)
+        Cierto(Not f.dgv_datos.Columns(COLUMNAS.FP2).ReadOnly AndAlso f.b_parc_ordinario.Text = "PARCIAL 2", "se captura el parcial 2")
+        Capturar(f, f.dgv_datos, COLUMNAS.FP2, 0, "6")
+        Responder(DialogResult.Yes)
+        f.b_parc_ordinario.PerformClick()
+        Igual("100081,6", Consulta("SELECT clave_unica, calificacion FROM alumnos_parciales WHERE clave_grupo = 'M84' AND numero_parcial = 2 AND clave_tipo_examen = 8"))
+        Ejecuta("DELETE FROM alumnos_parciales WHERE clave_grupo = 'M84'")
     End Sub
 
     Public Sub Capturar_y_guardar_parcial()
@@ -29,7 +39,7 @@ Module FCapturaCalificacionesCybefenTests
     Public Sub Guardar_etapa_del_ordinario()
         Dim f = Abrir("M82", TIPOSEXAMEN_MEDICINA.ORDINARIO, True)
         Dim col As Integer = f.dgv_datos.Columns("parcial_ordinario").Index
-        f.dgv_datos.Rows(0).Cells(col).Value = "10.0"
+        Capturar(f, f.dgv_datos, col, 0, "10.0")
         Responder(DialogResult.No)
         f.b_parc_ordinario.PerformClick()
         Igual("", Consulta("SELECT calificacion FROM alumnos_parciales WHERE clave_grupo = 'M82' AND clave_tipo_examen = 10"), "No no guarda")
@@ -63,13 +73,32 @@ Module FCapturaCalificacionesCybefenTests
         Dim col As Integer = f.dgv_datos.Columns("parcial_ordinario").Index
         Cierto(Not f.b_corregir.Visible AndAlso Not f.dgv_datos.Rows(1).Cells(col).ReadOnly, "reabre el examen ordinario")
         Igual("", CStr(f.dgv_datos.Rows(1).Cells("ordinario").Value), "el ordinario se vacía")
-        f.dgv_datos.Rows(1).Cells(col).Value = "08.0"
+        Capturar(f, f.dgv_datos, col, 1, "08.0")
         Responder(DialogResult.Yes)
         f.b_parc_ordinario.PerformClick()
-        Igual("100081,09.0;100082,07.0;100083,07.5", Consulta("SELECT clave_unica, calificacion FROM kardex WHERE clave_grupo = 'M92' AND clave_tipo_examen = 1 ORDER BY clave_unica"), "ordinario ponderado")
+        Igual("100081,09.0,000901;100082,07.0,000901;100083,07.5,000901", Consulta("SELECT clave_unica, calificacion, numero_acta FROM kardex WHERE clave_grupo = 'M92' AND clave_tipo_examen = 1 ORDER BY clave_unica"), "ordinario ponderado, con su acta")
         Igual("", Consulta("SELECT calificacion FROM kardex WHERE clave_grupo = 'M92' AND clave_tipo_examen = 2"), "ya no necesita extraordinario")
         Igual("", CStr(f.dgv_datos.Rows(1).Cells("extraordinario").Value), "la columna se recarga")
         Igual("08.0", Consulta("SELECT calificacion FROM alumnos_parciales WHERE clave_grupo = 'M92' AND clave_tipo_examen = 10 AND clave_unica = 100082"))
+    End Sub
+
+    Public Sub Corregir_promedio_parcial_lo_recalcula_guarda_y_repondera_el_kardex()
+        Dim f = Abrir("M93", TIPOSEXAMEN_MEDICINA.ORDINARIO, True)
+        Hacer(Sub(d)
+                  Dim dlg = CType(d, FCorregir)
+                  dlg.chb_promedio_parcial.CheckState = CheckState.Checked
+                  dlg.b_aceptar.PerformClick()
+              End Sub)
+        f.b_corregir.PerformClick()
+        Dim col As Integer = f.dgv_datos.Columns("promedio_parcial").Index
+        Igual("07.0", CStr(f.dgv_datos.Rows(1).Cells(col).Value), "recalculado de los parciales 7, 6 y 8")
+        Capturar(f, f.dgv_datos, col, 0, "8")
+        Responder(DialogResult.Yes)
+        f.b_prom_parcial.PerformClick()
+        Igual("100081,8;100082,07.0;100083,08.0", Consulta("SELECT clave_unica, calificacion FROM alumnos_parciales WHERE clave_grupo = 'M93' AND clave_tipo_examen = 9 ORDER BY clave_unica"))
+        Igual("100081,08.5,000951;100082,06.0,000951;100083,07.5,000951", Consulta("SELECT clave_unica, calificacion, numero_acta FROM kardex WHERE clave_grupo = 'M93' AND clave_tipo_examen = 1 ORDER BY clave_unica"), "ordinario reponderado")
+        f.Dispose()
+        Cierto(Abrir("M93", TIPOSEXAMEN_MEDICINA.ORDINARIO, True).b_corregir.Visible, "el grupo se vuelve a abrir")
     End Sub
 
     Public Sub Captura_Ponderacion_guarda_solo_si_suma_cien()
