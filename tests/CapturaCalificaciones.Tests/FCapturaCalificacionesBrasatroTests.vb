@@ -18,37 +18,11 @@ Module FCapturaCalificacionesBrasatroTests
         Return f
     End Function
 
-    ''' <summary>A window message handed to the control as Windows or X would hand it.</summary>
-    Sub Mensaje(ByVal c As Control, ByVal msg As Integer, ByVal wparam As Integer, ByVal lparam As Integer)
-        GetType(Control).GetMethod("WndProc", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(c, New Object() {Message.Create(c.Handle, msg, New IntPtr(wparam), New IntPtr(lparam))})
-    End Sub
-
-    Function Enfocado(ByVal c As Control) As Control
-        If c.Focused Then Return c
-        Return c.Controls.Cast(Of Control)().Select(Function(h) Enfocado(h)).FirstOrDefault(Function(h) h IsNot Nothing)
-    End Function
-
-    ''' <summary>
-    ''' Clicks the cell, then types the value and presses the key there: each key goes to the control
-    ''' with the focus, first through PreProcessMessage (the form's ProcessCmdKey, then the grid's
-    ''' keys), and what that leaves as WM_KEYDOWN and WM_CHAR, as the message loop of a modal form
-    ''' does (Mono's Application.DoEvents does not pre-process keys).
-    ''' </summary>
+    ''' <summary>Clicks the cell, then types the value and presses the key there (Teclado).</summary>
     Sub Capturar(ByVal f As Form, ByVal dgv As DataGridView, ByVal col As Integer, ByVal ren As Integer, ByVal valor As String, Optional ByVal clave As Keys = Keys.Enter)
-        Dim celda As Rectangle = dgv.GetCellDisplayRectangle(col, ren, False)
-        Dim punto As Integer = (celda.Y + celda.Height \ 2) << 16 Or (celda.X + celda.Width \ 2)
-        Mensaje(dgv, &H201, 1, punto)
-        Mensaje(dgv, &H202, 0, punto)
-        For Each c As Char In valor & ChrW(0)
-            Dim tecla As Keys = If(c = ChrW(0), clave, If(c = "."c, Keys.OemPeriod, CType(AscW(Char.ToUpper(c)), Keys)))
-            Dim foco As Control = Enfocado(f)
-            Dim msg As Message = Message.Create(foco.Handle, &H100, New IntPtr(tecla), IntPtr.Zero)
-            If Not foco.PreProcessMessage(msg) Then
-                Mensaje(foco, &H100, tecla, 0)
-                If c <> ChrW(0) Then Mensaje(foco, &H102, AscW(c), 0)
-            End If
-            Application.DoEvents()
-        Next
+        Clic(dgv, ren, dgv.Columns(col).Name)
+        Teclear(dgv, valor)
+        Pulsar(dgv, clave)
     End Sub
 
     Function Consulta(ByVal sql As String) As String
