@@ -440,7 +440,7 @@ Module Captura_Calificaciones_MEDICINA
             Next
             If encontradas < If(de_parciales, parcialesxmateria, 2) Then
                 faltantes &= vbCrLf & Convert.ToString(alumno("alumno"))
-            ElseIf de_parciales AndAlso dgv_datos IsNot Nothing AndAlso numericas = encontradas Then
+            ElseIf de_parciales AndAlso dgv_datos IsNot Nothing AndAlso numericas = encontradas AndAlso pesos > 0 Then
                 For Each renglon As DataGridViewRow In dgv_datos.Rows
                     If Convert.ToString(renglon.Cells("clave_unica").Value) = Convert.ToString(alumno("clave_unica")) Then
                         renglon.Cells(col_modificando).Value = FormatearNumero(suma / pesos)

@@ -296,7 +296,7 @@ Partial Public Class FCapturaCalificaciones
             Return
         End If
 
-        Codigo_b_guardar(dgv_datos, obj_tipo_examen, clave_ciclo_escolar, periodo, clave_materia, clave_grupo, rpe_profesor, captura_calificacion, lab_guardando, modifico, DT_Inscripciones, DT_Faltas, dtp_fecha_entrega.Value, dtp_fecha_aplicacion.Value, plan, carrera, acta, Compartida.Regresa_NOClasesImpartidas(ordinario, tb_no_clases))
+        Codigo_b_guardar(dgv_datos, obj_tipo_examen, clave_ciclo_escolar, periodo, clave_materia, clave_grupo, rpe_profesor, captura_calificacion, lab_guardando, modifico, DT_Inscripciones, DT_Faltas, dtp_fecha_entrega.Value, dtp_fecha_aplicacion.Value, plan, carrera, acta, tb_no_clases)
         If modifico = False Then
             dgv_datos = DesHabilitar_Captura_WEB(facultad, obj_caso_ponderacion, col_modificando, obj_tipo_examen, dgv_datos, plan, carrera)
             b_guardar.Enabled = False

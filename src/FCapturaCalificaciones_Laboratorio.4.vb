@@ -166,7 +166,7 @@ Partial Public Class FCapturaCalificaciones_Laboratorio
 
                     If mensaje_error_Fechas_vs_Otros_Exa = "" Then
 
-                        Codigo_b_guardar(dgv_datos, obj_tipo_examen, clave_ciclo_escolar, periodo, clave_materia, clave_grupo, rpe_profesor, captura_calificacion, lab_guardando, modifico, DT_Inscripciones, DT_Faltas, dtp_fecha_entrega.Value, dtp_fecha_aplicacion.Value, plan, carrera, tb_no_acta.Text, Compartida.Regresa_NOClasesImpartidas(ordinario, tb_no_clases))
+                        Codigo_b_guardar(dgv_datos, obj_tipo_examen, clave_ciclo_escolar, periodo, clave_materia, clave_grupo, rpe_profesor, captura_calificacion, lab_guardando, modifico, DT_Inscripciones, DT_Faltas, dtp_fecha_entrega.Value, dtp_fecha_aplicacion.Value, plan, carrera, tb_no_acta.Text, tb_no_clases)
 
 
                         ' The grid is replaced by the returned one, so later lines must use

@@ -316,9 +316,10 @@ Module Generales
     ''' Saves the captured column: the partial's grade and absences (parcialN, faltasN), or the
     ''' ordinary grade (calificacion) when that column is shown, one row per student. An emptied
     ''' cell removes the saved grade. The acta number goes with the ordinary grade, the classes
-    ''' taught with the partial's.
+    ''' taught (tb_no_clases) with the partial's; a count that is not a number fails each row, as
+    ''' in Compartida's save, and the rows are named.
     ''' </summary>
-    Public Sub Codigo_b_guardar(ByVal dgv_datos As DataGridView, ByVal obj_tipo_examen As Short, ByVal clave_ciclo_escolar As String, ByVal periodo As String, ByVal clave_materia As String, ByVal clave_grupo As String, ByVal rpe_profesor As String, ByVal captura_calificacion As String, ByVal lab_guardando As Label, ByRef modifico As Boolean, ByVal DT_Inscripciones As DataTable, ByVal DT_Faltas As DataTable, ByVal fecha_entrega As Date, ByVal fecha_aplicacion As Date, ByVal plan As Short, ByVal carrera As String, Optional ByVal numero_acta As String = "", Optional ByVal no_clases As Short = 0)
+    Public Sub Codigo_b_guardar(ByVal dgv_datos As DataGridView, ByVal obj_tipo_examen As Short, ByVal clave_ciclo_escolar As String, ByVal periodo As String, ByVal clave_materia As String, ByVal clave_grupo As String, ByVal rpe_profesor As String, ByVal captura_calificacion As String, ByVal lab_guardando As Label, ByRef modifico As Boolean, ByVal DT_Inscripciones As DataTable, ByVal DT_Faltas As DataTable, ByVal fecha_entrega As Date, ByVal fecha_aplicacion As Date, ByVal plan As Short, ByVal carrera As String, ByVal numero_acta As String, ByVal tb_no_clases As TextBox)
         Dim ordinario As Boolean = dgv_datos.Columns.Contains("calificacion") AndAlso dgv_datos.Columns("calificacion").Visible
         Dim columna As String = IIf(ordinario, "calificacion", "parcial" & obj_tipo_examen)
         Dim errores As String = ""
@@ -331,7 +332,7 @@ Module Generales
             If Not ordinario AndAlso dgv_datos.Columns.Contains("faltas" & obj_tipo_examen) AndAlso IsNumeric(row.Cells("faltas" & obj_tipo_examen).Value) Then
                 faltas = CShort(row.Cells("faltas" & obj_tipo_examen).Value)
             End If
-            If Guarda_Calificacion_Captura_BD(ordinario, row.Cells("clave_unica").Value, clave_materia, clave_grupo, clave_ciclo_escolar, periodo, obj_tipo_examen, Convert.ToString(row.Cells(columna).Value).Trim, faltas, rpe_profesor, row.Cells("cve_plan_estudios").Value, row.Cells("cve_carrera").Value, row.Cells("generacion").Value, fecha_aplicacion, fecha_entrega, captura_calificacion, numero_acta, no_clases) <> Comunes.INSERCION.TODO_BIEN Then
+            If Guarda_Calificacion_Captura_BD(ordinario, row.Cells("clave_unica").Value, clave_materia, clave_grupo, clave_ciclo_escolar, periodo, obj_tipo_examen, Convert.ToString(row.Cells(columna).Value).Trim, faltas, rpe_profesor, row.Cells("cve_plan_estudios").Value, row.Cells("cve_carrera").Value, row.Cells("generacion").Value, fecha_aplicacion, fecha_entrega, captura_calificacion, numero_acta, tb_no_clases) <> Comunes.INSERCION.TODO_BIEN Then
                 errores = errores & " " & Convert.ToString(row.Cells("clave_unica").Value)
             End If
         Next
@@ -345,7 +346,7 @@ Module Generales
         End If
     End Sub
 
-    Private Function Guarda_Calificacion_Captura_BD(ByVal ordinario As Boolean, ByVal clave_unica As String, ByVal clave_materia As String, ByVal clave_grupo As String, ByVal clave_ciclo_escolar As String, ByVal periodo As String, ByVal no_parcial As Short, ByVal calificacion As String, ByVal faltas As Short, ByVal rpe_profesor As String, ByVal plan As Short, ByVal carrera As String, ByVal generacion As Short, ByVal fecha_aplicacion As Date, ByVal fecha_entrega As Date, ByVal modifico As String, ByVal numero_acta As String, ByVal no_clases As Short) As Comunes.INSERCION
+    Private Function Guarda_Calificacion_Captura_BD(ByVal ordinario As Boolean, ByVal clave_unica As String, ByVal clave_materia As String, ByVal clave_grupo As String, ByVal clave_ciclo_escolar As String, ByVal periodo As String, ByVal no_parcial As Short, ByVal calificacion As String, ByVal faltas As Short, ByVal rpe_profesor As String, ByVal plan As Short, ByVal carrera As String, ByVal generacion As Short, ByVal fecha_aplicacion As Date, ByVal fecha_entrega As Date, ByVal modifico As String, ByVal numero_acta As String, ByVal tb_no_clases As TextBox) As Comunes.INSERCION
         Dim sqlconexion As New SqlConnection(My.Settings.conexion)
         Dim Ad As New SqlDataAdapter("Guarda_Calificacion_Captura", sqlconexion)
         Dim DT As New DataTable
@@ -369,7 +370,7 @@ Module Generales
             Ad.SelectCommand.Parameters.Add("@modifico", SqlDbType.VarChar, 50).Value = modifico
             Ad.SelectCommand.Parameters.Add("@fecha_modificacion", SqlDbType.DateTime).Value = Date.Now
             Ad.SelectCommand.Parameters.Add("@numero_acta", SqlDbType.VarChar, 6).Value = numero_acta
-            Ad.SelectCommand.Parameters.Add("@no_clases", SqlDbType.Int).Value = no_clases
+            Ad.SelectCommand.Parameters.Add("@no_clases", SqlDbType.Int).Value = Compartida.Regresa_NOClasesImpartidas(ordinario, tb_no_clases)
             sqlconexion.Open()
             Ad.Fill(DT)
             If DT.Rows.Count > 0 AndAlso DT.Rows(0).Item(0) = 1 Then

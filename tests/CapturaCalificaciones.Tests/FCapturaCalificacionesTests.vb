@@ -181,7 +181,9 @@ Module FCapturaCalificacionesTests
               End Sub)
         f.b_CambiarPonderacion.PerformClick()
         Cierto(Not f.dgv_datos.Columns("calificacion").ReadOnly, "se captura el examen ordinario")
-        f.dgv_datos.Rows(0).Cells("calificacion").Value = "05.0"
+        Clic(f.dgv_datos, 0, "calificacion")
+        Teclear(f.dgv_datos, "5" & vbCr)
+        Igual("05.0", f.dgv_datos.Rows(0).Cells("calificacion").Value, "el examen tecleado")
         Hacer(Sub(d)
                   CType(d, FCorregir).chb_promedio_parcial.CheckState = CheckState.Checked
                   CType(d, FCorregir).b_aceptar.PerformClick()

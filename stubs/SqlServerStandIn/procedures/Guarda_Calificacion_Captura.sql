@@ -1,7 +1,7 @@
 -- Saves one student's captured grade. @ordinario 0: the unpublished partial grade (type 8) of
--- partial @no_parcial, with its absences, replaces any earlier one; @no_clases becomes the
--- classes taught in the group's partial. @ordinario 1: the ordinary grade (kardex type 1) with
--- its acta @numero_acta replaces any earlier one, passed from 6 up. An empty @calif only removes.
+-- partial @no_parcial, with its absences and the classes taught @no_clases, replaces any earlier
+-- one. @ordinario 1: the ordinary grade (kardex type 1) with its acta @numero_acta replaces any
+-- earlier one, passed from 6 up. An empty @calif only removes.
 -- A published partial grade is final and stays. Answers 1 when the student's grade is now the
 -- one sent (none for an empty @calif), 0 when a published grade kept it from being written.
 
@@ -23,11 +23,6 @@ WHERE @ordinario = 0 AND trim(@calif) <> ''
                   WHERE clave_unica = @clave_unica AND clave_materia = @clave_materia
                     AND clave_grupo = @clave_grupo AND clave_ciclo_escolar = @ciclo AND periodo = @periodo
                     AND numero_parcial = @no_parcial AND clave_tipo_examen = 8 AND publicada = 1);
-
-UPDATE alumnos_parciales SET no_clases = @no_clases
-WHERE @ordinario = 0 AND clave_materia = @clave_materia AND clave_grupo = @clave_grupo
-  AND clave_ciclo_escolar = @ciclo AND periodo = @periodo
-  AND numero_parcial = @no_parcial AND clave_tipo_examen = 8;
 
 DELETE FROM kardex
 WHERE @ordinario = 1 AND clave_unica = @clave_unica AND clave_materia = @clave_materia
