@@ -67,10 +67,10 @@ Module FCapturaCalificacionesTests
         Igual("07.0,06.0,05.0,8", Columna(f.dgv_datos, "parcial2", 4), "al reabrir")
         Cierto(f.dtp_fecha_aplicacion.Checked AndAlso f.dtp_fecha_aplicacion.Value.Date = #11/2/2026# AndAlso f.dtp_fecha_entrega.Value.Date = #11/5/2026#, "las fechas guardadas")
         Igual("26", f.tb_no_clases.Text, "las clases")
-        Teclear(f.dgv_datos, vbCr & vbCr & vbCr & "5" & ChrW(8) & vbCr)
+        Teclear(f.dgv_datos, vbCr & vbCr & vbCr & "5" & ChrW(8) & vbCr & "9" & vbCr)
         f.b_guardar.PerformClick()
         Dim DT As DataTable = Consulta("SELECT clave_unica, calificacion, publicada, no_clases FROM alumnos_parciales WHERE clave_grupo = 'A01' AND numero_parcial = 2 ORDER BY clave_unica")
-        Igual("100001 07.0 0 26,100002 06.0 0 26,100003 05.0 0 26", String.Join(",", DT.Rows.Cast(Of DataRow).Select(Function(r) r(0) & " " & CStr(r(1)).Trim & " " & r(2) & " " & r(3))), "los demás se quedan; la que se vació se borra")
+        Igual("100001 07.0 0 26,100002 06.0 0 26,100003 05.0 0 26,100005 09.0 0 26", String.Join(",", DT.Rows.Cast(Of DataRow).Select(Function(r) r(0) & " " & CStr(r(1)).Trim & " " & r(2) & " " & r(3))), "uno más; los demás se quedan; la que se vació se borra")
     End Sub
 
     Public Sub Guardar_no_cambia_lo_publicado_y_lo_avisa()
