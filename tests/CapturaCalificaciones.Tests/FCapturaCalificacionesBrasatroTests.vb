@@ -19,7 +19,7 @@ Module FCapturaCalificacionesBrasatroTests
     End Function
 
     ''' <summary>Clicks the cell, then types the value and presses the key there (Teclado).</summary>
-    Sub Capturar(ByVal f As Form, ByVal dgv As DataGridView, ByVal col As Integer, ByVal ren As Integer, ByVal valor As String, Optional ByVal clave As Keys = Keys.Enter)
+    Sub Capturar(ByVal dgv As DataGridView, ByVal col As Integer, ByVal ren As Integer, ByVal valor As String, Optional ByVal clave As Keys = Keys.Enter)
         Clic(dgv, ren, dgv.Columns(col).Name)
         Teclear(dgv, valor)
         Pulsar(dgv, clave)
@@ -53,7 +53,7 @@ Module FCapturaCalificacionesBrasatroTests
         Dim f = CType(AbrirMedicina(GetType(FCapturaCalificaciones_Brasatro), "M84", TIPOSEXAMEN_MEDICINA.P1, False), FCapturaCalificaciones_Brasatro)
         Cierto(Not f.dgv_datos.Columns(COLUMNAS.FP1).ReadOnly AndAlso f.b_parc_ordinario.Text = "PARCIAL 1", "se captura el parcial 1")
         For i As Integer = 0 To 2
-            Capturar(f, f.dgv_datos, COLUMNAS.FP1, i, {"9", "8", "7"}(i))
+            Capturar(f.dgv_datos, COLUMNAS.FP1, i, {"9", "8", "7"}(i))
         Next
         Responder(DialogResult.Yes)
         f.b_parc_ordinario.PerformClick()
@@ -64,15 +64,15 @@ Module FCapturaCalificacionesBrasatroTests
     Public Sub Capturar_valida_formatea_y_pasa_a_faltas()
         Dim f = CType(AbrirMedicina(GetType(FCapturaCalificaciones_Brasatro), "M81", TIPOSEXAMEN_MEDICINA.P3, False), FCapturaCalificaciones_Brasatro)
         Dim dgv = f.dgv_datos
-        Capturar(f, dgv, COLUMNAS.FP3, 0, "8")
-        Capturar(f, dgv, COLUMNAS.FP3, 1, "12")
+        Capturar(dgv, COLUMNAS.FP3, 0, "8")
+        Capturar(dgv, COLUMNAS.FP3, 1, "12")
         Igual("", CStr(dgv.Rows(1).Cells(COLUMNAS.FP3).Value), "calificación mayor a 10 se borra")
-        Capturar(f, dgv, COLUMNAS.FP3, 1, "sd")
+        Capturar(dgv, COLUMNAS.FP3, 1, "sd")
         Igual("SD", CStr(dgv.Rows(1).Cells(COLUMNAS.FP3).Value))
-        Capturar(f, dgv, COLUMNAS.FP3, 2, "7")
+        Capturar(dgv, COLUMNAS.FP3, 2, "7")
         Igual("07.0", CStr(dgv.Rows(2).Cells(COLUMNAS.FP3).Value), "última fila formateada")
         Cierto(Not dgv.Columns(COLUMNAS.P3).ReadOnly AndAlso dgv.Columns(COLUMNAS.FP3).ReadOnly, "sigue con las faltas")
-        Capturar(f, dgv, COLUMNAS.P3, 0, "x")
+        Capturar(dgv, COLUMNAS.P3, 0, "x")
         Igual("", CStr(dgv.Rows(0).Cells(COLUMNAS.P3).Value), "faltas solo números")
     End Sub
 
@@ -80,10 +80,10 @@ Module FCapturaCalificacionesBrasatroTests
         Dim f = CType(AbrirMedicina(GetType(FCapturaCalificaciones_Brasatro), "M81", TIPOSEXAMEN_MEDICINA.P3, False), FCapturaCalificaciones_Brasatro)
         Dim dgv = f.dgv_datos
         For i As Integer = 0 To 2
-            Capturar(f, dgv, COLUMNAS.FP3, i, {"8", "sd", "7.5"}(i))
+            Capturar(dgv, COLUMNAS.FP3, i, {"8", "sd", "7.5"}(i))
         Next
         For i As Integer = 0 To 2
-            Capturar(f, dgv, COLUMNAS.P3, i, CStr(i))
+            Capturar(dgv, COLUMNAS.P3, i, CStr(i))
         Next
         Responder(DialogResult.Yes)
         f.b_parc_ordinario.PerformClick()
@@ -97,7 +97,7 @@ Module FCapturaCalificacionesBrasatroTests
         Dim col As Integer = f.dgv_datos.Columns("parcial_ordinario").Index
         Cierto(Not f.dgv_datos.Columns(col).ReadOnly AndAlso f.b_parc_ordinario.Enabled, "abre en el examen ordinario")
         For i As Integer = 0 To 2
-            Capturar(f, f.dgv_datos, col, i, {"08.0", "06.0", "sd"}(i))
+            Capturar(f.dgv_datos, col, i, {"08.0", "06.0", "sd"}(i))
         Next
         Responder(DialogResult.Yes)
         f.b_parc_ordinario.PerformClick()
@@ -138,7 +138,7 @@ Module FCapturaCalificacionesBrasatroTests
         f.Close()
         Cierto(f.Visible, "No se queda")
         Dim ren As Integer = f.dgv_datos.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("clave_unica").Value) = "100081").Index
-        Capturar(f, f.dgv_datos, COLUMNAS.FP3, ren, "7")
+        Capturar(f.dgv_datos, COLUMNAS.FP3, ren, "7")
         ' The screen keeps Cancelar hidden and disabled; shown, it discards what was not saved.
         f.b_cancelar.Visible = True
         f.b_cancelar.Enabled = True
