@@ -382,11 +382,12 @@ Partial Public Class FCapturaCalificaciones_Ext
 
             ' An OrangeRed background marks a student with unmet administrative obligations. The
             ' cell is made read-only, the edit already open is cancelled once the key that opened it
-            ' has been handled (so nothing typed stays), and the edit styling below is skipped.
+            ' has been handled (so nothing typed stays) and the grid takes back the focus that its
+            ' editor held, and the edit styling below is skipped.
             If dgv_datos.CurrentCell.Style.BackColor = System.Drawing.Color.OrangeRed Then
                 MessageBox.Show("Artículo 14. Para tener derecho a calificación o a presentar cualquier tipo de evaluación con excepción de lo señalado en las fracciones VI y VII del Artículo 12, las alumnas y alumnos deberán cumplir con los siguientes requisitos generales:" & ControlChars.NewLine & ControlChars.NewLine & "INCISO V: Estar al corriente en las obligaciones  administrativas que le impongan las disposiciones generales y normativa universitaria.", "Reglamento de evaluación al aprendizaje INSTITUTO MODELO", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
                 dgv_datos.CurrentCell.ReadOnly = True
-                dgv_datos.BeginInvoke(New MethodInvoker(Sub() dgv_datos.CancelEdit()))
+                dgv_datos.BeginInvoke(New MethodInvoker(Sub() If dgv_datos.CancelEdit() Then dgv_datos.Focus()))
                 Exit Sub
             End If
 

@@ -99,9 +99,12 @@ Partial Public Class FCapturaCalificaciones_Ext
     End Sub
 
     ''' <summary>
-    ''' Enter, Tab and the arrows validate the grade being captured before the grid moves on; a
-    ''' grade that ValidarDatos refuses is cleared and its key kept from the grid, so the cell is
-    ''' not left, and the invalidar it sets is spent here, so the next entry is checked too.
+    ''' Enter, Tab and the arrows validate the grade being captured; a valid one moves the grid on to
+    ''' the student above (Up) or below (the other keys), which Mono's grid does not do once the edit
+    ''' is confirmed here. A grade that ValidarDatos refuses is cleared and its key kept from the
+    ''' grid, so the cell is not left, and the invalidar it sets is spent here, so the next entry is
+    ''' checked too; the grid takes the focus back from the error's message box, so that entry can
+    ''' be typed.
     ''' </summary>
     Protected Overrides Function ProcessCmdKey(ByRef msg As System.Windows.Forms.Message, ByVal keyData As System.Windows.Forms.Keys) As Boolean
         If iniciar_validacion AndAlso dgv_datos.RowCount > 0 AndAlso dgv_datos.CurrentCell IsNot Nothing AndAlso (dgv_datos.Focused OrElse dgv_datos.IsCurrentCellInEditMode) Then
@@ -111,7 +114,13 @@ Partial Public Class FCapturaCalificaciones_Ext
                     If ValidarDatos(iniciar_validacion, dgv_datos, obj_areas, area_materia, col_modificando, ren_modificando, obj_tipo_validacion, obj_tipo_examen, departamento, nivel_servicio_social, nivel_materia, clave_materia, DT_Ingles) = RET_VAL.INCORRECTO Then
                         Limpiar_Celda_ValorErroneo(dgv_datos, col_modificando, ren_modificando)
                         invalidar = False
+                        dgv_datos.Focus()
                         Return True
+                    End If
+                    If keyData = Keys.Up AndAlso ren_modificando > 0 Then
+                        Seleccionar_Celda_Tras_La_Tecla(dgv_datos, ren_modificando - 1, col_modificando)
+                    ElseIf keyData <> Keys.Up AndAlso ren_modificando < dgv_datos.RowCount - 1 Then
+                        Seleccionar_Celda_Tras_La_Tecla(dgv_datos, ren_modificando + 1, col_modificando)
                     End If
             End Select
         End If

@@ -72,7 +72,8 @@ Module FCapturaCalificacionesExtTests
         Cierto(Mensajes.Last().Contains("Se guardaron las calificaciones"), "guarda")
         Igual(0L, Convert.ToInt64(Dato("SELECT COUNT(*) FROM alumnos_parciales WHERE clave_unica = 200003 AND clave_tipo_examen = 10")), "nada rechazado se guarda")
         Capturar(f, 0, "8")
-        Igual("8", Celda(f, 0), "calificación válida")
+        Teclear(f.dgv_datos, "9" & vbCr)
+        Igual("8 9", Celda(f, 0) & " " & Celda(f, 1), "calificación válida, y Enter pasa al siguiente alumno")
         Cierto(f.b_guardar.Enabled AndAlso f.b_cancelar.Enabled, "habilita guardar")
     End Sub
 
@@ -158,7 +159,10 @@ Module FCapturaCalificacionesExtTests
         Teclear(f.dgv_datos, "7")
         Cierto(Mensajes.Last().Contains("Artículo 14"), "avisa el reglamento")
         Cierto(f.dgv_datos.Rows(0).Cells("extraordinario").ReadOnly, "bloquea la celda")
-        Capturar(f, 1, "6")
+        Responder(DialogResult.OK)
+        Capturar(f, 1, "abc")
+        Cierto(Mensajes.Last().Contains("Solamente se Permiten Números"), "el siguiente alumno toma lo tecleado")
+        Teclear(f.dgv_datos, "6" & vbCr)
         Igual("", Celda(f, 0), "lo tecleado no queda")
         Igual("6", Celda(f, 1), "con prórroga sí se captura")
         Fechas(f, #1/10/2027#, #1/12/2027#)

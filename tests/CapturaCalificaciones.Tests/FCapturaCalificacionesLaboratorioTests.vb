@@ -74,6 +74,7 @@ Module FCapturaCalificacionesLaboratorioTests
         Responder(DialogResult.No)
         f.b_salir.PerformClick()
         Cierto(f.Visible, "se queda")
+        Clic(f.dgv_datos, 0, "parcial2")
         Teclear(f.dgv_datos, "5" & vbCr)
         Responder(DialogResult.Yes)
         f.b_salir.PerformClick()

@@ -98,6 +98,7 @@ Module FCapturaCalificacionesTests
         Responder(DialogResult.No)
         f.Close()
         Cierto(f.Visible AndAlso Mensajes.Last.Contains("Está seguro que desea SALIR"), "se pregunta y se queda")
+        Clic(f.dgv_datos, 0, "parcial2")
         Teclear(f.dgv_datos, "8" & vbCr)
         Responder(DialogResult.No)
         f.b_salir.PerformClick()

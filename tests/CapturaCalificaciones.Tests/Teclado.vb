@@ -1,7 +1,8 @@
 ''' <summary>
 ''' Keys and clicks as a person gives them. Each message is handed on as the message loop does:
 ''' first to PreProcessMessage (the form's ProcessCmdKey, then the dialog keys) and, unless taken
-''' there, to the control with the focus: the grid, or its cell's open editor.
+''' there, to the control with the focus (the grid, or its cell's open editor); with none focused
+''' the key is lost.
 ''' </summary>
 Module Teclado
 
@@ -13,11 +14,17 @@ Module Teclado
         Return False
     End Function
 
-    Private Function Foco(ByVal dgv As DataGridView) As Control
-        Return If(dgv.IsCurrentCellInEditMode, dgv.EditingControl, dgv)
+    ''' <summary>The control inside c that has the focus, or Nothing.</summary>
+    Private Function Foco(ByVal c As Control) As Control
+        If c.Focused Then Return c
+        For Each hijo As Control In c.Controls
+            Dim enfocado As Control = Foco(hijo)
+            If enfocado IsNot Nothing Then Return enfocado
+        Next
+        Return Nothing
     End Function
 
-    ''' <summary>Types the text into the grid; vbCr is Enter.</summary>
+    ''' <summary>Types the text on the grid's screen, where the focus is; vbCr is Enter.</summary>
     Public Sub Teclear(ByVal dgv As DataGridView, ByVal texto As String)
         For Each c As Char In texto
             Pulsar(dgv, If(c = ControlChars.Cr, Keys.Enter, If(c = "."c, Keys.OemPeriod, CType(AscW(Char.ToUpper(c)), Keys))), c)
@@ -26,7 +33,11 @@ Module Teclado
 
     ''' <summary>A key (WM_KEYDOWN); unless it was taken, its character (WM_CHAR) follows to where the focus is then.</summary>
     Public Sub Pulsar(ByVal dgv As DataGridView, ByVal tecla As Keys, Optional ByVal caracter As Char = ControlChars.Cr)
-        If Not Entregar(Foco(dgv), &H100, tecla) AndAlso caracter <> ControlChars.Cr Then Entregar(Foco(dgv), &H102, AscW(caracter))
+        Dim enfocado As Control = Foco(dgv.FindForm())
+        If enfocado IsNot Nothing AndAlso Not Entregar(enfocado, &H100, tecla) AndAlso caracter <> ControlChars.Cr Then
+            enfocado = Foco(dgv.FindForm())
+            If enfocado IsNot Nothing Then Entregar(enfocado, &H102, AscW(caracter))
+        End If
         Application.DoEvents()
     End Sub
 
