@@ -188,7 +188,7 @@ Partial Public Class FCapturaCalificaciones
     ''' <summary>
     ''' Enter and the arrows confirm the cell being captured (CellEndEdit formats it) and move the
     ''' row; Down on the last row goes to the absences and back (ValidarRenglon_Faltas_o_Parciales).
-    ''' An absence must be a whole number.
+    ''' An absence must be a whole number; the grid takes the focus back from the message that says so.
     ''' </summary>
     Private Function Codigo_ProcessCmdKey(ByRef dgv_datos As DataGridView, ByRef col_modificando As Short, ByRef ren_modificando As Short, ByVal obj_areas As AREAS, ByRef area_materia As Integer, ByRef iniciar_validacion As Boolean, ByVal msg As Message, ByVal keyData As Keys, ByRef obj_tipo_examen As Short, ByVal clave_ciclo_escolar As String, ByVal periodo As String, ByVal clave_materia As String, ByVal clave_grupo As String, ByVal rpe_profesor As String, ByVal captura_calificacion As String, ByVal lab_guardando As Label, ByRef modifico As Boolean, ByRef obj_tipo_validacion As TIPO_VALIDACION, ByRef departamento As Short, ByRef nivel_servicio_social As Short, ByVal nivel_materia As Short, ByVal DT_Ingles As DataTable, ByVal OBJ_COMUNES_CALIF As ComunesCalif.Comunes, ByVal facultad As String, ByVal esta_escrito_sd As Boolean, ByVal ordinario As Boolean, ByVal bandera_es_servicio_social As Boolean, ByRef invalidar As Boolean) As RET_VAL
 
@@ -209,6 +209,7 @@ Partial Public Class FCapturaCalificaciones
                 invalidar = True
                 MessageBox.Show("Solamente se Permiten Números", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                 dgv_datos.Rows(ren_modificando).Cells(col_modificando).Value = ""
+                dgv_datos.Focus()
                 Return RET_VAL.INCORRECTO
             End If
         Else

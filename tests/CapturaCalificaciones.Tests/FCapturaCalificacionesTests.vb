@@ -46,6 +46,8 @@ Module FCapturaCalificacionesTests
         Teclear(f.dgv_datos, "x" & vbCr)
         Cierto(Mensajes.Last.Contains("Solamente se Permiten Números"), "faltas no numéricas")
         Igual("", f.dgv_datos.Rows(0).Cells("faltas2").Value)
+        Teclear(f.dgv_datos, "3" & vbCr)
+        Igual("3", f.dgv_datos.Rows(0).Cells("faltas2").Value, "tras el aviso se teclea de nuevo")
     End Sub
 
     ''' <summary>On group A01, whose partial 2 has only 100004's grade, saved and not published.</summary>
