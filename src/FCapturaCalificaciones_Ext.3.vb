@@ -117,11 +117,12 @@ Partial Public Class FCapturaCalificaciones_Ext
                         dgv_datos.Focus()
                         Return True
                     End If
-                    If keyData = Keys.Up AndAlso ren_modificando > 0 Then
-                        Seleccionar_Celda_Tras_La_Tecla(dgv_datos, ren_modificando - 1, col_modificando)
-                    ElseIf keyData <> Keys.Up AndAlso ren_modificando < dgv_datos.RowCount - 1 Then
-                        Seleccionar_Celda_Tras_La_Tecla(dgv_datos, ren_modificando + 1, col_modificando)
+                    If keyData = Keys.Up Then
+                        If ren_modificando > 0 Then ren_modificando -= 1
+                    ElseIf ren_modificando < dgv_datos.RowCount - 1 Then
+                        ren_modificando += 1
                     End If
+                    Seleccionar_Celda_Tras_La_Tecla(dgv_datos, ren_modificando, col_modificando)
             End Select
         End If
         Return MyBase.ProcessCmdKey(msg, keyData)
