@@ -1429,22 +1429,22 @@ Module Compartida
                                ByVal tb_pond2 As TextBox, ByVal tb_pond3 As TextBox, _
                                ByVal tb_pond4 As TextBox, ByVal tb_pond5 As TextBox, ByVal tb_pond6 As TextBox) As Short
 
-        ' Returns 1 as soon as one of the first parcialesxmateria boxes contains the exact text
-        ' "1/" with no space between; otherwise it returns 0. Boxes past the sixth are never read.
+        ' Returns 1 as soon as one of the first parcialesxmateria boxes holds a fraction, "1/n" as
+        ' typed or "1 / n" as loaded; otherwise it returns 0. Boxes past the sixth are never read.
         For i As Short = 1 To parcialesxmateria
             Select Case i
                 Case 1
-                    If tb_pond1.Text.Contains("1/") Then Return 1
+                    If tb_pond1.Text.Replace(" ", "").Contains("1/") Then Return 1
                 Case 2
-                    If tb_pond2.Text.Contains("1/") Then Return 1
+                    If tb_pond2.Text.Replace(" ", "").Contains("1/") Then Return 1
                 Case 3
-                    If tb_pond3.Text.Contains("1/") Then Return 1
+                    If tb_pond3.Text.Replace(" ", "").Contains("1/") Then Return 1
                 Case 4
-                    If tb_pond4.Text.Contains("1/") Then Return 1
+                    If tb_pond4.Text.Replace(" ", "").Contains("1/") Then Return 1
                 Case 5
-                    If tb_pond5.Text.Contains("1/") Then Return 1
+                    If tb_pond5.Text.Replace(" ", "").Contains("1/") Then Return 1
                 Case 6
-                    If tb_pond6.Text.Contains("1/") Then Return 1
+                    If tb_pond6.Text.Replace(" ", "").Contains("1/") Then Return 1
             End Select
         Next
 

@@ -200,6 +200,7 @@ Partial Public Class FCapturaCalificaciones
                         MessageBox.Show(msg & " el programa será cerrado. ", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         salirr = Comunes.SALIDA.Si
                         Me.Close()
+                        Return
                     End If
                     ' These initial dates are kept so later edits can be compared against them.
                     fecha_aplicacion_inicial = dtp_fecha_aplicacion.Value
@@ -448,9 +449,9 @@ reiniciar_ciclo:
 
                 End If
             Next
-            ' A student keeps the cell editable only with exactly three type-8 rows. For example,
-            ' 2 or 4 such rows lock the cell if it is empty, and 3 rows leave it alone.
-            If inst_auxiliar <> 3 Then
+            ' A student keeps the cell editable only with exactly parcialesxmateria type-8 rows.
+            ' For example, with 3 partials 2 or 4 such rows lock the cell if it is empty.
+            If inst_auxiliar <> parcialesxmateria Then
                 If dgv_datos.DataSource IsNot Nothing And dgv_datos.Rows.Count > 0 Then
                     ' Grid row id_roww is assumed to be the same student as DT_Claves_Unicas row
                     ' id_roww, so both must keep the same order.

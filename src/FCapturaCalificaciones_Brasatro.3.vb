@@ -177,6 +177,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
                         MessageBox.Show(error_inspecciona & " el programa será cerrado. ", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         salirr = Comunes.SALIDA.ERRORINESPERADO
                         Me.Close()
+                        Return
                     End If
 
                     ' Saved after Asigna_Fechas filled the pickers, so these hold the dates as

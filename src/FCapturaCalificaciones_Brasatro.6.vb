@@ -10,8 +10,8 @@ Partial Public Class FCapturaCalificaciones_Brasatro
     'guarda los campos en su estado original
 
     Private Function Es_Parcial(ByVal ordinario As Boolean, ByVal obj_tipo_examen As Comunes.TIPOSEXAMEN_MEDICINA, ByVal sumar_indice_examenes As Short)
-        ' True when not ordinario, or when the type is PROM_PARCIAL or PARC_ORD. Every other path
-        ' returns False.
+        ' True when not ordinario, or when the type is PROM_PARCIAL or PARC_ORD. In ordinario,
+        ' False for a partialized exam (ORD, REG, VOL or PE) and True for any other.
         If ordinario = False Or (ordinario = True And (obj_tipo_examen = Comunes.TIPOSEXAMEN_MEDICINA.PROM_PARCIAL Or obj_tipo_examen = Comunes.TIPOSEXAMEN_MEDICINA.PARC_ORD)) Then
             Return True
         ElseIf Me.ordinario = True And (Not (obj_tipo_examen <> Comunes.TIPOSEXAMEN_MEDICINA.ORD + sumar_indice_examenes _
@@ -21,7 +21,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
             'muestra el normal o el parcial extraordinario, por lo tanto es ordinario
             Return False
         Else
-            Return False
+            Return True
         End If
     End Function
 

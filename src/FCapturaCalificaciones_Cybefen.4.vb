@@ -31,7 +31,7 @@ Partial Public Class FCapturaCalificaciones_Cybefen
                 OrElse obj_tipo_examen = TIPOSEXAMEN_MEDICINA.PARCIAL_4 + sumar_indice_examenes) Then
             Return False
         Else
-            Return False
+            Return True
         End If
     End Function
 

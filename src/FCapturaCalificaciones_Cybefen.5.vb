@@ -289,7 +289,7 @@ Partial Public Class FCapturaCalificaciones_Cybefen
 
         ElseIf clave_tipo_examen_modificar = TIPOSEXAMEN_MEDICINA.Examen_Ordinario_Publicado Then
 
-            columna_examen_modificar = parcialesxmateria * 2 + 3 + 2
+            columna_examen_modificar = parcialesxmateria * 2 + 3 + 2 + 2
 
         End If
 

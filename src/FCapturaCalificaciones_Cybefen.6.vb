@@ -260,12 +260,12 @@ Partial Public Class FCapturaCalificaciones_Cybefen
             If Not DS_Consulta_Kardex Is Nothing Then
                 'el that se encarga cuando la consulta trajo datos
                 If ((Not DS_Consulta_Kardex.Tables(0) Is Nothing AndAlso DS_Consulta_Kardex.Tables(0).Rows.Count > 0) OrElse (Not DS_Consulta_Kardex.Tables(1) Is Nothing AndAlso DS_Consulta_Kardex.Tables(1).Rows.Count > 0)) Then
-                    ' A -1 in the first cell of the first table marks a failed query, which is
+                    ' A -1 in the first cell of either table marks a failed query, which is
                     ' counted and returns Nothing. A query with no rows in either table also
                     ' returns Nothing but is not counted.
                     If Not DS_Consulta_Kardex.Tables(0) Is Nothing AndAlso DS_Consulta_Kardex.Tables(0).Rows.Count > 0 AndAlso DS_Consulta_Kardex.Tables(0).Rows(0)(0) = -1 Then
                         contador_error = contador_error + 1
-                    ElseIf Not DS_Consulta_Kardex.Tables(1) Is Nothing AndAlso DS_Consulta_Kardex.Tables(1).Rows.Count > 0 AndAlso DS_Consulta_Kardex.Tables(0).Rows(0)(0) = -1 Then
+                    ElseIf Not DS_Consulta_Kardex.Tables(1) Is Nothing AndAlso DS_Consulta_Kardex.Tables(1).Rows.Count > 0 AndAlso DS_Consulta_Kardex.Tables(1).Rows(0)(0) = -1 Then
                         contador_error = contador_error + 1
                     Else
                         Return DS_Consulta_Kardex

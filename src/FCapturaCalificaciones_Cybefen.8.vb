@@ -153,6 +153,7 @@ Partial Public Class FCapturaCalificaciones_Cybefen
                         MessageBox.Show(error_inspecciona & " el programa será cerrado. ", "ERROR", MessageBoxButtons.OK, MessageBoxIcon.Error)
                         salirr = Comunes.SALIDA.SALIR_ERROR
                         Me.Close()
+                        Return
                     End If
 
                     ' Saved after Asigna_Fechas filled the pickers, so these hold the dates as

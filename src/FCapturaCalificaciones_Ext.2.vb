@@ -102,9 +102,9 @@ Partial Public Class FCapturaCalificaciones_Ext
             End If
             adap.Dispose()
             ' Every path that did not return above ends here, including a procedure result other
-            ' than 1 or -1, an empty result and a caught exception. So a FALLO always comes back
-            ' with errorr holding this fixed message.
-            errorr = "NO se pudo conectar al SERVIDOR"
+            ' than 1 or -1, an empty result and a caught exception. A FALLO comes back with the
+            ' exception's text, or with this fixed message when there was none.
+            If errorr = "" Then errorr = "NO se pudo conectar al SERVIDOR"
             Return INSERCION.FALLO
 
         End Function
@@ -184,7 +184,7 @@ Partial Public Class FCapturaCalificaciones_Ext
             dgv_datos = Configura_Columna(dgv_datos, "numero", "Num.", True, True, True, DataGridViewContentAlignment.NotSet, DataGridViewContentAlignment.MiddleCenter, Color.White)
             dgv_datos = Configura_Columna(dgv_datos, "clave_unica", "Clave Única", True, True, False, DataGridViewContentAlignment.MiddleCenter, DataGridViewContentAlignment.MiddleCenter, Color.LightGray, 1)
             dgv_datos = Configura_Columna(dgv_datos, "nombre_alumno", "Nombre de Alumno", True, True, False, DataGridViewContentAlignment.MiddleCenter, DataGridViewContentAlignment.MiddleLeft, Color.White)
-            ' Extraordinario is the only editable column; the rest are read-only.
+            ' Extraordinario starts read-only like the rest; the load opens it once the rows are in.
             dgv_datos = Configura_Columna(dgv_datos, "extraordinario", "Extraordinario", True, True, False, DataGridViewContentAlignment.MiddleCenter, DataGridViewContentAlignment.MiddleCenter, Color.White, 3)
             ' These three stay hidden but keep the career, plan and generation for each row.
             dgv_datos = Configura_Columna(dgv_datos, "cve_carrera", "cve_carrera", False, True, False, DataGridViewContentAlignment.MiddleCenter, DataGridViewContentAlignment.MiddleCenter, Color.White, 3)

@@ -74,9 +74,8 @@ Reconstruir:
                                         MessageBoxButtons.OK, MessageBoxIcon.Error)
 
                         Me.salirr = ComunesCalif.Comunes.SALIDA.CerrarForma
-                        ' Close does not end this handler. The lines after this If still run
-                        ' against the form being closed.
                         Me.Close()
+                        Return
                     End If
 
                     fecha_aplicacion_inicial = dtp_fecha_aplicacion.Value
@@ -275,9 +274,9 @@ FinCalculo:
                 End If
             Next
 
-            ' A student is counted complete only with exactly three rows of exam type 8. Any other
-            ' count, including more than three, locks the cell.
-            If contadorParcialesConCalificacion <> 3 Then
+            ' A student is counted complete only with exactly parcialesxmateria rows of exam type 8.
+            ' Any other count, including more, locks the cell.
+            If contadorParcialesConCalificacion <> parcialesxmateria Then
 
                 If Not dgv_datos.DataSource Is Nothing AndAlso dgv_datos.Rows.Count > 0 Then 'Esto lo puse para el cambio de materias de 193 a 194
                     ' This indexes the grid by the row number of DT_Claves_Unicas, so both must

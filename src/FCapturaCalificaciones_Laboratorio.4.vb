@@ -581,17 +581,15 @@ Partial Public Class FCapturaCalificaciones_Laboratorio
 
                 If dt_aux.X = contador Then
                     'Si existe el contador, sumar uno
-                    arreglo_contadores_menos.Item(jj).Y = arreglo_contadores_menos.Item(jj).Y + 1
+                    arreglo_contadores_menos.Item(jj) = New Point(dt_aux.X, dt_aux.Y + 1)
                     Exit For
                 Else
-                    ' The scan stops at the first entry whose X is below the counter and appends
-                    ' there, so ordering matters: with [(5,1)], counter 7 appends (7,1), while
-                    ' counter 3 matches nothing and adds nothing.
-                    If dt_aux.X < contador Then
+                    ' Appended only once the last entry has not matched either, whatever the order.
+                    If jj = arreglo_contadores_menos.Count - 1 Then
                         'No existe, Agregar el elemento nuevo.
                         arreglo_contadores_menos.Add(New Point(contador, 1))
                         Exit For
-                    End If 'If dt_aux.X < contador Then
+                    End If 'If jj = arreglo_contadores_menos.Count - 1 Then
                 End If 'If dt_aux.X = contador Then
             Next 'For jj As Short = 0 To arreglo_contadores_menos.Count - 1 Step 1
         End If 'If arreglo_contadores_menos Is Nothing OrElse arreglo_contadores_menos.Count = 0 Then

@@ -120,6 +120,11 @@ Module FCapturaCalificacionesLaboratorioTests
         f.bRecalcular.PerformClick()
         Igual("08.0", f.dgv_datos.Rows(0).Cells("calificacion").Value, "promedio de 7, 8 y 9")
         Cierto(f.b_guardar.Enabled, "se puede guardar")
+        f = New FCapturaCalificaciones_Laboratorio(Cadena, "2026-2027", "01", "6868", "D68", "5555", "captura", Comunes.TIPOSEXAMEN_MEDICINA.ORDINARIO, _
+                                            "Derecho de Dos Parciales", "Profesor de Ejemplo", "7-8", 1, 2, True, "001", 2018, "020", "1"c, New ArrayList, "Profesores", 0)
+        f.Show()
+        Application.DoEvents()
+        Cierto(Not f.dgv_datos.Rows(0).Cells("calificacion").ReadOnly AndAlso f.dgv_datos.Rows(1).Cells("calificacion").ReadOnly, "materia de 2 parciales: 100001 los tiene")
         Responder(DialogResult.OK)
         f = New FCapturaCalificaciones_Laboratorio(Cadena, "2026-2027", "01", "6767", "E67", "5555", "captura", Comunes.TIPOSEXAMEN_MEDICINA.ORDINARIO, _
                                             "Derecho de Ejemplo", "Profesor de Ejemplo", "7-8", 1, 3, True, "001", 2018, "020", "1"c, New ArrayList, "Profesores", 0)

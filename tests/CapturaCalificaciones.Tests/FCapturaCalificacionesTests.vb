@@ -207,6 +207,11 @@ Module FCapturaCalificacionesTests
         f.bRecalcular.PerformClick()
         Igual("08.0", f.dgv_datos.Rows(0).Cells("calificacion").Value, "promedio de 7, 8 y 9")
         Cierto(Mensajes.Last.Contains("NO tienen TODOS los PARCIALES") AndAlso f.b_guardar.Enabled, "avisa de 100002; se puede guardar")
+        f = New FCapturaCalificaciones(Cadena, "2026-2027", "01", "6868", "D68", "5555", "captura", Comunes.TIPOSEXAMEN_MEDICINA.ORDINARIO, _
+                                       "Derecho de Dos Parciales", "Profesor de Ejemplo", "7-8", 1, 2, True, "001", 2018, "020", "1"c, New ArrayList, "Profesores")
+        f.Show()
+        Application.DoEvents()
+        Cierto(Not f.dgv_datos.Rows(0).Cells("calificacion").ReadOnly AndAlso f.dgv_datos.Rows(1).Cells("calificacion").ReadOnly, "materia de 2 parciales: 100001 los tiene")
     End Sub
 
     Public Sub Sin_parcial_sin_alumnos_o_sin_parciales_avisa()
