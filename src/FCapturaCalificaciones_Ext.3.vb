@@ -117,12 +117,7 @@ Partial Public Class FCapturaCalificaciones_Ext
                         dgv_datos.Focus()
                         Return True
                     End If
-                    If keyData = Keys.Up Then
-                        If ren_modificando > 0 Then ren_modificando -= 1
-                    ElseIf ren_modificando < dgv_datos.RowCount - 1 Then
-                        ren_modificando += 1
-                    End If
-                    Seleccionar_Celda_Tras_La_Tecla(dgv_datos, ren_modificando, col_modificando)
+                    Mover_Renglon_Tras_La_Tecla(dgv_datos, ren_modificando, col_modificando, keyData)
             End Select
         End If
         Return MyBase.ProcessCmdKey(msg, keyData)

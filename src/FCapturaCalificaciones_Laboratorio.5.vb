@@ -200,12 +200,7 @@ Partial Public Class FCapturaCalificaciones_Laboratorio
             Seleccionar_Celda_Tras_La_Tecla(dgv_datos, ren_modificando, col_modificando)
             Return RET_VAL.INCORRECTO
         End If
-        If keyData = Keys.Up Then
-            If ren_modificando > 0 Then ren_modificando -= 1
-        ElseIf ren_modificando < dgv_datos.RowCount - 1 Then
-            ren_modificando += 1
-        End If
-        Seleccionar_Celda_Tras_La_Tecla(dgv_datos, ren_modificando, col_modificando)
+        Mover_Renglon_Tras_La_Tecla(dgv_datos, ren_modificando, col_modificando, keyData)
         Return RET_VAL.CORRECTO
     End Function
 

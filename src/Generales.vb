@@ -266,6 +266,19 @@ Module Generales
     End Sub
 
     ''' <summary>
+    ''' A confirmed grade moves ren to the student above (Up) or below (the other keys), staying
+    ''' inside the grid, and that cell is selected once the grid has handled the key.
+    ''' </summary>
+    Public Sub Mover_Renglon_Tras_La_Tecla(ByVal dgv_datos As DataGridView, ByRef ren As Short, ByVal col As Short, ByVal keyData As Keys)
+        If keyData = Keys.Up Then
+            If ren > 0 Then ren -= 1
+        ElseIf ren < dgv_datos.RowCount - 1 Then
+            ren += 1
+        End If
+        Seleccionar_Celda_Tras_La_Tecla(dgv_datos, ren, col)
+    End Sub
+
+    ''' <summary>
     ''' What the group saved and has not published (table 2) goes into the grid as the published
     ''' grades do, and the date pickers take the dates saved for the exam: those of its unpublished
     ''' grades (table 11), else those of its published grades or kardex (Regresa_Fechas_Captura).
