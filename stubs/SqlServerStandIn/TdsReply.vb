@@ -1,5 +1,5 @@
 ''' <summary>
-''' Builds the token stream of one reply message (shared/notes/tds.md §3, §5, §6, §8).
+''' Builds the token stream of one reply message of the TDS protocol.
 ''' </summary>
 Public Class TdsReply
 

@@ -1,6 +1,6 @@
 ''' <summary>
-''' One client connection: reads each request message and sends its reply
-''' (shared/notes/tds.md). Any login is accepted.
+''' One client connection: reads each request message and sends its reply in the TDS protocol.
+''' Any login is accepted.
 ''' </summary>
 Public Class TdsSession
 

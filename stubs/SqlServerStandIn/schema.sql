@@ -161,7 +161,6 @@ CREATE TABLE log_calificaciones (
     fecha datetime
 );
 
--- issue 5
 -- What the capture screens read of a subject besides materias: its department, partials,
 -- social-service level (NULL for other subjects), whether it is English and whether it has a
 -- single exam.
@@ -180,11 +179,6 @@ CREATE TABLE tipos_modalidad (
     modalidad varchar(30)
 );
 
--- issue 6
-
--- issue 7
-
--- issue 8
 -- Laboratory of a subject in a degree's plan (procedure Consulta_MateriaLaboratorio).
 CREATE TABLE materias_laboratorio (
     clave_materia int,
@@ -192,7 +186,3 @@ CREATE TABLE materias_laboratorio (
     cve_plan_estudios int,
     clave_laboratorio int
 );
-
--- issue 9
-
--- issue 10

@@ -70,7 +70,6 @@ INSERT INTO kardex VALUES
 -- 100004 is enrolled in Z99 as revalidated (modalidad 6) with no revalidaciones row.
 INSERT INTO inscripciones VALUES (100004, 1234, 'Z99', '2026-2027', '01', 2020, '001', 2024, 6);
 
--- issue 5
 -- Subject 1234 has 3 partials (department 10); 4321 is English with a single exam.
 INSERT INTO materias VALUES (4321, 'Ingles I', 2020, '001', 2);
 INSERT INTO materias_detalle VALUES
@@ -88,7 +87,6 @@ INSERT INTO ponderaciones VALUES
     ('2025-2026', '02', 'B01', 1234, 5555, 1, 40, 0, 1),
     ('2025-2026', '02', 'B01', 1234, 5555, 2, 60, 0, 1);
 
--- issue 6
 -- Group C67 of subject 1234 for the capture screens' tests: partial 1 published for all, partials 2
 -- and 3 for all but 100004; 100067 has no payment row (overdue), 100004 a payment extension.
 INSERT INTO alumnos VALUES (100067, 'GOMEZ VEGA RAUL', 2020, '001', 2024);
@@ -136,9 +134,6 @@ INSERT INTO inscripciones VALUES (100002, 6767, 'E67', '2026-2027', '01', 2018, 
 INSERT INTO alumnos_parciales VALUES
     (100002, 6767, 'E67', '2026-2027', '01', 1, 8, '6', 0, 30, 0, 1, 2018, '001', 2024, '2026-09-25 00:00:00', '2026-09-30 00:00:00', 'captura', '2026-09-30 10:00:00');
 
--- issue 7
-
--- issue 8
 -- Groups of subject 1234 for the weighted capture screens (Brasatro, Cybefen), with students
 -- 100081-100083 of their own: M81 captures partials (partials 1 and 2 published); M82 the
 -- ordinario by stages (its partial average, type 9, published, so it opens on the ordinary exam).
@@ -165,7 +160,6 @@ INSERT INTO alumnos_parciales VALUES
     (100082, 1234, 'M82', '2026-2027', '01', 9, 9, '07.0', 0, 0, 0, 1, 2020, '001', 2024, '2026-11-25 00:00:00', '2026-11-30 00:00:00', 'captura', '2026-11-30 10:00:00'),
     (100083, 1234, 'M82', '2026-2027', '01', 9, 9, 'SD', 0, 0, 5, 1, 2020, '001', 2024, '2026-11-25 00:00:00', '2026-11-30 00:00:00', 'captura', '2026-11-30 10:00:00');
 
--- issue 9
 -- Group M92 of subject 1234 with its ordinario done, for the correction: partial average (9) and
 -- ordinary exam (10) published, both sending to the ordinary exam (EO); the weighted ordinario in
 -- the kardex, failed by 100082, who also has an extraordinario.
@@ -187,7 +181,6 @@ INSERT INTO kardex VALUES
     (100083, 1234, 'M92', '2026-2027', '01', 5555, 1, '07.5', 'A', 2020, '001', 2024, '000901', '2026-12-14 00:00:00', '2026-12-08 00:00:00', '2026-12-10 00:00:00', 12, 'captura', '2026-12-14 10:00:00'),
     (100082, 1234, 'M92', '2026-2027', '01', 5555, 2, '07.0', 'A', 2020, '001', 2024, '000902', '2027-01-11 00:00:00', '2027-01-08 00:00:00', '2027-01-11 00:00:00', 1, 'captura', '2027-01-11 10:00:00');
 
--- issue 10
 -- Extraordinary capture (FCapturaCalificaciones_Ext): subject 9010, group E01 of 2026-2027/01,
 -- taught by 5555. 200001 and 200003 failed the ordinario, 200002 passed it; all are up to date
 -- with their payments. 200001 brings partials 6 and 4 from group E00 of 2025-2026/02, weighted
@@ -236,7 +229,6 @@ INSERT INTO pagos VALUES (200006, '2026-2027', '01', 'R-2006', 1, 0);
 INSERT INTO kardex VALUES
     (200006, 4321, 'E04', '2026-2027', '01', 5555, 1, 'NA', 'R', 2020, '001', 2023, '000204', '2026-12-14 00:00:00', '2026-12-10 00:00:00', '2026-12-14 00:00:00', 12, 'captura', '2026-12-14 10:00:00');
 
--- issue 17
 -- Group M84 of subject 1234, students 100081-100083 and no grades yet, for the weighted screens'
 -- capture of partials 1 and 2.
 INSERT INTO grupos VALUES (1234, 'M84', '2026-2027', '01', 5555);
@@ -290,7 +282,6 @@ INSERT INTO kardex VALUES
     (100083, 1234, 'M93', '2026-2027', '01', 5555, 1, '07.5', 'A', 2020, '001', 2024, '000951', '2026-12-14 00:00:00', '2026-12-08 00:00:00', '2026-12-10 00:00:00', 12, 'captura', '2026-12-14 10:00:00'),
     (100082, 1234, 'M93', '2026-2027', '01', 5555, 2, '07.0', 'A', 2020, '001', 2024, '000952', '2027-01-11 00:00:00', '2027-01-08 00:00:00', '2027-01-11 00:00:00', 1, 'captura', '2027-01-11 10:00:00');
 
--- issue 26
 -- Derecho subject 6868 of plan 2018 with 2 partials, group D68: 100001 has both partials,
 -- 100002 only the first.
 INSERT INTO materias VALUES (6868, 'Derecho de Dos Parciales', 2018, '001', 1);

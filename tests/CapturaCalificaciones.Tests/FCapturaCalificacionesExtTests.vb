@@ -1,6 +1,6 @@
 ''' <summary>
 ''' The extraordinary-exam screen as the grades system opens it: subject 9010, group E01 of
-''' 2026-2027/01 (seed.sql, issue 10), where 200001 and 200003 failed the ordinario.
+''' 2026-2027/01 (seed.sql), where 200001 and 200003 failed the ordinario.
 ''' </summary>
 Module FCapturaCalificacionesExtTests
 
