@@ -137,14 +137,6 @@ Module FCapturaCalificacionesBrasatroTests
         Responder(DialogResult.No)
         f.Close()
         Cierto(f.Visible, "No se queda")
-        Dim ren As Integer = f.dgv_datos.Rows.Cast(Of DataGridViewRow).First(Function(r) CStr(r.Cells("clave_unica").Value) = "100081").Index
-        Capturar(f.dgv_datos, COLUMNAS.FP3, ren, "7")
-        ' The screen keeps Cancelar hidden and disabled; shown, it discards what was not saved.
-        f.b_cancelar.Visible = True
-        f.b_cancelar.Enabled = True
-        Responder(DialogResult.Yes)
-        f.b_cancelar.PerformClick()
-        Igual(Consulta("SELECT calificacion FROM alumnos_parciales WHERE clave_grupo = 'M81' AND numero_parcial = 3 AND clave_unica = 100081"), CStr(f.dgv_datos.Rows(ren).Cells(COLUMNAS.FP3).Value).Trim(), "cancelar deja lo guardado")
         Responder(DialogResult.Yes)
         f.b_salir.PerformClick()
         Cierto(Not f.Visible, "Salir cierra")

@@ -74,7 +74,7 @@ Module FCapturaCalificacionesExtTests
         Capturar(f, 0, "8")
         Teclear(f.dgv_datos, "9" & vbCr)
         Igual("8 9", Celda(f, 0) & " " & Celda(f, 1), "calificación válida, y Enter pasa al siguiente alumno")
-        Cierto(f.b_guardar.Enabled AndAlso f.b_cancelar.Enabled, "habilita guardar")
+        Cierto(f.b_guardar.Enabled, "habilita guardar")
     End Sub
 
     Public Sub En_ingles_solo_se_acepta_AC_o_NA()

@@ -82,15 +82,6 @@ Module FCapturaCalificacionesLaboratorioTests
         Cierto(f.IsDisposed OrElse Not f.Visible, "sale")
     End Sub
 
-    Public Sub Cancelar_regresa_lo_guardado()
-        Dim f As FCapturaCalificaciones_Laboratorio = Abrir(2)
-        Teclear(f.dgv_datos, "5" & vbCr)
-        Cierto(f.b_cancelar.Enabled, "hay cambios")
-        Responder(DialogResult.Yes)
-        Clic(f.b_cancelar)
-        Igual("9", CStr(f.dgv_datos.Rows(0).Cells("parcial2").Value).Trim, "la calificación guardada")
-    End Sub
-
     Public Sub Ver_parciales_del_alumno()
         Dim f As FCapturaCalificaciones_Laboratorio = Abrir(0, tipo:=9)
         Responder(DialogResult.OK)

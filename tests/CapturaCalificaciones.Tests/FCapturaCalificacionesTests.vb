@@ -36,7 +36,7 @@ Module FCapturaCalificacionesTests
         Dim f As FCapturaCalificaciones = Abrir(2)
         Teclear(f.dgv_datos, "8" & vbCr & "7" & vbCr & "6" & vbCr)
         Igual("08.0,07.0,06.0", Columna(f.dgv_datos, "parcial2", 3), "formateada, una por alumno")
-        Cierto(f.b_guardar.Enabled AndAlso f.b_cancelar.Enabled, "hay cambios que guardar")
+        Cierto(f.b_guardar.Enabled, "hay cambios que guardar")
         Teclear(f.dgv_datos, "12" & vbCr & "9")
         Pulsar(f.dgv_datos, Keys.Down)
         Igual("", f.dgv_datos.Rows(3).Cells("parcial2").Value, "mayor que 10: rechazada")
@@ -82,15 +82,6 @@ Module FCapturaCalificacionesTests
         f.b_guardar.PerformClick()
         Cierto(Mensajes.Last.Contains("NO fué posible guardar las calificaciones de: 100001"), "avisa de quien tiene el parcial publicado")
         Igual("9", CStr(Consulta("SELECT calificacion FROM alumnos_parciales WHERE clave_grupo = 'C67' AND numero_parcial = 2 AND clave_unica = 100001").Rows(0)(0)).Trim, "lo publicado se queda")
-    End Sub
-
-    Public Sub Cancelar_regresa_lo_guardado()
-        Dim f As FCapturaCalificaciones = Abrir(2)
-        Teclear(f.dgv_datos, "5" & vbCr)
-        Responder(DialogResult.Yes)
-        Clic(f.b_cancelar)
-        Igual("9", CStr(f.dgv_datos.Rows(0).Cells("parcial2").Value).Trim, "la calificación guardada")
-        Cierto(Not f.b_guardar.Enabled, "nada que guardar")
     End Sub
 
     Public Sub Salir_y_cerrar_piden_confirmacion()

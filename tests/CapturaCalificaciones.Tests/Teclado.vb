@@ -50,7 +50,7 @@ Module Teclado
         Application.DoEvents()
     End Sub
 
-    ''' <summary>A click on a check box, or on a button that the screen keeps hidden (PerformClick needs it visible).</summary>
+    ''' <summary>A click on a check box.</summary>
     Public Sub Clic(ByVal boton As Control)
         GetType(Control).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(boton, New Object() {EventArgs.Empty})
     End Sub
