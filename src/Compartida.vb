@@ -2119,8 +2119,8 @@ Module Compartida
             ' Takes the last entry of the host's address list. If resolution fails part way,
             ' maquina may already hold the host name while ip stays "".
             maquina = System.Net.Dns.GetHostName
-            Dim maquininaheader As System.Net.IPHostEntry = System.Net.Dns.GetHostEntry(maquina)
-            ip = Convert.ToString(maquininaheader.AddressList(maquininaheader.AddressList.Length - 1))
+            Dim datos_maquina As System.Net.IPHostEntry = System.Net.Dns.GetHostEntry(maquina)
+            ip = Convert.ToString(datos_maquina.AddressList(datos_maquina.AddressList.Length - 1))
         Catch ex As Exception
         End Try
     End Sub

@@ -434,7 +434,7 @@ reiniciar_ciclo:
     Public Sub BloqueaCeldasSinTodosParciales(ByVal DT_Parciales As DataTable, ByVal DT_Claves_Unicas As DataTable, ByVal parcialesxmateria As Int16, ByVal dgv_datos As DataGridView, ByVal columna As Int16)
 
         'Recorre cada fila que existe, para buscar a cada alumno en la tabla de parcioales
-        Dim inst_auxiliar As Int16
+        Dim contador_parciales As Int16
 
         ' Int16 counters limit both tables to 32767 rows.
         For id_roww As Int16 = 0 To DT_Claves_Unicas.Rows.Count - 1 '0, 1 
@@ -443,7 +443,7 @@ reiniciar_ciclo:
                 ' clave_unica in the partials table.
                 If DT_Parciales.Rows(x_roww).Item("clave_unica") = DT_Claves_Unicas.Rows(id_roww).Item(0) Then
                     If DT_Parciales.Rows(x_roww).Item("clave_tipo_examen") = 8 Then
-                        inst_auxiliar += 1
+                        contador_parciales += 1
                         '0-> 1 
                     End If
 
@@ -451,7 +451,7 @@ reiniciar_ciclo:
             Next
             ' A student keeps the cell editable only with exactly parcialesxmateria type-8 rows.
             ' For example, with 3 partials 2 or 4 such rows lock the cell if it is empty.
-            If inst_auxiliar <> parcialesxmateria Then
+            If contador_parciales <> parcialesxmateria Then
                 If dgv_datos.DataSource IsNot Nothing And dgv_datos.Rows.Count > 0 Then
                     ' Grid row id_roww is assumed to be the same student as DT_Claves_Unicas row
                     ' id_roww, so both must keep the same order.
@@ -462,7 +462,7 @@ reiniciar_ciclo:
             End If
             ' The counter is declared outside the student loop, so it must be reset here or counts
             ' would carry over to the next student.
-            inst_auxiliar = 0
+            contador_parciales = 0
         Next
 
 

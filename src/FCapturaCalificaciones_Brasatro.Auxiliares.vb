@@ -137,7 +137,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
             ' starts at row 0.
             If facultad = "020" Or facultad = "009" Then
                 Dim ren As Short = ren_modificando
-                Dim conti As Boolean = False
+                Dim calificacion_valida As Boolean = False
                 ' contador only counts iterations. ren is the row actually read: it starts at 0
                 ' and goes up by one per pass. The scan stops at the first cell that is DBNull or
                 ' holds anything other than "SD" after trimming, so only rows marked "SD" are
@@ -145,18 +145,18 @@ Partial Public Class FCapturaCalificaciones_Brasatro
                 For contador As Short = 0 To dgv_datos.RowCount - 1
                     If dgv_datos.Rows(ren).Cells(col_habilitar).Value IsNot DBNull.Value Then
                         If dgv_datos.Rows(ren).Cells(col_habilitar).Value.ToString.Trim <> "SD" Then
-                            conti = True
+                            calificacion_valida = True
                             Exit For
                         End If
                     ElseIf dgv_datos.Rows(ren).Cells(col_habilitar).Value Is DBNull.Value Then
-                        conti = True
+                        calificacion_valida = True
                         Exit For
                     End If
                     ren = ren + 1
                 Next
                 ' If every row holds "SD", the cursor falls back to the first row instead of past
                 ' the end.
-                If conti Then
+                If calificacion_valida Then
                     ren_modificando = ren
                 Else
                     ren_modificando = 0

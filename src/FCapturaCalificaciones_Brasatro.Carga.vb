@@ -27,13 +27,13 @@ Partial Public Class FCapturaCalificaciones_Brasatro
         Me.sqlconexion = New SqlClient.SqlConnection(My.MySettings.Default.conexion)
 
         '***************************************************************************************************************************
-        '********************************** TAREA 1: CADA QUE COMIENZE LA CARGA DEL FORMULARIO SE TRAEN *****************************
+        '********************************** CADA QUE COMIENZE LA CARGA DEL FORMULARIO SE TRAEN *****************************
         '*****************************************todas las calificaciones promedio parcial *****************************************
         '**************************************************************************************************************************
         DS_Datos = OBJ_COMUNES_CALIF.Consulta_Capturas_BD(clave_ciclo_escolar, perido, clave_grupo, clave_materia, "", CShort(IIf(ordinario = True, 1, 0)), My.MySettings.Default.conexion)
 
         '************************************************************************************************************
-        '********************** TAREA 2: SE VALIDA QUE HAYA DATOS EL RESULTADO DE LA BD *****************************
+        '********************** SE VALIDA QUE HAYA DATOS EL RESULTADO DE LA BD *****************************
         '************************************************************************************************************
         If DS_Datos Is Nothing OrElse DS_Datos.Tables(0).Rows.Count = 0 Then
             ' Codigo_FormClosing cancels a close while the salirr it is given is 0, so this field
@@ -44,12 +44,12 @@ Partial Public Class FCapturaCalificaciones_Brasatro
         End If
 
         '***************************************************************************************************************************
-        '********************** TAREA 3: TRAER TODAS LAS CLAVES DE AUSENTE Y DISPENSA PARA INGLES *****************************
+        '********************** TRAER TODAS LAS CLAVES DE AUSENTE Y DISPENSA PARA INGLES *****************************
         '******************************************************************************************************************
         DT_Ingles = OBJ_COMUNES_CALIF.Regresa_Claves_Ingles_TE(My.MySettings.Default.conexion, "")
 
         '*****************************************************************************************************
-        '********************** TAREA 4: VALIDAR QUE E TRAJERARON LAS CVES AUSENTE Y DISPENSA *****************************
+        '********************** VALIDAR QUE E TRAJERARON LAS CVES AUSENTE Y DISPENSA *****************************
         '****************************************************************************************************
         If DT_Ingles Is Nothing OrElse DT_Ingles.Rows.Count = 0 Then
             ' Set to 1 for the same reason as on the empty-data check above.
@@ -59,7 +59,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
         End If
 
         '*****************************************************************************************************
-        '********************** TAREA 5: TRAER AREA A LA  QUE DE VA CAPTURAR LAS CALIFICACIONES *****************************
+        '********************** TRAER AREA A LA  QUE DE VA CAPTURAR LAS CALIFICACIONES *****************************
         '****************************************************************************************************
         If Compartida.Regresa_Area(DS_Datos.Tables(4), area_materia) = False Then
             ' Unlike the two checks above, this failure and the ones below return False without
@@ -68,7 +68,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
         End If
 
         '*****************************************************************************************************
-        '********************** TAREA 5.1: TRAER CVE DEPARTAMENTO *****************************
+        '********************** TRAER CVE DEPARTAMENTO *****************************
         '****************************************************************************************************
         If DS_Datos.Tables(4) IsNot Nothing AndAlso DS_Datos.Tables(4).Rows.Count > 0 Then
             'LO HAGO PARA AUNQUE SE DEFINA NO MOSTRAR LOS BOTONES DE RECHAZAR SOLICITAR REVISION Y SATISFACTORIO, EN ESTE ANALISIS SE VALIDAN Y SE RESTE COMPLETAMENTE
@@ -78,7 +78,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
         End If
 
         '*****************************************************************************************************
-        '***** TAREA 6: REGRESA NIVEL SERVICIO SOCIAL DE LA MATERIA EN CASO DE QUE SEA SERVICIO SOCIAL *********
+        '***** REGRESA NIVEL SERVICIO SOCIAL DE LA MATERIA EN CASO DE QUE SEA SERVICIO SOCIAL *********
         '****************************************************************************************************
         'La tabla 8 se traer vacio siempre y cuando la materia a cargar  NO sea de Servicio Social
         If OBJ_COMUNES_CALIF.Regresa_NivelServicioSocial(DS_Datos.Tables(8), nivel_servicio_social) = False Then
@@ -86,14 +86,14 @@ Partial Public Class FCapturaCalificaciones_Brasatro
         End If
 
         '*****************************************************************************************************
-        '********************************* TAREA 7: regresa PARCIALES POR MATERIA ****************************
+        '********************************* regresa PARCIALES POR MATERIA ****************************
         '*****************************************************************************************************
         If facultad = "824" Then
             '**************************** LEY LAS ROVALORACIONES EN CMN ES LA MATERIA Y NO LOS PARCIALES
             parcialesxmateria = CShort(OBJ_COMUNES_CALIF.ObtenerNumeroParciales(clave_materia, plan, carrera, My.MySettings.Default.conexion.ToString()))
         Else
             '*****************************************************************************************************
-            '********************************* TAREA 7: regresa PARCIALES POR MATERIA ****************************
+            '********************************* regresa PARCIALES POR MATERIA ****************************
             '*****************************************************************************************************
             If Regresa_NumeroExamenesxParcial(DS_Datos.Tables(9), parcialesxmateria) = False Then
                 ' Only the path for faculties other than "824" can fail here. For "824" the count
@@ -103,12 +103,12 @@ Partial Public Class FCapturaCalificaciones_Brasatro
         End If
 
         '*****************************************************************************************************
-        '********************* TAREA 7.1: TRAER EL PLAN DE ESTUDIOS COMPLETO  *****************************
+        '********************* TRAER EL PLAN DE ESTUDIOS COMPLETO  *****************************
         '****************************************************************************************************
         DT_plan_estudios = OBJ_COMUNES_CALIF.Consulta_MateriasxPlaneEstudioxCarreraxPlan_TE(carrera, plan, My.MySettings.Default.conexion, "")
 
         '*****************************************************************************************************
-        '********************* TAREA 7.2: VALIDAR QUE LA CONSULTA ANTERIOR HAYA DADO RESULTADOS *************
+        '********************* VALIDAR QUE LA CONSULTA ANTERIOR HAYA DADO RESULTADOS *************
         '****************************************************************************************************
         If DT_plan_estudios Is Nothing Then
             ' Only Nothing stops the load; an empty plan table is accepted.
@@ -116,17 +116,17 @@ Partial Public Class FCapturaCalificaciones_Brasatro
         End If
 
         '*****************************************************************************************************
-        '********************* TAREA 8: DEFINIR SI LA MATERIA TIENE PARCIALES Y VALIDACIONES O NO  *****************************
+        '********************* DEFINIR SI LA MATERIA TIENE PARCIALES Y VALIDACIONES O NO  *****************************
         '****************************************************************************************************
         existen_parciales = OBJ_COMUNES_CALIF.Regresa_HayParciales(DS_Datos, parcialesxmateria)
 
         '*****************************************************************************************************
-        '********************* TAREA 9: TRAER NO_CLASES_P1, HASTA EL PARCIAL INCLUYENTE EN CASO DE QUE LA INSCRIPCION PERDIO SU VIGENCIA ***********
+        '********************* TRAER NO_CLASES_P1, HASTA EL PARCIAL INCLUYENTE EN CASO DE QUE LA INSCRIPCION PERDIO SU VIGENCIA ***********
         '****************************************************************************************************
         Regresa_No_Clases_Parciales(DS_Datos.Tables(5), no_clases_p1, obj_tipo_examen)
 
         '*****************************************************************************************************
-        '********************* TAREA 10: REGRESA DT DE FALTAS  *****************************
+        '********************* REGRESA DT DE FALTAS  *****************************
         '****************************************************************************************************
         If DS_Datos.Tables(7) IsNot Nothing AndAlso DS_Datos.Tables(7).Rows.Count > 0 Then
             ' An empty absence table is stored as Nothing, so code that reads DT_Faltas must test
@@ -138,7 +138,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
 
 
         '*****************************************************************************************************
-        '********************* TAREA 11: REGRESA DT DE INSCRIPCIONES  *****************************
+        '********************* REGRESA DT DE INSCRIPCIONES  *****************************
         '****************************************************************************************************
         If DS_Datos.Tables(6) IsNot Nothing AndAlso DS_Datos.Tables(6).Rows.Count > 0 Then
             ' The same rule applies to DT_Inscripciones: an empty table becomes Nothing.
@@ -149,12 +149,12 @@ Partial Public Class FCapturaCalificaciones_Brasatro
 
 
         '*****************************************************************************************************
-        '********************* TAREA 12: DEFINIR EL TIPO DE EXAMEN QUE SE UTILIZA AL ENTRAR AL FORMULARIO   *****************************
+        '********************* DEFINIR EL TIPO DE EXAMEN QUE SE UTILIZA AL ENTRAR AL FORMULARIO   *****************************
         '****************************************************************************************************
         If ordinario Then obj_tipo_examen = Ajustar_Obj_Tipo_Examen_inicial(obj_tipo_examen)
 
         '*****************************************************************************************************
-        '********************* TAREA 13: MOSTRAR DIALOGO PARA CAPTURAR CLASES IMPARTIDAS   *****************************
+        '********************* MOSTRAR DIALOGO PARA CAPTURAR CLASES IMPARTIDAS   *****************************
         '****************************************************************************************************
         'DEBIDO A QUE SE TIENE QUE MANDAR A GENERAR EL ACTA AUTOMATICAMENTE CUANDO SE GUARDA LA ULTIMA CALIFICACION DE PARCIAAL
         '*****************************************************************************************************
@@ -191,18 +191,18 @@ Partial Public Class FCapturaCalificaciones_Brasatro
                                     ByRef existe_promedio_parcial As Boolean, ByRef existe_ordinario As Boolean,
                                     ByRef existe_parciales As Boolean, ByRef existe_parcial_extraordinario As Boolean) As Boolean
         '*****************************************************************************************************
-        '************************************ TAREA 7: CREAR EL GRID  *****************************
+        '************************************ CREAR EL GRID  *****************************
         '****************************************************************************************************
         Dim DT_datagrid As DataTable = Crea_DataGridView(dgv_datos, parcialesxmateria)
 
         '*****************************************************************************************************
-        '********************* TAREA 7: INCERTAR DATOS AL GRID *****************************
+        '********************* INCERTAR DATOS AL GRID *****************************
         '****************************************************************************************************
         ''********************* SI EXISTEN CALIFICACIONES DE ALUMNOS ESTA INF NA SE TENDRIA QUE CARGA EN LA TABLA dgv_datos
         DT_datagrid = LLena_DT_datagrid(DT_datagrid, DS_dATOS, obj_tipo_examen, existen_calificaciones, no_acta_ord, fecha_acta_ord, facultad, parcialesxmateria, ordinario, existe_parcial_ordinario, existe_promedio_parcial, existe_ordinario, existe_parciales, existe_parcial_extraordinario, dgv_datos)
 
         '*****************************************************************************************************
-        '************ TAREA 8: VALIDAR QUE SE HAYA CREADO EL DT, Y QUE NO HAYA HABID ERROR CON LOS CASTEOS *****
+        '************ VALIDAR QUE SE HAYA CREADO EL DT, Y QUE NO HAYA HABID ERROR CON LOS CASTEOS *****
         '****************************************************************************************************
         If Estan_Pendientes_Publicar(existen_calificaciones, DS_dATOS, obj_tipo_examen, ordinario) = False Then
             ' On this failure Finaliza_Configuracion_DataGridView does not run, so the grid stays
@@ -211,7 +211,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
         End If
 
         '*****************************************************************************************************
-        '********************* TAREA 8: CONFIGURAR GRID *****************************
+        '********************* CONFIGURAR GRID *****************************
         '****************************************************************************************************
         dgv_datos = Finaliza_Configuracion_DataGridView(DT_datagrid, dgv_datos)
 
@@ -236,7 +236,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
         ' already changed but the caller's reference has not.
         datagridview_datos = dgv_datos
         '*****************************************************************************************************
-        '********************* TAREA 9. PREGUNTAR POR CLASES IMPARTIDAS AL CENTRO DOCENTE  *****************************
+        '********************* PREGUNTAR POR CLASES IMPARTIDAS AL CENTRO DOCENTE  *****************************
         '****************************************************************************************************
         Mostrar_Dialogo_NoClases(mostrar_dialogo, ordinario, obj_tipo_examen, iniciar_validacion, no_clases_impartidas, no_clases_p1)
 
@@ -258,14 +258,14 @@ Partial Public Class FCapturaCalificaciones_Brasatro
                                        ByRef iniciar_validacion As Boolean, ByRef dgv_datos As DataGridView, ByRef col_modificando As Short,
                                        ByRef ren_modificando As Short, ByVal no_clases_impartidas As Short)
         '*************************************************
-        '**************** TAREA 1: DEFINIR LA COLUMNA DEL GRID A LA CUAL SE LE PUEDE DE CAPTURAR EL VALOR *********
+        '**************** DEFINIR LA COLUMNA DEL GRID A LA CUAL SE LE PUEDE DE CAPTURAR EL VALOR *********
         '******************************************************************************************************
         col_modificando = col_habilitar
         ren_modificando = 0
 
         If dgv_datos.Rows.Count > 0 Then
             '************************************************************************************************ 
-            '*********************** TAREA 4: DEFINIR RENGLON A PARTIR DEL CUAL SE VA A CAPTURAR EL VALOR  ************
+            '*********************** DEFINIR RENGLON A PARTIR DEL CUAL SE VA A CAPTURAR EL VALOR  ************
             '*********************** SI EXISTE UNA CALIFICACION VALIDA DE ORIGEN, SE BUSCA EL PRIMER RENGLON  ********
             '*********************** QUE DIFIERA DE SD. SI NO EXISTEN CALIFICACIONES SE UTILIZA EL RENGLON 0 ***************
             'IMPORTANTE FACULTAD CMN SE RESPETA EL RENGLON RETORNADO EN LA FUNCION PORQUE NO SE SABE
@@ -305,12 +305,12 @@ Partial Public Class FCapturaCalificaciones_Brasatro
             End If
 
             '************************************************************************************************ 
-            '************************* TAREA 4: PONER EL FOCO EN EL GRID PARA INICIAR LA CAPTURA ************
+            '************************* PONER EL FOCO EN EL GRID PARA INICIAR LA CAPTURA ************
             '**********************************************************************************************
             dgv_datos.Focus()
 
             '**********************************************************************************************
-            '********************TAREA 5.5 semestre pasado dar FLE SE DESHABILITA LA COLUMNA 5 *************
+            '********************semestre pasado dar FLE SE DESHABILITA LA COLUMNA 5 *************
             '*********************************************************************************************
             'SE HABILITA POR ESTBA MODIFICANDO CFP5 PARA QUE ELEMINA LA VALIDACION DONDE CASOS COMO FLE DEL SEMETRE PASADO O DEL MISMO SEMETRE LO DESAHABILTABA AQUI, AISLADO ENCOCO Y POR ESO CRE´EQUE TENGO QUE HACERLO ASI
             If facultad = "824" Then
@@ -322,7 +322,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
 
 
             '**********************************************************************************************
-            '********************TAREA 5.5 No CLASES DE FP5 SEA SD DAR FLE SE DESHABILITA LA COLUMNA 5 *************
+            '********************No CLASES DE FP5 SEA SD DAR FLE SE DESHABILITA LA COLUMNA 5 *************
             '*********************************************************************************************
             If col_habilitar = COLUMNAS.FP5 Then
 
@@ -347,13 +347,13 @@ Partial Public Class FCapturaCalificaciones_Brasatro
         End If
 
         '******************************************************************************************************
-        '********************* TAREA 6: INDICAR AL SUB ENCENDIDO DELD OMINEO DE LAS COLUMNAS Y RENGLONES  *****
+        '********************* INDICAR AL SUB ENCENDIDO DELD OMINEO DE LAS COLUMNAS Y RENGLONES  *****
         '************** EL ANCHO Y UBICACIÓN DE LAS COLUMNAS Y RENGLONES YA ES DOMINADO PARA CAPTURA EL VALOR  ***
         '****************************************************************************************************
         iniciar_validacion = True
 
         '****************************************************************************************************
-        '****************TAREA 7: ASIGNAR NO DE CLASE AL INICIAR AL FORMULARIP*********************************
+        '****************ASIGNAR NO DE CLASE AL INICIAR AL FORMULARIP*********************************
         '****************************************************************************************************
         Asignar_Clases_Impartidas(obj_tipo_examen)
 
@@ -368,7 +368,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
 
     Private Sub Codigo_FormClosing(ByVal sender As System.Object, ByRef e As System.Windows.Forms.FormClosingEventArgs, ByVal salirr As ComunesCalif.Comunes.SALIDA, ByVal obj_tipo_examen As ComunesCalif.Comunes.TIPOSEXAMEN_MEDICINA, ByRef dgv_datos As DataGridView)
         '**************************************************************************************************
-        '********************* TAREA 1: VERIFICAR SI SE PUSO EL BOTON DE SALIR *****************************
+        '********************* VERIFICAR SI SE PUSO EL BOTON DE SALIR *****************************
         '********************* SI NO SE HA PULSADO EL BOTON SALIR CANCELAR EL CIERRE DE LA FORMA ***********
         '******************************************************************************************************
         If salirr = 0 Then
@@ -393,7 +393,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
         ' CORRECTO.
         If iniciar_validacion = True Then
             '******************************************************************************************************
-            '************************ TAREA 1: VALIDAR SI EXISTEN RENGLONES EN DGV_DATOS  *****************************
+            '************************ VALIDAR SI EXISTEN RENGLONES EN DGV_DATOS  *****************************
             '*****************************************************************************************************
             Dim es_ordinario As Boolean = True
 
@@ -413,7 +413,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
                         Return RET_VAL.INCORRECTO
 
                         '******************************************************************************************************
-                        '************************* TAREA 3: VALIDAR SI EXISTE UN ERROR CON EL TIPO DE EXAMEN  *****************************
+                        '************************* VALIDAR SI EXISTE UN ERROR CON EL TIPO DE EXAMEN  *****************************
                         '*****************************************************************************************************
                     ElseIf obj_tipo_examen = 0 Then
                         ' An exam type of 0 also refuses the key; closing checks for the same 0
@@ -423,7 +423,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
                     End If
 
                     '******************************************************************************************************
-                    '************************ TAREA 5: DEDIDIR SI SE VA A HACER VALIDACIONES  *****************************
+                    '************************ DEDIDIR SI SE VA A HACER VALIDACIONES  *****************************
                     '*************************************O NO SE TTIENE QUE HACER***************************************
                     '*********************************************************************TEC************************
                     Select Case keyData

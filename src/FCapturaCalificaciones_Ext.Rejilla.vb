@@ -264,14 +264,14 @@ Partial Public Class FCapturaCalificaciones_Ext
                 datos_renglon = Busca_Calificaciones_ParcialExtraOrdinarioxClaveUnica(DS_Datos.Tables(1), obj_participantes("clave_unica"), datos_renglon, obj_tipo_examen, existen_calificaciones_parcial_extra, DS_Datos.Tables(6), calificacion, Me.facultad, datos_ext_ord)
             End If
 
-            Dim bus As String = ""
+            Dim calificacion_extra As String = ""
 
             ' Short.Parse throws if cve_plan_estudios or generacion is null or not numeric.
-            bus = OBJ_COMUNES_CALIF.Busca_Calif_Kardex_Extra_ClaveUnica(DS_Datos.Tables(3), existen_calificaciones_extra, existe_reprobada, calificacion, num_parcial, Me.facultad, parcialesxmateria, matricula, lclave_materia_kardex, "", obj_participantes("clave_unica"), Short.Parse(obj_participantes("cve_plan_estudios")), obj_participantes("cve_carrera"), Short.Parse(obj_participantes("generacion")))
+            calificacion_extra = OBJ_COMUNES_CALIF.Busca_Calif_Kardex_Extra_ClaveUnica(DS_Datos.Tables(3), existen_calificaciones_extra, existe_reprobada, calificacion, num_parcial, Me.facultad, parcialesxmateria, matricula, lclave_materia_kardex, "", obj_participantes("clave_unica"), Short.Parse(obj_participantes("cve_plan_estudios")), obj_participantes("cve_carrera"), Short.Parse(obj_participantes("generacion")))
 
             ' An empty result leaves extraordinario as DBNull, which that column allows.
-            If bus <> "" Then
-                datos_renglon("extraordinario") = bus
+            If calificacion_extra <> "" Then
+                datos_renglon("extraordinario") = calificacion_extra
             End If
 
             ' The student is listed only if there is a failed grade or, in faculty 009,

@@ -16,14 +16,12 @@ Module Generales
     End Enum
 
     Public Sub DefineTamañoVentana(ByVal forma As Form)
-        ' Despite the names, this variable holds the screen width and the next one the screen
-        ' height, both for the screen that contains point (0,0).
-        Dim FUENTE_DE_HEIGHT_ANTERIOR As Integer = Screen.GetBounds(New Point(0, 0)).Width
-        Dim FUENTE_DE_WIDTH_ANTERIOR As Integer = Screen.GetBounds(New Point(0, 0)).Height
-        If (FUENTE_DE_WIDTH_ANTERIOR < 1024) Then
+        ' The height of the screen that contains point (0,0).
+        Dim alto_pantalla As Integer = Screen.GetBounds(New Point(0, 0)).Height
+        If (alto_pantalla < 1024) Then
             ' Only screens shorter than 1024 pixels resize the form. Example: a screen height of
             ' 768 gives a form height of 715 and a width of 715 × 1.65 = 1179.75, stored as 1180.
-            forma.Height = FUENTE_DE_WIDTH_ANTERIOR - 53
+            forma.Height = alto_pantalla - 53
             forma.Width = forma.Height * (1.65D)
             forma.FormBorderStyle = Windows.Forms.FormBorderStyle.Sizable
         End If
