@@ -223,19 +223,19 @@ Module Compartida
         ' must keep the returned value. The ByRef counters and tmp_tipo_examen are updated in
         ' step. Any tipo_examen outside 1 to 4 changes nothing and returns the copy unchanged.
         Select Case tipo_examen
-            Case 1
+            Case EXAMENES.ORD
                 num_examenes.ordinarios += 1
                 tmp_tipo_examen = TEXAMEN.ORDINARIO
                 tmp_num_ordinarios += 1
-            Case 2
+            Case EXAMENES.EXTRA
                 num_examenes.extras += 1
                 tmp_tipo_examen = TEXAMEN.EXTRA
                 tmp_num_extras += 1
-            Case 3
+            Case EXAMENES.TIT
                 num_examenes.titulos += 1
                 tmp_tipo_examen = TEXAMEN.TITULO
                 tmp_num_titulos += 1
-            Case 4
+            Case EXAMENES.REG
                 num_examenes.regularizaciones += 1
                 tmp_tipo_examen = TEXAMEN.REGU
                 tmp_num_regus += 1
@@ -1120,8 +1120,7 @@ Module Compartida
                             ' A bound DataGridView will not hide its current row while the
                             ' CurrencyManager is bound, so binding is suspended first. This method
                             ' never resumes it.
-                            Dim cm As CurrencyManager = CType(dgv_datos.BindingContext(dgv_datos.DataSource), CurrencyManager)
-                            cm.SuspendBinding()
+                            CType(dgv_datos.BindingContext(dgv_datos.DataSource), CurrencyManager).SuspendBinding()
                             dgv_datos.Rows(i).Visible = False
                         Else
                             quitar = True
@@ -1154,8 +1153,7 @@ Module Compartida
 
                         ' Same suspension as above. When no receipts come back at all, faculties
                         ' 020 and 019 hide every row.
-                        Dim cm As CurrencyManager = CType(dgv_datos.BindingContext(dgv_datos.DataSource), CurrencyManager)
-                        cm.SuspendBinding()
+                        CType(dgv_datos.BindingContext(dgv_datos.DataSource), CurrencyManager).SuspendBinding()
                         dgv_datos.Rows(i).Visible = False
                     Else
 

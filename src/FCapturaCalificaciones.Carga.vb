@@ -128,7 +128,7 @@ Partial Public Class FCapturaCalificaciones
     Private Function Busca_Faltas_Calificaciones_ParcialesOrdinarioxClaveUnica(ByVal DT_Parciales As DataTable, ByVal clave_unica As String, ByVal renglon As DataRow, ByVal obj_tipo_examen As Short, ByRef existen_calificaciones As Boolean, ByRef suma As Double, ByVal facultad As String, ByVal num_examenes As Short, ByRef contadorParciales As Short, ByVal ordinario As Boolean, ByVal clave_materia As String) As DataRow
         If ordinario Then
             For Each row As DataRow In DT_Parciales.Rows
-                If CStr(row.Item("clave_unica")).Trim = CStr(clave_unica).Trim AndAlso row.Item("clave_tipo_examen") >= 9 AndAlso row.Item("calificacion") IsNot DBNull.Value Then
+                If CStr(row.Item("clave_unica")).Trim = clave_unica.Trim AndAlso row.Item("clave_tipo_examen") >= 9 AndAlso row.Item("calificacion") IsNot DBNull.Value Then
                     renglon("calificacion") = row.Item("calificacion")
                     renglon("reg_adm") = OBJ_COMUNES_CALIF.Regresa_CadenaTipoSD(row.Item("id_modalidad_sd"))
                     existen_calificaciones = True
@@ -145,7 +145,7 @@ Partial Public Class FCapturaCalificaciones
     Private Function Busca_Calificaciones_KardexClaveUnica_WIN2(ByVal DT_Kardex As DataTable, ByVal clave_unica As String, ByVal renglon As DataRow, ByVal obj_tipo_examen As Short, ByRef existen_calificaciones As Boolean, ByRef no_acta_ord As String, ByRef fecha_acta_ord As String, ByVal suma As Double, ByVal contadorParciales As Short, ByVal facultad As String, ByVal num_examenes As Short, ByVal parcialesDerecho As Short, ByVal clave_grado As Char, ByVal lclave_materia_kardex As ArrayList, ByVal obj_participantes As DataRow, ByVal OBJ_COMUNES_CALIF As ComunesCalif.Comunes, ByVal plan As Short, ByVal carrera As String) As DataRow
         If ordinario AndAlso DT_Kardex IsNot Nothing Then
             For Each row As DataRow In DT_Kardex.Rows
-                If CStr(row.Item("clave_unica")).Trim = CStr(clave_unica).Trim AndAlso row.Item("clave_tipo_examen") = 1 AndAlso (CStr(row.Item("clave_materia")).Trim = CStr(obj_participantes("clave_materia")).Trim OrElse (lclave_materia_kardex IsNot Nothing AndAlso lclave_materia_kardex.Contains(CStr(row.Item("clave_materia")).Trim))) Then
+                If CStr(row.Item("clave_unica")).Trim = clave_unica.Trim AndAlso row.Item("clave_tipo_examen") = 1 AndAlso (CStr(row.Item("clave_materia")).Trim = CStr(obj_participantes("clave_materia")).Trim OrElse (lclave_materia_kardex IsNot Nothing AndAlso lclave_materia_kardex.Contains(CStr(row.Item("clave_materia")).Trim))) Then
                     renglon("calificacion") = row.Item("calificacion")
                     existen_calificaciones = True
                     If DT_Kardex.Columns.Contains("numero_acta") AndAlso row.Item("numero_acta") IsNot DBNull.Value Then

@@ -301,8 +301,8 @@ Partial Public Class FCapturaCalificaciones
         Dim estas_activo As Boolean = False
         ' Both flags come from the first row of table 15. A Nothing dataset or an empty table
         ' gives False.
-        If Not DS_Datos Is Nothing AndAlso Not DS_Datos.Tables(15).Rows.Count = 0 Then
-            If DS_Datos.Tables(15).Rows(0).Item("pagos_captura_parciales") = True Then
+        If Not DS_Datos Is Nothing AndAlso Not DS_Datos.Tables(TABLAS.PAGOCOMPLETO).Rows.Count = 0 Then
+            If DS_Datos.Tables(TABLAS.PAGOCOMPLETO).Rows(0).Item("pagos_captura_parciales") = True Then
                 estas_activo = True
             End If
         End If
@@ -314,8 +314,8 @@ Partial Public Class FCapturaCalificaciones
     Private Function VerificaestaActivoPagosCapturaFinales(ByVal DS_Datos As DataSet) As Boolean
 
         Dim estas_activo As Boolean = False
-        If Not DS_Datos Is Nothing AndAlso Not DS_Datos.Tables(15).Rows.Count = 0 Then
-            If DS_Datos.Tables(15).Rows(0).Item("pagos_captura_finales") = True Then
+        If Not DS_Datos Is Nothing AndAlso Not DS_Datos.Tables(TABLAS.PAGOCOMPLETO).Rows.Count = 0 Then
+            If DS_Datos.Tables(TABLAS.PAGOCOMPLETO).Rows(0).Item("pagos_captura_finales") = True Then
                 estas_activo = True
             End If
         End If
@@ -335,23 +335,23 @@ Partial Public Class FCapturaCalificaciones
 
             For i = 0 To dgv_datos.Rows.Count - 1
                 ya_encontrado = False
-                If DS_Datos.Tables(16).Rows.Count <> 0 Then
-                    For k = 0 To DS_Datos.Tables(16).Rows.Count - 1
+                If DS_Datos.Tables(TABLAS.ALUMNOSPAGO).Rows.Count <> 0 Then
+                    For k = 0 To DS_Datos.Tables(TABLAS.ALUMNOSPAGO).Rows.Count - 1
 
                         ' Column 1 of the grid holds the student key matched against clave_unica;
                         ' an empty or non-numeric cell makes CInt throw.
-                        If CInt(dgv_datos.Rows(i).Cells(1).Value) = DS_Datos.Tables(16).Rows(k).Item("clave_unica") Then
+                        If CInt(dgv_datos.Rows(i).Cells(1).Value) = DS_Datos.Tables(TABLAS.ALUMNOSPAGO).Rows(k).Item("clave_unica") Then
 
                             ' A student whose fee record says payments are current is left
                             ' uncoloured, and Exit For skips the fallback check further down.
-                            If DS_Datos.Tables(16).Rows(k).Item("pagos_al_corriente") = True Then
+                            If DS_Datos.Tables(TABLAS.ALUMNOSPAGO).Rows(k).Item("pagos_al_corriente") = True Then
                                 ya_encontrado = True
                                 Exit For
                             Else
 
                                 ' A deferred payment only marks the active column yellow; earlier
                                 ' grade columns keep their colour.
-                                If DS_Datos.Tables(16).Rows(k).Item("prorroga_pago") = True Then
+                                If DS_Datos.Tables(TABLAS.ALUMNOSPAGO).Rows(k).Item("prorroga_pago") = True Then
                                     dgv_datos.Rows(i).Cells(col_modificando).Style.BackColor = Color.Yellow
                                 Else
                                     dgv_datos.Rows(i).Cells(col_modificando).Style.BackColor = Color.OrangeRed
@@ -387,7 +387,7 @@ Partial Public Class FCapturaCalificaciones
                         ' treated as overdue. The yellow check keeps a deferred student from being
                         ' repainted red.
                         If ya_encontrado = False Then
-                            If k = DS_Datos.Tables(16).Rows.Count - 1 Then
+                            If k = DS_Datos.Tables(TABLAS.ALUMNOSPAGO).Rows.Count - 1 Then
                                 If dgv_datos.Rows(i).Cells(col_modificando).Style.BackColor <> Color.Yellow Then
                                     dgv_datos.Rows(i).Cells(col_modificando).Style.BackColor = Color.OrangeRed
 
@@ -472,12 +472,12 @@ Partial Public Class FCapturaCalificaciones
         If dgv_datos.Rows.Count > 0 Then
             For i = 0 To dgv_datos.Rows.Count - 1
                 ya_encontrado = False
-                If DS_Datos.Tables(16).Rows.Count <> 0 Then
-                    For k = 0 To DS_Datos.Tables(16).Rows.Count - 1
+                If DS_Datos.Tables(TABLAS.ALUMNOSPAGO).Rows.Count <> 0 Then
+                    For k = 0 To DS_Datos.Tables(TABLAS.ALUMNOSPAGO).Rows.Count - 1
                         ' Paid students stop the search here, so the last-row check below never
                         ' blocks them.
-                        If CInt(dgv_datos.Rows(i).Cells(1).Value) = DS_Datos.Tables(16).Rows(k).Item("clave_unica") Then
-                            If DS_Datos.Tables(16).Rows(k).Item("pagos_al_corriente") = True Then
+                        If CInt(dgv_datos.Rows(i).Cells(1).Value) = DS_Datos.Tables(TABLAS.ALUMNOSPAGO).Rows(k).Item("clave_unica") Then
+                            If DS_Datos.Tables(TABLAS.ALUMNOSPAGO).Rows(k).Item("pagos_al_corriente") = True Then
                                 ya_encontrado = True
                                 Exit For
                             Else
@@ -487,7 +487,7 @@ Partial Public Class FCapturaCalificaciones
                         End If
 
                         If ya_encontrado = False Then
-                            If k = DS_Datos.Tables(16).Rows.Count - 1 Then
+                            If k = DS_Datos.Tables(TABLAS.ALUMNOSPAGO).Rows.Count - 1 Then
                                 dgv_datos.Rows(i).Cells(col_modificando).Style.BackColor = Color.Red
                                 dgv_datos.Rows(i).Cells(col_modificando).ReadOnly = True
                             End If

@@ -36,9 +36,9 @@ Partial Public Class FCapturaCalificaciones_Brasatro
         '********************** SE VALIDA QUE HAYA DATOS EL RESULTADO DE LA BD *****************************
         '************************************************************************************************************
         If DS_Datos Is Nothing OrElse DS_Datos.Tables(0).Rows.Count = 0 Then
-            ' Codigo_FormClosing cancels a close while the salirr it is given is 0, so this field
-            ' is set to 1 before Close to keep that check from refusing it.
-            salirr = 1 'DEBIDO A QUE REVENTABA AL INTENTAR CERRAR EL FORMULARIO, ENTON AL MENOS QUE SEAN DADOS EL VISTO BUENO A LOS ALUMNOS PARA CAPTURAR LAS CALIFICACIONES PUEDEN GUARDAR CAPTURAS DE ALUMNOS INEXISTENES
+            ' Codigo_FormClosing cancels a close while the salirr it is given is NO_SALIR, so this
+            ' field is set to SALIR before Close to keep that check from refusing it.
+            salirr = SALIDA.SALIR 'DEBIDO A QUE REVENTABA AL INTENTAR CERRAR EL FORMULARIO, ENTON AL MENOS QUE SEAN DADOS EL VISTO BUENO A LOS ALUMNOS PARA CAPTURAR LAS CALIFICACIONES PUEDEN GUARDAR CAPTURAS DE ALUMNOS INEXISTENES
             Me.Close()
             Return False
         End If
@@ -52,8 +52,8 @@ Partial Public Class FCapturaCalificaciones_Brasatro
         '********************** VALIDAR QUE E TRAJERARON LAS CVES AUSENTE Y DISPENSA *****************************
         '****************************************************************************************************
         If DT_Ingles Is Nothing OrElse DT_Ingles.Rows.Count = 0 Then
-            ' Set to 1 for the same reason as on the empty-data check above.
-            salirr = 1 'DEBIDO A QUE REVENTABA AL INTENTAR CERRAR EL FORMULARIO, ENTON AL MENOS QUE SEAN DADOS EL VISTO BUENO A LOS ALUMNOS PARA CAPTURAR LAS CALIFICACIONES PUEDEN GUARDAR CAPTURAS DE ALUMNOS INEXISTENES
+            ' Set to SALIR for the same reason as on the empty-data check above.
+            salirr = SALIDA.SALIR 'DEBIDO A QUE REVENTABA AL INTENTAR CERRAR EL FORMULARIO, ENTON AL MENOS QUE SEAN DADOS EL VISTO BUENO A LOS ALUMNOS PARA CAPTURAR LAS CALIFICACIONES PUEDEN GUARDAR CAPTURAS DE ALUMNOS INEXISTENES
             Me.Close()
             Return False
         End If
@@ -339,9 +339,9 @@ Partial Public Class FCapturaCalificaciones_Brasatro
 
         Else
             MessageBox.Show("Ocurrió un error no controlado", "AVISO", MessageBoxButtons.OK, MessageBoxIcon.Exclamation)
-            ' Setting salirr to 1 lets this Close pass the closing check. Exit Sub skips turning
+            ' Setting salirr to SALIR lets this Close pass the closing check. Exit Sub skips turning
             ' validation on and showing the class count.
-            salirr = 1
+            salirr = SALIDA.SALIR
             Me.Close()
             Exit Sub
         End If
@@ -371,15 +371,15 @@ Partial Public Class FCapturaCalificaciones_Brasatro
         '********************* VERIFICAR SI SE PUSO EL BOTON DE SALIR *****************************
         '********************* SI NO SE HA PULSADO EL BOTON SALIR CANCELAR EL CIERRE DE LA FORMA ***********
         '******************************************************************************************************
-        If salirr = 0 Then
-            ' Any close that is not preceded by salirr being set to a nonzero value is cancelled
-            ' here with a message.
+        If salirr = SALIDA.NO_SALIR Then
+            ' Any close that is not preceded by salirr being set to a value other than NO_SALIR is
+            ' cancelled here with a message.
             MsgBox("USE EL BOTÓN SALIR DEL FORMULARIO", MsgBoxStyle.Information, " BOTÓN NO DISPONIBLE")
             e.Cancel = True
 
             ' When an exam type is set, the cell under capture is reselected and its edit redrawn,
             ' so capture resumes where it stopped.
-            If obj_tipo_examen <> 0 Then
+            If obj_tipo_examen <> TIPOSEXAMEN_MEDICINA.NO_DEFINIDO Then
                 dgv_datos.Rows(ren_modificando).Cells(col_modificando).Selected = True
                 dgv_datos.Focus()
                 dgv_datos.RefreshEdit()
@@ -415,7 +415,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
                         '******************************************************************************************************
                         '************************* VALIDAR SI EXISTE UN ERROR CON EL TIPO DE EXAMEN  *****************************
                         '*****************************************************************************************************
-                    ElseIf obj_tipo_examen = 0 Then
+                    ElseIf obj_tipo_examen = TIPOSEXAMEN_MEDICINA.NO_DEFINIDO Then
                         ' An exam type of 0 also refuses the key; closing checks for the same 0
                         ' before it reselects the cell.
                         Return RET_VAL.INCORRECTO
@@ -444,7 +444,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
                                     '******** TAMBIEN IF RENGLON -1*************************
                                     '*****************************************************************************************************
                                     If ren_modificando - 1 < 0 Then
-                                        Return CType(-1, RET_VAL)
+                                        Return RET_VAL.NO_EJECUTA
                                     End If
                                     ren_modificando -= 1
 
@@ -486,7 +486,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
                                             ' changes no grid selection on this path.
                                             ren_modificando += 1
                                         End If
-                                        Return CType(-1, RET_VAL)
+                                        Return RET_VAL.NO_EJECUTA
 
                                     ElseIf keyData = Keys.Enter Then
                                         If ren_modificando + 1 > dgv_datos.RowCount - 1 Then
@@ -528,7 +528,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
                                         Else
                                             ren_modificando += 1
                                         End If
-                                        Return CType(-1, RET_VAL)
+                                        Return RET_VAL.NO_EJECUTA
 
                                     ElseIf keyData = Keys.Escape Then
 
@@ -571,7 +571,7 @@ Partial Public Class FCapturaCalificaciones_Brasatro
         ' The warning about updating last semester's weightings is added only when previous-group
         ' weightings exist and the save is ordinario with exam type 1.
         If lPonderaciones_Grupos_Anteriores IsNot Nothing AndAlso lPonderaciones_Grupos_Anteriores.Count > 0 Then
-            If ordinario = True AndAlso obj_tipo_examen = 1 Then
+            If ordinario = True AndAlso obj_tipo_examen = TIPOSEXAMEN_MEDICINA.ORD Then
                 mensaje = "A continuación, se guardarán las calificaciones de ORDINARIO PONDERADO de este semestre, y serán actualizadas las PONDERACIONES del grupo del semestre pasado." & vbCrLf & vbCrLf & mensaje
             End If
         End If
@@ -626,22 +626,22 @@ Partial Public Class FCapturaCalificaciones_Brasatro
     Private Sub Codigo_b_salir(ByVal sender As Object, ByRef salirr As ComunesCalif.Comunes.SALIDA, ByRef modifico As Boolean)
         If modifico = False Then
             If MessageBox.Show("¿ Está seguro que Desea SALIR ?", "AVISO", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = DialogResult.Yes Then
-                ' salirr is set to 1 before Close because the closing check refuses a close while
-                ' it is 0; a No answer sets it back to 0.
-                salirr = 1
+                ' salirr is set to SALIR before Close because the closing check refuses a close
+                ' while it is NO_SALIR; a No answer sets it back to NO_SALIR.
+                salirr = SALIDA.SALIR
                 Me.Close()
             Else
-                salirr = 0
+                salirr = SALIDA.NO_SALIR
             End If
         Else
-            ' With unsaved changes, the exit prompt appears only while obj_estado_programa is 1.
-            ' In any other state the click does nothing and the form stays open.
-            If obj_estado_programa = 1 Then
+            ' With unsaved changes, the exit prompt appears only while obj_estado_programa is
+            ' FASE_MODIFICACION. In any other state the click does nothing and the form stays open.
+            If obj_estado_programa = ESTADO_PROGRAMA.FASE_MODIFICACION Then
                 If MessageBox.Show("¿ Está seguro que desea SALIR ?" & vbCrLf & vbCrLf & "Recuerde que es necesario GUARDAR los cambios realizados," & vbCrLf & vbCrLf & "Antes de SALIR.", "AVISO", MessageBoxButtons.YesNo, MessageBoxIcon.Exclamation) = DialogResult.Yes Then
-                    salirr = 1
+                    salirr = SALIDA.SALIR
                     Me.Close()
                 Else
-                    salirr = 0
+                    salirr = SALIDA.NO_SALIR
                 End If
             End If
         End If

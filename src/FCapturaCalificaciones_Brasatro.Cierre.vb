@@ -14,9 +14,9 @@ Partial Public Class FCapturaCalificaciones_Brasatro
 #End Region
 
     Private Sub FCapturaCalificaciones_Medicina_FormClosing(ByVal sender As Object, ByVal e As System.Windows.Forms.FormClosingEventArgs) Handles Me.FormClosing
-        ' State value 1 takes the confirm-on-exit path; any other state uses the
+        ' The CAPTURA state takes the confirm-on-exit path; any other state uses the
         ' unfinished-correction checks in the Else branch.
-        If Me.obj_estado_programa = 1 Then
+        If Me.obj_estado_programa = ESTADO_PROGRAMA.CAPTURA Then
             ' Once saving has finished, the form closes with no prompt.
             If Me.salirr = SALIDA.S_FINALIZO_GUARDADO Then
             ElseIf Me.salirr = SALIDA.S_DECIDIENDO Then
@@ -31,8 +31,8 @@ Partial Public Class FCapturaCalificaciones_Brasatro
                 End If
             End If
         Else
-            ' A zero state closes without a prompt, the same as a finished save.
-            If (Me.salirr <> SALIDA.S_FINALIZO_GUARDADO) AndAlso (Me.salirr <> 0) Then
+            ' S_DECIDIENDO closes without a prompt, the same as a finished save.
+            If (Me.salirr <> SALIDA.S_FINALIZO_GUARDADO) AndAlso (Me.salirr <> SALIDA.S_DECIDIENDO) Then
 
                 ' Answering Yes writes an exit entry to the enrolment log before the form closes.
                 ' The entry names the weighting case and the teacher's rpe, so the group can be

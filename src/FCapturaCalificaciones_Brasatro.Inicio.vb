@@ -114,11 +114,9 @@ Partial Public Class FCapturaCalificaciones_Brasatro
                     ' is the baseline that Hubo_Cambios_Calificaciones2 compares against further
                     ' down. It must exist before this block edits it.
                     If Me.facultad = "824" Then
-                        Dim resultado As ResultadoLaboratorio = VerificarMateriaYLaboratorio(clave_materia, carrera, Me.plan)
-                        If resultado.Resultado = "materia" Then
+                        If VerificarMateriaYLaboratorio(clave_materia, carrera, Me.plan).Resultado = "materia" Then
                             If lista_calificaciones_inicial IsNot Nothing Then
-                                Dim TOTAL As Integer = lista_calificaciones_inicial.Count - 1
-                                For i As Integer = 0 To TOTAL
+                                For i As Integer = 0 To lista_calificaciones_inicial.Count - 1
                                     Dim alumno As CALXALUMNO = lista_calificaciones_inicial(i)
                                     Dim CLAVE As String = alumno.clave_unica
                                     For Fila As Short = 0 To Me.dgv_datos.RowCount - 1

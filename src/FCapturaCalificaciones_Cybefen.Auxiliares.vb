@@ -632,11 +632,11 @@ Partial Public Class FCapturaCalificaciones_Cybefen
     ByRef existe_parciales As Boolean, _
     ByRef existe_parcial_extraordinario As Boolean, _
     ByRef dgv_datos As DataGridView) As DataTable
-        If ds_datos.Tables(CInt(TABLAS.CALIFICACIONES)) IsNot Nothing AndAlso _
-            ds_datos.Tables(CInt(TABLAS.CALIFICACIONES)).Rows.Count > 0 Then
+        If ds_datos.Tables(TABLAS.CALIFICACIONES) IsNot Nothing AndAlso _
+            ds_datos.Tables(TABLAS.CALIFICACIONES).Rows.Count > 0 Then
             'Si hay datos, se realiza el llenado
-            For j As Short = 0 To ds_datos.Tables(CInt(TABLAS.CALIFICACIONES)).Rows.Count - 1
-                DT_datagrid = Inserta_Renglones_DataTablexCodigo(ds_datos.Tables(CInt(TABLAS.CALIFICACIONES)).Rows(j), DT_datagrid, j, _
+            For j As Short = 0 To ds_datos.Tables(TABLAS.CALIFICACIONES).Rows.Count - 1
+                DT_datagrid = Inserta_Renglones_DataTablexCodigo(ds_datos.Tables(TABLAS.CALIFICACIONES).Rows(j), DT_datagrid, j, _
                                                ds_datos, obj_tipo_examen, existen_calificaciones, _
                                                no_acta_ord, fecha_acta_ord, facultad, parcialesxmateria, _
                                                ordinario, existe_parcial_ordinario, existe_promedio_parcial, existe_ordinario, _

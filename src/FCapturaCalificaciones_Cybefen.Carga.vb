@@ -245,8 +245,7 @@ Partial Public Class FCapturaCalificaciones_Cybefen
             End If
 
             If col_habilitar = COLUMNAS.FP5 Then
-                Dim renglon_borrar As Integer = Me.dgv_datos.Rows.Count - 1
-                For ren = 0 To renglon_borrar
+                For ren = 0 To Me.dgv_datos.Rows.Count - 1
                     ' DBNull.ToString returns an empty string, so an empty FP5 cell counts as not
                     ' "SD" and becomes editable.
                     If Me.dgv_datos.Rows(ren).Cells(col_habilitar).Value.ToString.Trim <> "SD" Then
@@ -283,7 +282,7 @@ Partial Public Class FCapturaCalificaciones_Cybefen
             e.Cancel = True
             ' The cell is reselected only once an exam type is defined. Before that, the indices
             ' may not point to a capture column.
-            If obj_tipo_examen <> CInt(Comunes.TIPOSEXAMEN_MEDICINA.NO_DEFINIDO) Then
+            If obj_tipo_examen <> Comunes.TIPOSEXAMEN_MEDICINA.NO_DEFINIDO Then
                 dgv_datos.Rows(ren_modificando).Cells(col_modificando).Selected = True
                 dgv_datos.Focus()
                 dgv_datos.RefreshEdit()
@@ -381,7 +380,7 @@ Partial Public Class FCapturaCalificaciones_Cybefen
                                                     ' Facultad "009" formats the grade but does not fill
                                                     ' the SD type column.
                                                     If Me.facultad <> "009" Then
-                                                        dgv_datos.Rows(ren_modificando).Cells(col_modificando + 1).Value = OBJ_COMUNES_CALIF.Regresa_TipoSDxCalificacion(CStr(valor), Nothing)
+                                                        dgv_datos.Rows(ren_modificando).Cells(col_modificando + 1).Value = OBJ_COMUNES_CALIF.Regresa_TipoSDxCalificacion(valor, Nothing)
                                                     End If
                                                 End If
                                                 dgv_datos.RefreshEdit()

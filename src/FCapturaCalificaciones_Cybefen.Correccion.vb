@@ -88,9 +88,7 @@ Partial Public Class FCapturaCalificaciones_Cybefen
                 'Recorrido de valores de la tabla mientras se realiza la ultima captura de los datos
                 For Each objeto As DataGridViewRow In Me.dgv_datos.Rows
                     If Not objeto.IsNewRow Then
-                        Dim clave_unica As String = objeto.Cells("clave_unica").Value.ToString
-                        Dim prom_parcial As String = objeto.Cells("promedio_parcial").Value.ToString
-                        Me.listaValoresPromedioParcialAntes.Add(New PromedioParcialAntesModificar(clave_unica, prom_parcial))
+                        Me.listaValoresPromedioParcialAntes.Add(New PromedioParcialAntesModificar(objeto.Cells("clave_unica").Value.ToString, objeto.Cells("promedio_parcial").Value.ToString))
                     End If
 
                 Next
@@ -137,7 +135,7 @@ Partial Public Class FCapturaCalificaciones_Cybefen
                         ' recalculated averages stay as computed.
                         If facultad = "092" Then
 
-                            resultadoMateriaLaboratorio = VerificarMateriaYLaboratorio(clave_materia, carrera, CStr(plan))
+                            resultadoMateriaLaboratorio = VerificarMateriaYLaboratorio(clave_materia, carrera, plan)
 
                             If resultadoMateriaLaboratorio.Resultado = "materia" Then
 

@@ -129,7 +129,7 @@ Partial Public Class FCapturaCalificaciones_Ext
         If iniciar_validacion Then
             ' Either condition selects ES_USAC, and this takes precedence over the exam type. Area
             ' 5 applies only when the social-service level equals the course level.
-            If (area_materia = 5 AndAlso nivel_servicio_social = nivel_materia) OrElse Compartida.Valida_Clave_Ingles(clave_materia, DT_Ingles) Then
+            If (area_materia = AREAS.SS AndAlso nivel_servicio_social = nivel_materia) OrElse Compartida.Valida_Clave_Ingles(clave_materia, DT_Ingles) Then
                 obj_tipo_validacion = TIPO_VALIDACION.ES_USAC
                 Return Me.ValidarCalificacion(dgv_datos, obj_tipo_validacion, col_modificando, ren_modificando)
             Else

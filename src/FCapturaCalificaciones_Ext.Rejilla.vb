@@ -299,7 +299,7 @@ Partial Public Class FCapturaCalificaciones_Ext
         ''' </summary>
         Private Function Busca_Faltas_Calificaciones_ParcialesxClaveUnica2(ByVal DT_Parciales As DataTable, ByVal clave_unica As String, ByVal datos_renglon As DataRow, ByVal obj_tipo_examen As TIPOSEXAMEN_MEDICINA, ByRef calificacion As Double, ByRef num_parcial As Short, ByRef matricula As Short, ByVal facultad As String, ByVal plan As Short, ByVal carrera As String) As DataRow
             For Each parcial As DataRow In DT_Parciales.Rows
-                If CStr(parcial("clave_unica")) = CStr(clave_unica) AndAlso parcial("clave_tipo_examen") = obj_tipo_examen AndAlso parcial("calificacion") IsNot DBNull.Value Then
+                If CStr(parcial("clave_unica")) = clave_unica AndAlso parcial("clave_tipo_examen") = obj_tipo_examen AndAlso parcial("calificacion") IsNot DBNull.Value Then
                     datos_renglon("extraordinario") = CStr(parcial("calificacion")).Trim
                     If IsNumeric(parcial("calificacion")) Then calificacion = CDbl(parcial("calificacion"))
                 End If
@@ -313,7 +313,7 @@ Partial Public Class FCapturaCalificaciones_Ext
         ''' </summary>
         Private Function Busca_Calificaciones_ParcialExtraOrdinarioxClaveUnica(ByVal DT_Parciales As DataTable, ByVal clave_unica As String, ByVal datos_renglon As DataRow, ByVal obj_tipo_examen As TIPOSEXAMEN_MEDICINA, ByRef existen_calificaciones_parcial_extra As Boolean, ByVal DT_Inscripciones As DataTable, ByVal calificacion As Double, ByVal facultad As String, ByRef datos_ext_ord As Boolean) As DataRow
             For Each parcial As DataRow In DT_Parciales.Rows
-                If CStr(parcial("clave_unica")) = CStr(clave_unica) AndAlso parcial("clave_tipo_examen") = TIPOSEXAMEN_MEDICINA.MEDICINA_EXTRAORDINARIO_PARCIAL_ALUMNO Then
+                If CStr(parcial("clave_unica")) = clave_unica AndAlso parcial("clave_tipo_examen") = TIPOSEXAMEN_MEDICINA.MEDICINA_EXTRAORDINARIO_PARCIAL_ALUMNO Then
                     existen_calificaciones_parcial_extra = True
                     datos_ext_ord = True
                 End If

@@ -151,9 +151,7 @@ FinCalculo:
                         Else
                             ' This runs only when the calculation returned no message. The green
                             ' notice asks the user to save, and nothing here saves automatically.
-                            Dim hubo_cambios As Boolean = Hubo_Cambios_Calificaciones2(dgv_datos, lista_examenes_ordinarios, ordinario, columna_activa_habilitada, facultad, plan, carrera)
-
-                            If hubo_cambios Then
+                            If Hubo_Cambios_Calificaciones2(dgv_datos, lista_examenes_ordinarios, ordinario, columna_activa_habilitada, facultad, plan, carrera) Then
                                 tb_errores.Text = _
                                  "ALGUNAS CALIFICACIONES CAMBIARON, FAVOR DE GUARDAR PARA REGISTRAR LOS CAMBIOS. "
                                 tb_errores.ForeColor = Color.Green

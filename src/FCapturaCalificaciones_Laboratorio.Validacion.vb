@@ -61,7 +61,7 @@ Partial Public Class FCapturaCalificaciones_Laboratorio
             Else
                 ' Numeric grades use validation type 1. The form's own fields are passed here, not
                 ' the matching parameters.
-                Return ValidarCalificacion(dgv_datos, CType(1I, Comunes.TIPO_VALIDACION), col_modificando, ren_modificando, habilitar_celda, Me.OBJ_COMUNES_CALIF, Me.facultad, Me.esta_escrito_sd, Me.ordinario, Me.obj_tipo_examen, Me.bandera_es_servicio_social, Me.invalidar)
+                Return ValidarCalificacion(dgv_datos, Comunes.TIPO_VALIDACION.ValidarCampoVacioNumerico10, col_modificando, ren_modificando, habilitar_celda, Me.OBJ_COMUNES_CALIF, Me.facultad, Me.esta_escrito_sd, Me.ordinario, Me.obj_tipo_examen, Me.bandera_es_servicio_social, Me.invalidar)
             End If 'If acepta_literales Then
         End If 'If iniciar_validacion = True Then
 

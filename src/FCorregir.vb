@@ -71,7 +71,7 @@ Public Class FCorregir
             ' assignment below must stay after this line so that 9 is the final value.
             chb_examen_ordinario.CheckState = CheckState.Unchecked
             chb_examen_ordinario.ForeColor = Color.Black
-            opcion_examen_corregir = 9
+            opcion_examen_corregir = TIPOSEXAMEN_MEDICINA.PROM_PARCIAL
         Else
             CType(sender, CheckBox).ForeColor = Color.Black
             opcion_examen_corregir = 0
@@ -85,7 +85,7 @@ Public Class FCorregir
             ' handler has reset the option to 0.
             chb_promedio_parcial.CheckState = CheckState.Unchecked
             chb_promedio_parcial.ForeColor = Color.Black
-            opcion_examen_corregir = 10
+            opcion_examen_corregir = TIPOSEXAMEN_MEDICINA.PARCIAL_ORDINARIO
         Else
             CType(sender, CheckBox).ForeColor = Color.Black
             opcion_examen_corregir = 0
@@ -96,7 +96,7 @@ Public Class FCorregir
     Private Sub b_aceptar_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles b_aceptar.Click
         If obj_tipo_ponderacion = PONDERACION.CAPTURAR_PROM Then       'Si se va a corregir a partir de examenes parcliales
             ' With both boxes unchecked the option is still 0, so the dialog stays open.
-            If CType(chb_examen_ordinario.CheckState, Integer) = 0 AndAlso chb_promedio_parcial.CheckState = CheckState.Unchecked Then
+            If chb_examen_ordinario.CheckState = CheckState.Unchecked AndAlso chb_promedio_parcial.CheckState = CheckState.Unchecked Then
                 MessageBox.Show("Es necesario que seleccione una opcion", "AVISO", MessageBoxButtons.OK, MessageBoxIcon.Warning)
                 Exit Sub
             End If
@@ -104,11 +104,11 @@ Public Class FCorregir
             salio_aceptar = True
             Me.Close()
         ElseIf obj_tipo_ponderacion = PONDERACION.EXAMEN_ORD Then
-            opcion_examen_corregir = 10   ' Se esta seleccionando a partir del Examen Ordinario
+            opcion_examen_corregir = TIPOSEXAMEN_MEDICINA.PARCIAL_ORDINARIO   ' Se esta seleccionando a partir del Examen Ordinario
             salio_aceptar = True
             Me.Close()
         ElseIf obj_tipo_ponderacion = PONDERACION.PROM_PARC Then                    ' Se esta seleccionnado por promedio de parciales
-            opcion_examen_corregir = 9
+            opcion_examen_corregir = TIPOSEXAMEN_MEDICINA.PROM_PARCIAL
             salio_aceptar = True
             Me.Close()
         End If

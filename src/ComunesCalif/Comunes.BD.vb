@@ -373,7 +373,7 @@ Namespace Global.ComunesCalif
             numero_faltas = 0
             If Not DT_Faltas Is Nothing Then
                 For Each fila As DataRow In DT_Faltas.Rows
-                    If CStr(fila("clave_unica")) = CStr(clave_unica) AndAlso Not fila("faltas") Is DBNull.Value Then
+                    If CStr(fila("clave_unica")) = clave_unica AndAlso Not fila("faltas") Is DBNull.Value Then
                         numero_faltas += CShort(fila("faltas"))
                     End If
                 Next

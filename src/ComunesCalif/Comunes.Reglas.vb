@@ -43,7 +43,7 @@ Namespace Global.ComunesCalif
             n2 = 0
             If DT Is Nothing Then Return
             For i As Integer = 0 To DT.Rows.Count - 1
-                If CStr(DT.Rows(i).Item("clave_unica")).Trim = CStr(clave_unica).Trim AndAlso CInt(DT.Rows(i).Item("clave_tipo_examen")) = 8 Then
+                If CStr(DT.Rows(i).Item("clave_unica")).Trim = clave_unica.Trim AndAlso CInt(DT.Rows(i).Item("clave_tipo_examen")) = 8 Then
                     n1 += 1
                     Dim cal As Double
                     If Es_Numero(DT.Rows(i).Item("calificacion"), cal) Then
@@ -188,7 +188,7 @@ Namespace Global.ComunesCalif
             If DT Is Nothing Then Return renglon
             For i As Integer = 0 To DT.Rows.Count - 1
                 Dim row As DataRow = DT.Rows(i)
-                If CStr(row.Item("clave_unica")).Trim = CStr(clave_unica).Trim AndAlso CInt(row.Item("clave_tipo_examen")) = 8 Then
+                If CStr(row.Item("clave_unica")).Trim = clave_unica.Trim AndAlso CInt(row.Item("clave_tipo_examen")) = 8 Then
                     Dim parcial As String = CStr(row.Item("numero_parcial"))
                     If renglon.Table.Columns.Contains("parcial" & parcial) Then renglon("parcial" & parcial) = row.Item("calificacion")
                     If renglon.Table.Columns.Contains("faltas" & parcial) AndAlso DT.Columns.Contains("faltas") Then renglon("faltas" & parcial) = row.Item("faltas")
@@ -214,7 +214,7 @@ Namespace Global.ComunesCalif
             If DT Is Nothing Then Return extra
             For i As Integer = 0 To DT.Rows.Count - 1
                 Dim row As DataRow = DT.Rows(i)
-                If CStr(row.Item("clave_unica")).Trim <> CStr(clave_unica).Trim Then Continue For
+                If CStr(row.Item("clave_unica")).Trim <> clave_unica.Trim Then Continue For
                 If Not lclave Is Nothing AndAlso lclave.Count > 0 AndAlso Not lclave.Cast(Of Object).Any(Function(c) Misma_Clave(c, row.Item("clave_materia"))) Then Continue For
                 Dim cal As String = IIf(row.Item("calificacion") Is DBNull.Value, "", CStr(row.Item("calificacion")).Trim)
                 Select Case CInt(row.Item("clave_tipo_examen"))
